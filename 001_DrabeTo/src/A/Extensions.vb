@@ -1,0 +1,97 @@
+Imports DrabeTo
+Imports System.IO
+
+Namespace Global.A
+Module Extensions
+
+    ''' <summary>
+    ''' Copies the whole tree under sourceDir into targetDir without reporting progress.
+    ''' </summary>
+    Sub CopyDirectory(ByVal sourceDir As DirectoryInfo, ByVal targetDir As String)
+        Dim dest As New DirectoryInfo(targetDir)
+
+        'Call th private copy method
+        Dim I As Integer = 0
+        CopyDirectory(sourceDir, sourceDir, dest, I, CountDirectoryAndFiles(sourceDir), Nothing)
+    End Sub
+
+    Sub CopyDirectory(ByVal sourceDir As DirectoryInfo, ByVal targetDir As String, ByVal act As CopyProgressEventHandler)
+        Dim dest As New DirectoryInfo(targetDir)
+
+        'Call th private copy method
+        Dim I As Integer = 0
+        CopyDirectory(sourceDir, sourceDir, dest, I, CountDirectoryAndFiles(sourceDir), act)
+    End Sub
+
+    ''' <summary>
+    ''' source stays the root for every callback, while local and target walk the tree together.
+    ''' </summary>
+    Private Sub CopyDirectory(ByVal source As DirectoryInfo, ByVal local As DirectoryInfo,
+                              ByVal target As DirectoryInfo, ByRef I As Integer,
+                              ByVal count As Integer, ByVal act As CopyProgressEventHandler)
+
+        ' Parent folders are created as needed, and an existing folder is left as it is.
+        target.Create()
+
+        'Copy all the sub dirs
+        Dim dic As DirectoryInfo
+        For Each dic In local.GetDirectories()
+
+            'Create subdir and copy
+            CopyDirectory(source, dic, New DirectoryInfo(IO.Path.Combine(target.FullName, dic.Name)), I, count, act)
+        Next
+
+        'Copy all the files from this dir
+        For Each fil As FileInfo In local.GetFiles()
+            ' True replaces a file that already exists at the target.
+            fil.CopyTo(IO.Path.Combine(target.FullName, fil.Name), True)
+
+            ' The counter rises after the copy, so reports run from 1 to count.
+            I += 1
+            If act IsNot Nothing Then _
+                act(source, New CopyProgressEventArgs With {.Index = I, .Count = count, .File = fil})
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Only files are counted; folders add nothing, and an empty tree gives 0.
+    ''' </summary>
+    Private Function CountDirectoryAndFiles(ByVal dir As DirectoryInfo) As Integer
+        Dim count As Integer
+        For Each item As DirectoryInfo In dir.GetDirectories
+            count += CountDirectoryAndFiles(item)
+        Next
+        count += dir.GetFiles.Count
+        Return count
+    End Function
+
+    Public Class CopyProgressEventArgs : Inherits EventArgs
+
+        Public Property File As FileInfo
+        Public Property Index As Integer
+        Public Property Count As Integer
+        Public ReadOnly Property PercendDone As Double
+            Get
+                ' This is a fraction from 0 to 1, not a percent: Index 3 with Count 12 gives 0.25.
+                Return Me.Index / Me.Count
+            End Get
+        End Property
+        Public ReadOnly Property Message As String
+            Get
+                Return String.Format(C_ML.CLB_CAD, Me.Index, Me.Count)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' create new args to report progress
+        ''' </summary>
+        Sub New()
+
+        End Sub
+
+    End Class
+
+    Delegate Sub CopyProgressEventHandler(sender As Object, e As CopyProgressEventArgs)
+
+End Module
+End Namespace

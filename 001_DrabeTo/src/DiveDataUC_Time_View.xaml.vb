@@ -1,0 +1,3 @@
+Partial Public Class DiveDataUC_Time_View
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Base type AxPage comes from XAML; name must match x:Class exactly.
+''' </summary>
+Public Class GenericSubMenu_View
+
+End Class

@@ -1,0 +1,15 @@
+Imports DataStorageLibrary
+
+Public Interface IData_AxLocations
+    ''' <summary>
+    ''' The default stopindex equals Int32.MaxValue, so it still fits a signed 32-bit index.
+    ''' </summary>
+    Function GetReferences(Optional startindex As UInteger = 0, Optional stopindex As UInteger = 2147483647UI) As List(Of ItemReference)
+    Function GetSingle(id As String) As AxLocation
+    ''' <summary>
+    ''' Writes report their outcome as a Boolean.
+    ''' </summary>
+    Function Add(ct As AxLocation, updateifexists As Boolean) As Boolean
+    Function Update(ct As AxLocation) As Boolean
+    Function Delete(ct As AxLocation) As Boolean
+End Interface
