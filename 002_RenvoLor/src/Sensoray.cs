@@ -1673,7 +1673,7 @@ namespace RenvoLor
                     success = WinUSBNative.SetupDiGetDeviceInterfaceDetail(hwDeviceInfo, ref deviceInterfaceData, detailDataBuffer, requiredSize, ref requiredSize, IntPtr.Zero);
 
                     // The path text starts right after the 4-byte cbSize field.
-                    devicePath = Marshal.PtrToStringAuto(new nint(detailDataBuffer.ToInt64() + 4));
+                    devicePath = Marshal.PtrToStringAuto(detailDataBuffer + 4);
 
                     if (success)
                     {
@@ -2239,14 +2239,14 @@ namespace RenvoLor
                     // 576 at 32 bits gives 1,658,880 bytes. data must already be at least that
                     // large.
                     size = info.Width * info.Height * (info.BitCount / 8);
-                    Marshal.Copy(new nint(pImage.ToInt64() + info.Size), data, 0, size);
+                    Marshal.Copy(new IntPtr(pImage.ToInt64() + info.Size), data, 0, size);
                     break;
                 case Renderer.Vmr9:
                     hr = m_vV9Ctrl!.GetCurrentImage(out pImage);
                     if (hr < 0) return hr;
                     Marshal.PtrToStructure(pImage, info);
                     size = info.Width * info.Height * (info.BitCount / 8);
-                    Marshal.Copy(new nint(pImage.ToInt64() + info.Size), data, 0, size);
+                    Marshal.Copy(new IntPtr(pImage.ToInt64() + info.Size), data, 0, size);
                     break;
                 case Renderer.Evr:
                     MFVideoNormalizedRect zoomRect = new();
