@@ -147,6 +147,8 @@ Public Class Modbus
     Friend Sub New(address As Integer, Optional devicename As String = "")
         _Address = address
         _Type = SensorTypes.Modbus
+        ' A new device gets the ID it is saved and found under.
+        ID = Guid.NewGuid.ToString
         If String.IsNullOrWhiteSpace(devicename) Then
             _DeviceName = "Device " & address.ToString
         Else

@@ -144,7 +144,7 @@ Public Class NmeaParser
     ''' True only when the XOR of the characters between '$' and '*' equals the two hex digits at
     ''' the end. Lines shorter than 10 characters are rejected.
     ''' </summary>
-    Private Shared Function ChecksumNmea(ByVal Data As String) As Boolean
+    Friend Shared Function ChecksumNmea(ByVal Data As String) As Boolean
         ' The source data for the checksum are all of the characters after the $ and before the *
         ' The hex checksum result comes after the * optional field delimiter
         If String.IsNullOrEmpty(Data) Or Data.Length < 10 Then Return False
@@ -242,11 +242,11 @@ Public Class NmeaParser
             'Parse Number of satellites being tracked
             result.SatellitesCount = Integer.Parse(sentence(7))
             'Parse Horizontal dilution of position
-            Single.TryParse(sentence(8), result.Hdop)
+            Single.TryParse(sentence(8), NumberStyles.Float, CultureInfo.InvariantCulture, result.Hdop)
             'Parse Altitude, Geodial Separations
-            Single.TryParse(sentence(9), result.SeaLevelAltitude) : result.SeaLevelAltitudeUnit = sentence(10) 'in meters
+            Single.TryParse(sentence(9), NumberStyles.Float, CultureInfo.InvariantCulture, result.SeaLevelAltitude) : result.SeaLevelAltitudeUnit = sentence(10) 'in meters
             ' Splitting on '*' strips a checksum in case it is attached to this field.
-            Single.TryParse(sentence(11), result.GeoIdSeparation) : result.GeoIdSeparationUnit = Split(sentence(12), "*")?(0) 'in meters
+            Single.TryParse(sentence(11), NumberStyles.Float, CultureInfo.InvariantCulture, result.GeoIdSeparation) : result.GeoIdSeparationUnit = Split(sentence(12), "*")?(0) 'in meters
             Return result
         Else
             ' For a Structure, Nothing is the all-zero value, so a failed check gives zeros, not a
@@ -301,17 +301,17 @@ Public Class NmeaParser
             result.SecondaryMode = CType(Integer.Parse(sentence(2)), SecondaryMode)
             ' The DOP values are read counting back from the end, so they do not depend on how
             ' many satellite slots precede them.
-            ReDim result.Satellites(0 To sentence.Length - 8)
+            ReDim result.Satellites(0 To sentence.Length - 7)
             ' Empty satellite slots come out as 0, because TryParse writes 0 on failure.
-            For s As Integer = 0 To sentence.Length - 8
+            For s As Integer = 0 To sentence.Length - 7
                 Integer.TryParse(sentence(3 + s), result.Satellites(s))
             Next
             'Parse dilution  of position
-            Single.TryParse(sentence(sentence.Length - 3), result.Pdop)
+            Single.TryParse(sentence(sentence.Length - 3), NumberStyles.Float, CultureInfo.InvariantCulture, result.Pdop)
             'Parse horizontal dilution of position
-            Single.TryParse(sentence(sentence.Length - 2), result.Hdop)
+            Single.TryParse(sentence(sentence.Length - 2), NumberStyles.Float, CultureInfo.InvariantCulture, result.Hdop)
             'Parse vertical dilution of position
-            Single.TryParse(sentence(sentence.Length - 1).Split("*"c)(0), result.Vdop)
+            Single.TryParse(sentence(sentence.Length - 1).Split("*"c)(0), NumberStyles.Float, CultureInfo.InvariantCulture, result.Vdop)
             Return result
         Else
             Return Nothing
@@ -387,12 +387,12 @@ Public Class NmeaParser
                 result.Longitude = If(sentence(6) = "W", l1 - l2, l1 + l2)
             End If
             ' Empty speed or heading fields leave 0.
-            Single.TryParse(sentence(7), result.KnotsSpeed)
-            Single.TryParse(sentence(8), result.Heading)
+            Single.TryParse(sentence(7), NumberStyles.Float, CultureInfo.InvariantCulture, result.KnotsSpeed)
+            Single.TryParse(sentence(8), NumberStyles.Float, CultureInfo.InvariantCulture, result.Heading)
             ' The date field is ddmmyy with the century fixed at 20. 280717 gives 28 July 2017,
             ' combined with the parsed time of day.
             result.Date = New DateTime("20" & sentence(9).Substring(4, 2), sentence(9).Substring(2, 2), sentence(9).Substring(0, 2), result.UtcTime.Hour, result.UtcTime.Minute, result.UtcTime.Second)
-            Single.TryParse(sentence(10), result.Declination)
+            Single.TryParse(sentence(10), NumberStyles.Float, CultureInfo.InvariantCulture, result.Declination)
             Return result
         Else
             Return Nothing
@@ -405,17 +405,17 @@ Public Class NmeaParser
         If sentence(0).Substring(3, 3) = "VTG" AndAlso ChecksumNmea(Data) Then
             'Eg-> $GPVTG,328.830,T,348.830,M,000.798,N,001.484,K,D*35
             'Parse course
-            Single.TryParse(sentence(1), result.Heading)
+            Single.TryParse(sentence(1), NumberStyles.Float, CultureInfo.InvariantCulture, result.Heading)
             'Parse subsequent T is true north
             result.HasReference = (sentence(2) = "T")
             'Parse magnectic course
-            Single.TryParse(sentence(3), result.Declination)
+            Single.TryParse(sentence(3), NumberStyles.Float, CultureInfo.InvariantCulture, result.Declination)
             ' Fields 6 and 8 are unit letters (N, K). The km/h value is read from field 7.
             result.Magnetic = (sentence(4) = "M")
             'Parse speed at knots
-            Single.TryParse(sentence(5), result.KnotsSpeed)
+            Single.TryParse(sentence(5), NumberStyles.Float, CultureInfo.InvariantCulture, result.KnotsSpeed)
             'Parse speed at Kph
-            Single.TryParse(sentence(7), result.KphSpeed)
+            Single.TryParse(sentence(7), NumberStyles.Float, CultureInfo.InvariantCulture, result.KphSpeed)
             Return result
         Else
             Return Nothing
@@ -436,7 +436,7 @@ Public Class NmeaParser
                                           Integer.Parse(sentence(2).Substring(0, 2)),
                                           Integer.Parse(sentence(1).Substring(0, 2)),
                                           Integer.Parse(sentence(1).Substring(2, 2)),
-                                          Integer.Parse(sentence(1).Substring(4, 2))).ToLongTimeString
+                                          Integer.Parse(sentence(1).Substring(4, 2)))
             'Parse millis
             result.Millis = If(sentence(1).Length > 6, Integer.Parse(sentence(1).Substring(7).PadRight(3, "0"c).Substring(0, 3)), 0)
             'Parse local zone hours

@@ -1,4 +1,4 @@
-Imports NmeaParser
+Imports SensorsLibrary.NmeaParser
 
 #Region "Interfaces"
 

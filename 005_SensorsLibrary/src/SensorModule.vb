@@ -3,7 +3,6 @@ Imports SensorsLibrary.Depthmeter
 Imports System.ComponentModel
 Imports System.Security
 Imports System.Security.Permissions
-Imports System.Windows.Forms
 Imports Microsoft.Win32
 Imports System.Windows.Threading
 
@@ -249,6 +248,8 @@ Public Module SensorModule
             Loop While 1 + _epsilon <> 1
 
             uidispatcher = ui_dispatcher
+            ' The broadcast listener runs only under a licence with the Lorrotro option.
+            SM_Unlocked_Lorrotro = LicenseLibrary.LicenseModule.LM_Unlocked_Lorrotro
 
             If Not String.IsNullOrWhiteSpace(savepath) Then
                 localsave = New XmlFile_Sensors(uidispatcher, savepath)
@@ -580,6 +581,7 @@ Public Module SensorModule
                 If sh.PortName = portname Then
                     ' Removing inside For Each works only because the loop exits straight after;
                     ' continuing would invalidate the enumerator.
+                    If sh.IsOpen Then sh.Close()
                     sensorhubs.Remove(sh)
                     Exit Sub
                 End If
@@ -641,11 +643,11 @@ Public Module SensorModule
     End Sub
 
     Public Async Function SM_ScanForSensors_Async(Optional type() As SensorTypes = Nothing) As Task(Of List(Of SlaveSensor))
-        ' Busy-waits while the timer is reading or another scan runs. DoEvents keeps the message
-        ' loop pumping so the UI stays responsive, which also lets other UI handlers run, and
-        ' re-enter this module, during the wait.
+        ' Waits while the timer is reading or another scan runs. The await hands the thread back
+        ' to the message loop so the UI stays responsive, which also lets other UI handlers run,
+        ' and re-enter this module, during the wait.
         While readingsensors Or SM_ScanningData.Scanning
-            Application.DoEvents()
+            Await Task.Delay(50)
         End While
 
         ' Progress starts at 0 here and is set to 100 at the end, even when every port fails.
