@@ -285,6 +285,17 @@ Public Class ArchivedDive_ViewModel
 		NotifyPropertyChanged(NameOf(LatestRevision))
 	End Sub
 
+	' The names the employee export and import call.
+	Friend Sub LoadHeaderAndLatestRevision()
+		Refresh_LastRevision()
+	End Sub
+	Friend Sub LoadHeaderAndRevisions()
+		Refresh_FullDive()
+	End Sub
+	Friend Function UpdateRevision(d As AxDive, updateheader As Boolean) As ArchivedDive_Revision_ViewModel
+		Return AddRevision(d, updateheader)
+	End Function
+
 #End Region
 
 End Class

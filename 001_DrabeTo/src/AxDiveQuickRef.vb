@@ -8,31 +8,31 @@ Public Class AxDiveQuickRef
 
 #Region " Values, constructors "
 
-    Public Property ID As String
+    Public Property ID As String Implements ISavableXml.ID
 
     Private _refName As String
-    Public ReadOnly Property RefName As String
+    Public ReadOnly Property RefName As String Implements ISavableXml.RefName
         Get
             Return _refName
         End Get
     End Property
 
     Private _refText1 As String
-    Public ReadOnly Property RefText1 As String
+    Public ReadOnly Property RefText1 As String Implements ISavableXml.RefText1
         Get
             Return _refText1
         End Get
     End Property
 
     Private _refText2 As String
-    Public ReadOnly Property RefText2 As String
+    Public ReadOnly Property RefText2 As String Implements ISavableXml.RefText2
         Get
             Return _refText2
         End Get
     End Property
 
     Private _refTimeStamp As DateTime
-    Public ReadOnly Property RefTimeStamp As DateTime
+    Public ReadOnly Property RefTimeStamp As DateTime Implements ISavableXml.RefTimeStamp
         Get
             Return _refTimeStamp
         End Get

@@ -20,7 +20,7 @@ Public Class AxEmployee
 #End Region
 
 #Region "Properties"
-    Public Overrides Property ID As String
+    Public Overrides Property ID As String Implements ISavableXml.ID
         Get
             Return _ID
         End Get
@@ -352,6 +352,16 @@ Public Class AxEmployee
         End Get
     End Property
 
+    ''' <summary>
+    ''' The table has no soft-delete column: a deleted row is removed, so a loaded row is never
+    ''' flagged.
+    ''' </summary>
+    Friend ReadOnly Property SoftDeleted As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+
     Private Shared Function SqlEscape(value As String) As String
         If value Is Nothing Then Return value
         Return value.Replace("'", "''")
@@ -451,7 +461,7 @@ Public Class AxEmployee
         Parameters.Add(Sedentary_p)
 
         sbq2.Append(ADO.GoEmployeeID & SqlEscape(ID))
-        sbInstructions = sbq2.ToString
+        sbParameters = sbq2.ToString
     End Sub
 
     Friend Sub GetSaveInstructions(TableName As String, ByRef sbInstructions As String, ByRef Parameters As List(Of SqlClient.SqlParameter))

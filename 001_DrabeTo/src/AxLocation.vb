@@ -8,7 +8,7 @@ Public Class AxLocation
 
 #Region "Properties"
 
-    Public Overrides Property ID As String
+    Public Overrides Property ID As String Implements ISavableXml.ID
         Get
             Return _ID
         End Get

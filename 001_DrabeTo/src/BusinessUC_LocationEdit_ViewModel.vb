@@ -129,7 +129,7 @@ Public Class BusinessUC_LocationEdit_ViewModel
     Private Sub SelectImage()
         'Select Image From File Browser
         Dim ImagePath As String
-        ImagePath = FileFolderUtilities.SelectImagePath(gAppPaths.LocationImagesFolder)
+        ImagePath = FileFolderUtilities.SelectImagePath()
         ' An empty path leaves both the path and the picture unchanged.
         If ImagePath <> String.Empty Then
             LocEdit.PicturePath = ImagePath

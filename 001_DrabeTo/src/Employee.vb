@@ -195,7 +195,7 @@ Public Class Employee
     End Sub
 
     ''' <remarks>Version 3.14.0 (13.11.2018) – Workaround for the problem that the field "inserted" is not available in the dive log xml.</remarks>
-    Public ReadOnly Property XmlLoadingFailed As Boolean
+    Public ReadOnly Property XmlLoadingFailed As Boolean Implements IXmlObject.XmlLoadingFailed
         Get
             Return _XmlLoadingFailed
         End Get

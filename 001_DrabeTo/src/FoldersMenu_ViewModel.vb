@@ -10,7 +10,7 @@ Public Class FoldersMenu_ViewModel
 
   'Pages
 
-  Private Pg_Selection As FoldersPage_Selection_ViewModel
+  Private Pg_Selection As ProjectPage_Selection_ViewModel
 
 
   ''' <summary>
@@ -18,7 +18,7 @@ Public Class FoldersMenu_ViewModel
   ''' </summary>
   Public Sub New()
     MyBase.New(Nothing)
-    Pg_Selection = New FoldersPage_Selection_ViewModel(Me)
+    Pg_Selection = New ProjectPage_Selection_ViewModel(Me)
     Pages.Add(Pg_Selection)
     _CurrentPage = Pg_Selection
   End Sub

@@ -131,7 +131,7 @@ Public Class ProjectPage_Files_ViewModel
 
     Private Sub Delete()
         Dim questionStr As String = Strings.Page_OnlyFiles_DeleteMessage_1part & Me.SelectedPath & Strings.Page_OnlyFiles_DeleteMessage_2part
-        Dim tmp_Answer As New Wnd_MsgBox(questionStr, MbButtons.Yes_No, My.Application.MainWindow)
+        Dim tmp_Answer As New Wnd_MsgBox(questionStr, MbButtons.YesNo, My.Application.MainWindow)
         tmp_Answer.ShowDialog()
         If tmp_Answer.Result = MbResult.Yes Then
             Try
@@ -221,7 +221,7 @@ Public Class ProjectPage_Files_ViewModel
     ''' <summary>
     ''' After closing, the page no longer reacts to tree changes.
     ''' </summary>
-    Friend Overrides Sub ClosePage()
+    Friend Overrides Sub ClosePage(Optional force As Boolean = False)
         RemoveHandler Me._FileFolderTree.PropertyChanged, AddressOf Me.MyPropertyChanged
     End Sub
 #End Region

@@ -3,8 +3,8 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports Axsub_DataStorageLibrary
-Imports Axsub_DataStorageLibrary.ClassifyingEnumerations
+Imports DataStorageLibrary
+Imports DataStorageLibrary.ClassifyingEnumerations
 Imports Microsoft.VisualBasic.FileIO
 
 Public Class ProjectPage_Selection_ViewModel : Inherits AxPageVM
@@ -287,7 +287,7 @@ Public Class ProjectPage_Selection_ViewModel : Inherits AxPageVM
         Dim Result As Windows.Forms.DialogResult = FBD.ShowDialog()
         If Result = Windows.Forms.DialogResult.OK Then
             Try
-                DirectoryUtilities.CopyDirectory(New DirectoryInfo(Globals.ProjectManager.MyProject.Path + Globals.PathSeparator + Globals.ProjectManager.MyProject.Name), FBD.SelectedPath + Globals.PathSeparator + Globals.ProjectManager.MyProject.Name)
+                A.Extensions.CopyDirectory(New DirectoryInfo(Globals.ProjectManager.MyProject.Path + Globals.PathSeparator + Globals.ProjectManager.MyProject.Name), FBD.SelectedPath + Globals.PathSeparator + Globals.ProjectManager.MyProject.Name)
             Catch ex As Exception
 
             End Try
@@ -393,7 +393,7 @@ Public Class ProjectPage_Selection_ViewModel : Inherits AxPageVM
         Next
         ' The project is registered with the manager before the change is confirmed. If the user
         ' declines, it is not added to the visible list until the next UpdatePage.
-        Dim newProject As AxProject = New AxProject(tempTitle, NewProjectPath, NewProjectLogCopies, NewProjectLogCopiesPath)
+        Dim newProject As AxProject = New AxProject(tempTitle, NewProjectPath, True, NewProjectLogCopies, NewProjectLogCopiesPath)
         Dim newAxProject As AxProject_ViewModel = Globals.ProjectManager.AddProject(newProject, True)
         If Globals.ProjectManager.ConfirmProjectChange(newAxProject) Then
             _AvailProjectsAll.Add(newAxProject)
@@ -623,8 +623,8 @@ Public Class ProjectPage_Selection_ViewModel : Inherits AxPageVM
     ''' Settings are saved here, which stores any new default paths. Removing the handler stops the
     ''' tree from holding a reference to this page.
     ''' </summary>
-    Friend Overrides Sub ClosePage()
-        MyBase.ClosePage()
+    Friend Overrides Sub ClosePage(Optional force As Boolean = False)
+        MyBase.ClosePage(force)
         Globals.Settings.Save(False)
         RemoveHandler FileFolderTree.PropertyChanged, AddressOf FileFolderTree_PropertyChanged
     End Sub

@@ -1,6 +1,6 @@
 Public Class WndNewProject
-    Dim dc As FoldersPage_Selection_ViewModel
-    Public Sub New(ByRef datacontext As FoldersPage_Selection_ViewModel)
+    Dim dc As ProjectPage_Selection_ViewModel
+    Public Sub New(ByRef datacontext As ProjectPage_Selection_ViewModel)
 
         ' Cet appel est requis par le concepteur.
         InitializeComponent()

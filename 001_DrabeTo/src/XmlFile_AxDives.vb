@@ -46,28 +46,28 @@ Public Class XmlFile_AxDives
     Friend Overloads Function GetSingle(uid As String) As AxDive
         Return DirectCast(MyBase.GetSingleItem(uid), AxDive)
     End Function
-    Private Function GetSingle_Data(uid As String) As AxDive
+    Private Function GetSingle_Data(uid As String) As AxDive Implements IData_AxDives.GetSingle
         Return Me.GetSingle(uid)
     End Function
 
     Friend Overloads Function Add(ByVal item As AxDive, save_file As Boolean) As Boolean
         Return MyBase.AddItem(item, save_file)
     End Function
-    Private Function Add_Data(item As AxDive, save_file As Boolean) As Boolean
+    Private Function Add_Data(item As AxDive, save_file As Boolean) As Boolean Implements IData_AxDives.Add
         Return Me.Add(item, save_file)
     End Function
 
     Friend Overloads Function Update(ByVal item As AxDive) As Boolean
         Return MyBase.UpdateItem(item)
     End Function
-    Private Function Update_Data(item As AxDive) As Boolean
+    Private Function Update_Data(item As AxDive) As Boolean Implements IData_AxDives.Update
         Return Me.Update(item)
     End Function
 
     Friend Overloads Function Delete(ByVal item As AxDive) As Boolean
         Return MyBase.DeleteItem(item)
     End Function
-    Private Function Delete_Data(item As AxDive) As Boolean
+    Private Function Delete_Data(item As AxDive) As Boolean Implements IData_AxDives.Delete
         Return Me.Delete(item)
     End Function
 

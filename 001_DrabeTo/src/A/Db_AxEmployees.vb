@@ -78,7 +78,7 @@ Namespace Global.A
         Dim accNumEntries As Integer = 0
 
         Try
-          emp.GetInsertUpdateStrings(SqlStrings.PersonsInfoTable, sqlInsertString, sqlUpdateString, sqlParams)
+          emp.GetSaveNewInstructions(SqlStrings.PersonsInfoTable, sqlInsertString, sqlUpdateString, sqlParams)
           accNumEntries = Convert.ToInt32(DataStorageLibrary.SqlDbUtilities.ExecuteScalar(sqlCon, sqlInsertString))
         Catch ex As Exception
           accNumEntries = 0
@@ -105,7 +105,7 @@ Namespace Global.A
 
         Dim sqlParams As New List(Of SqlParameter)()
         Try
-          emp.GetUpdateString(SqlStrings.PersonsInfoTable, sqlUpdateString, sqlParams)
+          emp.GetSaveInstructions(SqlStrings.PersonsInfoTable, sqlUpdateString, sqlParams)
           DataStorageLibrary.SqlDbUtilities.ExecuteNonQuery(sqlCon, sqlUpdateString, sqlParams)
           Return True
         Catch ex As Exception
@@ -134,7 +134,7 @@ Namespace Global.A
       sqlCon = datac
 
       Try
-        Dim sqlCreateDb As String = AxEmployee.GetCreateDbString(SqlStrings.PersonsInfoTable)
+        Dim sqlCreateDb As String = AxEmployee.GetInstructionsForTable(SqlStrings.PersonsInfoTable)
         DataStorageLibrary.SqlDbUtilities.ExecuteNonQuery(sqlCon, sqlCreateDb)
         Return True
       Catch ex As Exception
