@@ -1,3 +1,4 @@
+Namespace VideoLibrary
 ''' <summary>
 ''' CVBS is 0 and is the default; Unknown is not.
 ''' </summary>
@@ -19,18 +20,16 @@ Public Enum VideoInputTypes
 End Enum
 
 Public Enum VideoOSDType
-    Empty
-    ''' <summary>
-    ''' Brackets are needed because Date is a Visual Basic keyword.
-    ''' </summary>
-    [Date]
-    Company
-    Diver
-    Depth
-    Temperature
-    Gas
-    Modbus
-    Position
-    Thickness
-    Text
+    OSD_Empty
+    OSD_Date
+    OSD_Company
+    OSD_Diver
+    OSD_Depth
+    OSD_Temperature
+    OSD_Gas
+    OSD_Modbus
+    OSD_Position
+    OSD_Thickness
+    OSD_Text
 End Enum
+End Namespace

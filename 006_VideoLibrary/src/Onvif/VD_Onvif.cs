@@ -128,6 +128,8 @@ namespace VideoLibrary
         internal int DeviceID { get; set; }
         internal string DeviceName { get; set; }
         internal int FileTime { get; set; }
+        string IVideoDevice.DeviceName { get => DeviceName; set => DeviceName = value; }
+        int IVideoDevice.FileTime { get => FileTime; set => FileTime = value; }
         internal CameraType CameraType { get => CameraType.onvif; }
         CameraStatus IVideoDevice.CameraStatus { get => _CameraStatus; }
         internal bool GetCurrentStatus_Previewing() { if (Controller == null) { return false; } else { bool previewing = false; Controller.GetPreviewStatus(ref previewing); return previewing; } }
@@ -475,7 +477,7 @@ namespace VideoLibrary
             if (_CameraStatus != CameraStatus.Active)
             {
                 if (Controller != null) { CloseDevice(); Controller = null; }
-                InitializeOnvifAPI();
+                if (!InitializeOnvifAPI()) { return; }
                 Task<OnvifMedia.GetProfilesResponse> tProfiles = media.GetProfilesAsync();
 
                 Task.Run(TestSMTSECK);
@@ -483,7 +485,7 @@ namespace VideoLibrary
 
                 Controller = new RenvoLor.Onvif();
 
-                Task task = await Task.WhenAny(new Task[] { tProfiles, Task.FromResult<OnvifMedia.GetProfilesResponse>((OnvifMedia.GetProfilesResponse)null) });
+                Task task = await Task.WhenAny(new Task[] { tProfiles, Task.Delay(5000).ContinueWith(t => (OnvifMedia.GetProfilesResponse)null) });
                 Task<OnvifMedia.GetProfilesResponse> x = (Task<OnvifMedia.GetProfilesResponse>)task;
                 SetOnvifMediaSource(x);
 

@@ -1,3 +1,4 @@
+Namespace VideoLibrary
 ''' <summary>
 ''' Low is 0 and is the default quality.
 ''' </summary>
@@ -29,11 +30,6 @@ Public Enum VideoPreview
     HD
 End Enum
 
-Public Enum VideoFormat
-    MPEGTS
-    MP4
-End Enum
-
 ''' <summary>
 ''' OneByOne is 0 and is the default layout.
 ''' </summary>
@@ -45,3 +41,4 @@ Public Enum VideoQuadDisplay
     TwoByTwo
     OneOverOne
 End Enum
+End Namespace
