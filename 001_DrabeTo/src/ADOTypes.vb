@@ -94,20 +94,6 @@ Public Enum TemperatureUnit
 End Enum
 
 ''' <summary>
-''' None is 5, not 0, so an unset field reads as DCIEM_Ft.
-''' </summary>
-Public Enum TableFamily
-    DCIEM_Ft
-    DCIEM_M
-    McDermott
-    MT92
-    Norwegian
-    None
-    Chamber
-    Saturation
-End Enum
-
-''' <summary>
 ''' ConfiguringDepthmeters is 0 and is therefore the default status.
 ''' </summary>
 Public Enum DiveStatus
@@ -139,18 +125,6 @@ Public Enum MbResult
     ''' Validate a request
     ''' </summary>
     Apply
-End Enum
-
-Public Enum DiveTypes
-    ''' <summary>
-    ''' No Calculations
-    ''' </summary>
-    DefaultPlanning
-    ''' <summary>
-    ''' Unplanned
-    ''' </summary>
-    Unplanned
-    Custom
 End Enum
 
 Public Enum MbButtons

@@ -1,4 +1,4 @@
-Imports Jalvitra_DecoLibrary
+Imports DecoLibrary
 
 ''' <summary>
 ''' Backs the planning templates section of the presets page. After UpdatePage the default planning
@@ -8,7 +8,7 @@ Public Class OptionSubPage_Planning_ViewModel
     Inherits ObservableObject
     Implements ISubPage
 
-    Private mSelectedPlanning As DivePlanning
+    Private mSelectedPlanning As PlanningTemplate
 
     Private mAddPlanningCommand As New SimpleCommand(AddressOf AddPlanningExec)
     Private mDeletePlanningCommand As New ConditionalCommand(AddressOf DeletePlanningExec, Function() DeletePlanningEnabled, Me, NameOf(DeletePlanningEnabled))
@@ -18,12 +18,12 @@ Public Class OptionSubPage_Planning_ViewModel
     ''' </summary>
     Private mRenamePlanningCommand As New ConditionalCommand(AddressOf RenamePlanningExec, Function() DeletePlanningEnabled, Me, NameOf(DeletePlanningEnabled))
 
-    Private ReadOnly mPlanningTemplates As New ObjectModel.ObservableCollection(Of DivePlanning)
+    Private ReadOnly mPlanningTemplates As New ObjectModel.ObservableCollection(Of PlanningTemplate)
 
     Private mDivePlanningVM As DiveSubPage_DivePlanning_ViewModel
 
 #Region "Properties"
-    Public ReadOnly Property PlanningTemplates As ObjectModel.ObservableCollection(Of DivePlanning)
+    Public ReadOnly Property PlanningTemplates As ObjectModel.ObservableCollection(Of PlanningTemplate)
         Get
             Return Me.mPlanningTemplates
         End Get
@@ -32,11 +32,11 @@ Public Class OptionSubPage_Planning_ViewModel
     ''' Any change closes the previous planning sub-view model and builds a new one for the new
     ''' selection. Setting Nothing leaves DivePlanningVM empty.
     ''' </summary>
-    Public Property SelectedPlanning As DivePlanning
+    Public Property SelectedPlanning As PlanningTemplate
         Get
             Return Me.mSelectedPlanning
         End Get
-        Set(value As DivePlanning)
+        Set(value As PlanningTemplate)
             Me.mSelectedPlanning = value
             NotifyPropertyChanged(NameOf(SelectedPlanning))
             NotifyPropertyChanged(NameOf(DefaultSelected))
@@ -124,7 +124,7 @@ Public Class OptionSubPage_Planning_ViewModel
         If nameSelectionWnd.Result = MbResult.Apply AndAlso Not String.IsNullOrWhiteSpace(nameSelectionWnd.OutputText) Then
 
             'create a new planning and add it to the data
-            Dim newPlanning As New DivePlanning(Me.SelectedPlanning, Nothing, Nothing)
+            Dim newPlanning As New PlanningTemplate(Me.SelectedPlanning, Nothing, Nothing)
             ' The new template is built from the current selection and added to both the system
             ' list and this list, which must stay in step.
             newPlanning.RefName = nameSelectionWnd.OutputText

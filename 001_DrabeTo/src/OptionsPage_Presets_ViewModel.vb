@@ -1,4 +1,4 @@
-Imports Jalvitra_DecoLibrary
+Imports DecoLibrary
 
 Public Class OptionsPage_Presets_ViewModel
     Inherits AxPageVM
