@@ -140,6 +140,8 @@ Public Enum MbButtons
     ''' Validate a pening request
     ''' </summary>
     ApplyCancel
+    Yes_No = YesNo
+    YesOnly = Yes
 End Enum
 
 Public Enum PressureUnit

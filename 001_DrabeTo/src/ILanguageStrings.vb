@@ -224,4 +224,24 @@ Public Interface ILanguageStrings
     ReadOnly Property Video_Message_SnapshotSaved As String
 #End Region
 
+#Region "Folders, files and presets"
+    ReadOnly Property Button_Delete As String
+    ReadOnly Property Button_Keep As String
+    ReadOnly Property Dialog_ChooseFolderForCopy As String
+    ReadOnly Property Dialog_DeleteFilesAlso As String
+    ReadOnly Property Dialog_DirectoryNotFound As String
+    ReadOnly Property Dialog_ExplorerWarning As String
+    ReadOnly Property Dialog_ExportItems As String
+    ReadOnly Property Dialog_FileAlreadyExists As String
+    ReadOnly Property Dialog_FileDeleteWarning As String
+    ReadOnly Property Dialog_KeepFiles As String
+    ReadOnly Property Dialog_NoNameDefined As String
+    ReadOnly Property Dialog_RenameItem As String
+    ReadOnly Property Dialog_WishToContinue As String
+    ReadOnly Property OTHER_Empty As String
+    ReadOnly Property Projects_Selection_Pagename As String
+    ReadOnly Property Options_Presets_Pagename As String
+    ReadOnly Property Projects_Files_Pagename As String
+#End Region
+
 End Interface

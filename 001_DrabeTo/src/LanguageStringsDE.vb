@@ -9,6 +9,12 @@ Imports System.Windows
 Public Class LanguageStringsDE
     Implements ILanguageStrings
 
+    ''' <summary>
+    ''' My.Resources is read in the culture of the language chosen last.
+    ''' </summary>
+    Public Sub New()
+        My.Resources.Culture = New System.Globalization.CultureInfo("de")
+    End Sub
 
     Public ReadOnly Property Main_Menu_ApplicationReady As String Implements ILanguageStrings.Main_Menu_ApplicationReady
         Get
@@ -713,6 +719,107 @@ Public Class LanguageStringsDE
     Public ReadOnly Property Video_Message_SnapshotSaved As String Implements ILanguageStrings.Video_Message_SnapshotSaved
         Get
             Return My.Resources.Video_Message_SnapshotSaved
+        End Get
+    End Property
+    Public ReadOnly Property Button_Delete As String Implements ILanguageStrings.Button_Delete
+        Get
+            Return My.Resources.Button_Delete
+        End Get
+    End Property
+
+    Public ReadOnly Property Button_Keep As String Implements ILanguageStrings.Button_Keep
+        Get
+            Return My.Resources.Button_Keep
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_ChooseFolderForCopy As String Implements ILanguageStrings.Dialog_ChooseFolderForCopy
+        Get
+            Return My.Resources.Dialog_ChooseFolderForCopy
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_DeleteFilesAlso As String Implements ILanguageStrings.Dialog_DeleteFilesAlso
+        Get
+            Return My.Resources.Dialog_DeleteFilesAlso
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_DirectoryNotFound As String Implements ILanguageStrings.Dialog_DirectoryNotFound
+        Get
+            Return My.Resources.Dialog_DirectoryNotFound
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_ExplorerWarning As String Implements ILanguageStrings.Dialog_ExplorerWarning
+        Get
+            Return My.Resources.Dialog_ExplorerWarning
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_ExportItems As String Implements ILanguageStrings.Dialog_ExportItems
+        Get
+            Return My.Resources.Dialog_ExportItems
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_FileAlreadyExists As String Implements ILanguageStrings.Dialog_FileAlreadyExists
+        Get
+            Return My.Resources.Dialog_FileAlreadyExists
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_FileDeleteWarning As String Implements ILanguageStrings.Dialog_FileDeleteWarning
+        Get
+            Return My.Resources.Dialog_FileDeleteWarning
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_KeepFiles As String Implements ILanguageStrings.Dialog_KeepFiles
+        Get
+            Return My.Resources.Dialog_KeepFiles
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_NoNameDefined As String Implements ILanguageStrings.Dialog_NoNameDefined
+        Get
+            Return My.Resources.Dialog_NoNameDefined
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_RenameItem As String Implements ILanguageStrings.Dialog_RenameItem
+        Get
+            Return My.Resources.Dialog_RenameItem
+        End Get
+    End Property
+
+    Public ReadOnly Property Dialog_WishToContinue As String Implements ILanguageStrings.Dialog_WishToContinue
+        Get
+            Return My.Resources.Dialog_WishToContinue
+        End Get
+    End Property
+
+    Public ReadOnly Property OTHER_Empty As String Implements ILanguageStrings.OTHER_Empty
+        Get
+            Return My.Resources.OTHER_Empty
+        End Get
+    End Property
+
+    Public ReadOnly Property Projects_Selection_Pagename As String Implements ILanguageStrings.Projects_Selection_Pagename
+        Get
+            Return My.Resources.Projects_Selection_Pagename
+        End Get
+    End Property
+
+    Public ReadOnly Property Options_Presets_Pagename As String Implements ILanguageStrings.Options_Presets_Pagename
+        Get
+            Return My.Resources.Options_Presets_Pagename
+        End Get
+    End Property
+
+    Public ReadOnly Property Projects_Files_Pagename As String Implements ILanguageStrings.Projects_Files_Pagename
+        Get
+            Return My.Resources.Projects_Files_Pagename
         End Get
     End Property
 End Class

@@ -13,6 +13,8 @@ End Interface
 ''' Defines methode to be implemented by all ISubPages
 ''' </summary>
 Public Interface ISubPage
+    Sub UpdatePage()
+    Sub ClosePage()
     ''' <param name="keepalive">True for IPage to disconnect temporarily (won't remove it from memory) or False for IPage to unload itself from the memory</param>
     Sub CloseSubPage(Optional keepalive As Boolean = False)
 End Interface
