@@ -315,17 +315,15 @@ Public Class DataPlot
                     Dim point As New DataPlot.DataPoint
                     Dim ch As Integer = 1
                     Dim ref As IModbus = Sensor
-                    ' Channels are numbered only across parameters that are neither WriteOnce
-                    ' nor ASCII strings. For example, with parameters [WriteOnce, number,
+                    ' Channels are numbered only across parameters that are read and are not
+                    ' ASCII strings. For example, with parameters [write only, number,
                     ' ASCII, number], channel 1 is the second parameter and channel 2 is the
                     ' fourth.
                     For Each prm As Modbus.Parameter In ref?.Parameters
-                        If prm.Attrib And Modbus.Attribute.WriteOnce Then Continue For
-                        If prm.Repres = Modbus.Representation.StringASCII Then Continue For
+                        If Not IsModbusChannel(prm) Then Continue For
                         If ch = Channel Then
-                            ' Readings is indexed by this channel count, not by the
-                            ' parameter's position in Parameters.
-                            Dim v = ref.Readings(ch - 1).Value
+                            ' Readings is parallel to Parameters.
+                            Dim v = ref.Readings(ref.Parameters.IndexOf(prm)).Value
                             ' If the text does not parse, TryParse sets Value to 0, so the
                             ' point is stored and plotted as 0. It is also 0 when no parameter
                             ' matches Channel.
@@ -360,6 +358,13 @@ Public Class DataPlot
         End Sub
 
     End Class
+
+    ''' <summary>
+    ''' A Modbus parameter is a chart channel when it is polled (Read) and holds a number.
+    ''' </summary>
+    Friend Shared Function IsModbusChannel(p As Modbus.Parameter) As Boolean
+        Return (p.Attrib And Modbus.Attribute.Read) <> 0 AndAlso p.Repres <> Modbus.Representation.StringASCII
+    End Function
 
     Public Property ZoomType As ZoomTypes
         Get
@@ -627,10 +632,9 @@ Public Class DataPlot
                     Next
 
                     For Each sen As IModbus In SM_Modbus
-                        ' This counts parameters that have some attribute flag other than
-                        ' WriteOnce. When the count is 0, Chs(-1) is an empty array and the
-                        ' loop below does not run.
-                        Dim cc = sen.Parameters.Where(Function(x) x.Attrib And Not Modbus.Attribute.WriteOnce).Count
+                        ' This counts the channels of the sensor. When the count is 0, Chs(-1)
+                        ' is an empty array and the loop below does not run.
+                        Dim cc = sen.Parameters.Where(Function(x) IsModbusChannel(x)).Count
                         Dim Chs(cc - 1) As DataObject
                         For Each station As DataPlot.DataObject In Objects
                             If station.Sensor Is sen Then

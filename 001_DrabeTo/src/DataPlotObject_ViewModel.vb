@@ -111,12 +111,12 @@ Public Class DataPlotObject_ViewModel
 					Return My.Resources.CygStatusWord
 				End If
 			ElseIf DataObject.Sensor.Type = SensorTypes.Modbus Then
-				' Modbus channels are counted 1-based over only those parameters that pass the
-				' attribute test and are not ASCII strings. With [numeric A, ASCII B, numeric
+				' Modbus channels are counted 1-based over only those parameters that are read
+				' and are not ASCII strings. With [numeric A, ASCII B, numeric
 				' C], channel 2 is C.
 				Dim i = 1
 				For Each p In CType(DataObject.Sensor, IModbus)?.Parameters
-					If (p.Attrib And SensorsLibrary.Modbus.Attribute.None) = 0 Then
+					If (p.Attrib And SensorsLibrary.Modbus.Attribute.Read) <> 0 Then
 						If p.Repres <> Representation.StringASCII Then
 							If i = DataObject.Channel Then
 								' Trims the facing sides of prepend and append, drops empty

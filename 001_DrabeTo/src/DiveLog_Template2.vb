@@ -1322,19 +1322,20 @@ Partial Public Class DiveLog_Template2
                             scan.SurfaceReference = StringUtilities.DoubleFS(scandata(2))
                             scan.Temperature = StringUtilities.DoubleFS(scandata(3))
 
-                            ' Time stamps containing "-" have the dots in their date part turned
+                            ' Time stamps written with dots have the dots in their date part turned
                             ' into dashes, and the dots in their time part into colons, before
-                            ' parsing. This relies on a single space between date and time;
-                            ' otherwise parts(1) is missing and the line is dropped by the inner
-                            ' Try.
-                            If scandata(0)?.Contains("-") Then
+                            ' parsing, as LiveMeasurements reads them back. This relies on a single
+                            ' space between date and time; otherwise parts(1) is missing and the
+                            ' line is dropped by the inner Try.
+                            If scandata(0)?.Contains(EchoMessages.CHAR_DOT) Then
                                 Dim parts() As String = scandata(0).Split(" "c)
                                 parts(0) = parts(0).Replace("."c, "-"c)
                                 parts(1) = parts(1).Replace("."c, ":"c)
                                 scandata(0) = String.Join(Template_Str.DiveLog_Template2_Space, parts)
                             End If
                             Dim myCInfo As CultureInfo = CultureInfo.InvariantCulture
-                            Dim myFormat As String = Template_Str.DiveLog_Template2_yyyyDashMMDashddSpacehhColonmmColonss
+                            ' The format LiveMeasurements writes and reads the time stamps with.
+                            Dim myFormat As String = EchoMessages.TIMEFORMAT_MILLISECONDS
                             Dim dtm As Date
                             ' The exact invariant-culture format is tried first, then the current
                             ' culture. A result equal to Nothing (DateTime.MinValue) is rejected

@@ -13,6 +13,7 @@ Public Class WndChartSettings2_View
             Me.DataContext = Me
         Else
             Me.DataContext = datacontext
+            ChartHost.Child = CType(datacontext.Chart.Chart, System.Windows.Forms.Control)
         End If
     End Sub
 
@@ -22,6 +23,7 @@ Public Class WndChartSettings2_View
     ''' passed in.
     ''' </summary>
     Public Sub AxPopupWindow_Closed(sender As Object, e As EventArgs)
+        TryCast(Me.DataContext, DataPlot_ViewModel)?.Save()
         Me.DataContext = Nothing
     End Sub
 
