@@ -19,6 +19,20 @@ Public Class StatsReport2
     _Ws = worksheet
   End Sub
 
+  ''' <summary>
+  ''' Writes the headers and one row per dive to a new workbook saved at path.
+  ''' </summary>
+  Friend Shared Sub Export(dives As IEnumerable(Of AxDive), path As String)
+    Using wb As New XLWorkbook()
+      Dim report As New StatsReport2(wb, wb.Worksheets.Add())
+      report.WriteHeaders()
+      For Each d As AxDive In dives
+        report.WriteDiveRow(d)
+      Next
+      wb.SaveAs(path)
+    End Using
+  End Sub
+
   Friend Sub WriteHeaders()
 
 
