@@ -1,24 +1,20 @@
-' Holders of texts the code names by short accessors. Property and dependency-property names are
-' taken from the members they name; display texts come from My.Resources.
+' Holders of texts the code names by short accessors, kept in the hidden table (aaa.ado).
 
 Namespace Global.TextResources
     Public Class StringTable
-        ''' <summary>Name under which AxPage registers its CanAnimate dependency property.</summary>
         Public Shared Function RegisteredName() As String
-            Return NameOf(Global.DrabeTo.AxPage.CanAnimate)
+            Return aaa.ado.Text5000()
         End Function
-        ''' <summary>Property animated when a page fades in.</summary>
         Public Shared Function AnimatedPropertyPath() As String
-            Return NameOf(System.Windows.UIElement.Opacity)
+            Return aaa.ado.Text5001()
         End Function
     End Class
 End Namespace
 
 Public Module C_ML
-    ''' <summary>Progress text of a copy: {0} the item copied, {1} the item count.</summary>
     Public ReadOnly Property CLB_CAD As String
         Get
-            Return My.Resources.CLB_CAD
+            Return aaa.ado.Text5002()
         End Get
     End Property
 End Module

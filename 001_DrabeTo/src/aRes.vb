@@ -1,21 +1,19 @@
-' Names and texts of the main menu page and the generic menu, read by short accessors.
+' Texts of the main menu page and the generic menu, read by short accessors from the hidden table (aaa.ado).
 
 Public Module aRes
     Public ReadOnly Property Word_Reports As String
         Get
-            Return My.Resources.Word_Reports
+            Return aaa.ado.Text5003()
         End Get
     End Property
-    ''' <summary>Property of the main menu page that tells whether the video menu is external.</summary>
     Public ReadOnly Property Word_ExternalVideoPlayerApp As String
         Get
-            Return NameOf(MainPage_ViewModel.ExternalVideoMenu)
+            Return aaa.ado.Text5004()
         End Get
     End Property
-    ''' <summary>Property of the main menu page that tells whether the program runs full screen.</summary>
     Public ReadOnly Property Word_FullScreen As String
         Get
-            Return NameOf(MainPage_ViewModel.IsFullScreen)
+            Return aaa.ado.Text5005()
         End Get
     End Property
 End Module

@@ -173,12 +173,6 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property CLB_CAD() As String
-            Get
-                Return ResourceManager.GetString("CLB_CAD", resourceCulture)
-            End Get
-        End Property
-
         Friend ReadOnly Property cmnDive() As String
             Get
                 Return ResourceManager.GetString("cmnDive", resourceCulture)
@@ -1238,12 +1232,6 @@ Namespace My.Resources
         Friend ReadOnly Property Video_SingleView_Pagename() As String
             Get
                 Return ResourceManager.GetString("Video_SingleView_Pagename", resourceCulture)
-            End Get
-        End Property
-
-        Friend ReadOnly Property Word_Reports() As String
-            Get
-                Return ResourceManager.GetString("Word_Reports", resourceCulture)
             End Get
         End Property
 
