@@ -1,0 +1,95 @@
+Imports System.Xml
+Imports DataStorageLibrary
+Imports DrabeTo
+
+''' <summary>
+''' A fresh data folder for one test.
+''' </summary>
+Public Class DataFolder
+    Implements IDisposable
+
+    Public ReadOnly Path As String = IO.Path.Combine(IO.Path.GetTempPath(), "drabeto-data-" & Guid.NewGuid().ToString("N")) & IO.Path.DirectorySeparatorChar
+
+    Public Sub New()
+        Directory.CreateDirectory(Path)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Path, True)
+    End Sub
+End Class
+
+''' <summary>
+''' The locations store: a location saved, listed by reference, read back by another store on the
+''' same folder, updated and deleted; and the cases the store checks.
+''' </summary>
+Public Class LocationStoreTests
+
+    <Fact>
+    Public Sub ALocationIsSavedListedUpdatedAndDeleted()
+        Using folder As New DataFolder
+            Dim loc As New AxLocation With {.Name = "North quay", .Address = "Quay 1", .City = "Brest", .Latitude = "48.38"}
+            Assert.True(New XmlFile_AxLocations(folder.Path).Add(loc, False))
+
+            Dim store As New XmlFile_AxLocations(folder.Path)
+            Dim r = Assert.Single(store.GetReferences())
+            Assert.Equal(loc.ID, r.ID)
+            Assert.Equal("North quay", r.RefName)
+            Assert.Equal("Quay 1", r.RefText1)
+            Dim back As AxLocation = store.GetSingle(loc.ID)
+            Assert.Equal("Brest", back.City)
+            Assert.Equal("48.38", back.Latitude)
+
+            back.Name = "South quay"
+            Assert.True(store.Update(back))
+            Assert.Equal("South quay", New XmlFile_AxLocations(folder.Path).GetSingle(loc.ID).Name)
+
+            Assert.True(store.Delete(back))
+            Assert.Empty(store.GetReferences())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnExistingIDIsReplacedOnlyWhenAsked()
+        Using folder As New DataFolder
+            Dim store As New XmlFile_AxLocations(folder.Path)
+            Dim loc As New AxLocation With {.Name = "North quay"}
+            store.Add(loc, False)
+            Dim other As New AxLocation With {.ID = loc.ID, .Name = "Other"}
+            Assert.False(store.Add(other, False))
+            Assert.Equal("North quay", store.GetSingle(loc.ID).Name)
+            Assert.True(store.Add(other, True))
+            Assert.Equal("Other", Assert.Single(store.GetReferences()).RefName)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnUnknownIDOrAMissingFileChangesNothing()
+        Using folder As New DataFolder
+            Dim store As New XmlFile_AxLocations(folder.Path)
+            Assert.Empty(store.GetReferences())
+            Assert.Null(store.GetSingle(Guid.NewGuid().ToString()))
+            Dim unknown As New AxLocation With {.Name = "Nowhere"}
+            Assert.False(store.Update(unknown))
+            Assert.False(store.Delete(unknown))
+            Assert.Empty(Directory.GetFiles(folder.Path))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ALocationWithoutIDIsNotListed()
+        Using folder As New DataFolder
+            Dim store As New XmlFile_AxLocations(folder.Path)
+            store.Add(New AxLocation With {.Name = "Kept"}, False)
+            Dim file As String = Directory.GetFiles(folder.Path).Single()
+            Dim doc As New XmlDocument()
+            doc.Load(file)
+            Dim kept As XmlNode = doc.SelectSingleNode("//" & DataFiles.AxLocations_NodeName)
+            Dim copy As XmlNode = kept.CloneNode(True)
+            copy.Item("ID").InnerText = ""
+            kept.ParentNode.AppendChild(copy)
+            doc.Save(file)
+            Assert.Equal("Kept", Assert.Single(store.GetReferences()).RefName)
+        End Using
+    End Sub
+End Class
