@@ -36,7 +36,7 @@ Public MustInherit Class AxMenuVM
     ''' </summary>
     Public Overridable ReadOnly Property IsMenuTabs As Boolean
         Get
-            Return A.D.GetMainWindowVM.IsMenuTabs
+            Return A.D.GetAPP_Settings.IsMenuTabs
         End Get
     End Property
 

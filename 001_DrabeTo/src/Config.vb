@@ -690,8 +690,8 @@ Public Class Config
                     Next
                 End If
 
-                If ActiveDivesManager IsNot Nothing Then
-                    For Each v In ActiveDivesManager.ActiveDives
+                If A.D.GetAtvDives IsNot Nothing Then
+                    For Each v In A.D.GetAtvDives.ActiveDives
                         v.Dive.Outline.DecoTableManager.UnitIfUnspecified = _depthUnit
                     Next
                 End If

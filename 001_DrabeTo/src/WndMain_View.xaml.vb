@@ -10,4 +10,11 @@ Public Class WndMain_View
         Me.DataContext = vm
     End Sub
 
+    ''' <summary>
+    ''' Called by Config when the menu-tabs setting changes: the menus show their pages as tabs.
+    ''' </summary>
+    Friend Sub MenuTabs()
+        CType(DataContext, WndMain_ViewModel).NotifyPropertyChanged(NameOf(WndMain_ViewModel.IsMenuTabs))
+    End Sub
+
 End Class

@@ -17,6 +17,21 @@ Namespace My
             End Get
         End Property
 
+        ''' <summary>
+        ''' The language strings of the settings.
+        ''' </summary>
+        Public ReadOnly Property Strings As ILanguageStrings
+            Get
+                Return A.D.GetAPP_Settings.Strings
+            End Get
+        End Property
+
+        Public ReadOnly Property TimeFormat As String
+            Get
+                Return A.D.GetAPP_Settings.TimeFormat
+            End Get
+        End Property
+
         Private ReadOnly _janitor As New Janitor
 
         ''' <summary>

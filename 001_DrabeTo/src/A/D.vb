@@ -1,0 +1,38 @@
+Imports DrabeTo
+
+Namespace Global.A
+
+    ''' <summary>
+    ''' The program's state as the start sequence builds it: the settings, the projects, the active
+    ''' dives and (D.Navigation.vb) the navigator with the main window. Older names of the same
+    ''' objects (Globals, AppGlobals, DDMSystem, gAx*, My.DaltanorBase) forward here.
+    ''' </summary>
+    Partial Public NotInheritable Class D
+
+        Friend Shared Settings As Config
+        Friend Shared Projects As ProjectManager
+        ''' <summary>The dive area's manager of the dives running on this system.</summary>
+        Friend Shared AtvDives As Object
+
+        Public Shared Function GetAPP_Settings() As Config
+            Return Settings
+        End Function
+
+        ''' <summary>
+        ''' The settings under their short name.
+        ''' </summary>
+        Public Shared Function B() As Config
+            Return Settings
+        End Function
+
+        Public Shared Function GetProject() As ProjectManager
+            Return Projects
+        End Function
+
+        Public Shared Function GetAtvDives() As Object
+            Return AtvDives
+        End Function
+
+    End Class
+
+End Namespace
