@@ -13,21 +13,21 @@ Public Class Conv_NumberToString
 
         If Double.TryParse(value, val_double) Then
             If Double.IsNaN(val_double) Then
-                Return aaa.ado.bM()
+                Return aaa.ado.Text5100()
             ElseIf Double.IsInfinity(val_double) Then
-                Return aaa.ado.fp()
+                Return aaa.ado.Text5101()
             Else
                 Dim par_i As Integer
                 If Integer.TryParse(parameter, par_i) Then
                     Select Case par_i
                         Case 0
-                            Return val_double.ToString(aaa.ado.Fx())
+                            Return val_double.ToString(aaa.ado.Text5102())
                         Case 1
-                            Return val_double.ToString(aaa.ado.FY())
+                            Return val_double.ToString(aaa.ado.Text5103())
                         Case 2
-                            Return val_double.ToString(aaa.ado.Fy())
+                            Return val_double.ToString(aaa.ado.Text5104())
                         Case 3
-                            Return val_double.ToString(aaa.ado.bm())
+                            Return val_double.ToString(aaa.ado.Text5105())
                         Case Else
                             Return val_double.ToString()
                     End Select
@@ -36,7 +36,7 @@ Public Class Conv_NumberToString
                 End If
             End If
         Else
-            Return aaa.ado.bM()
+            Return aaa.ado.Text5100()
         End If
     End Function
 
@@ -109,9 +109,9 @@ Public Class ConversionUtilities
 
         Select Case unit
             Case TemperatureUnit.C
-                result = c_val * 1.8 + 32
-            Case TemperatureUnit.F
                 result = c_val
+            Case TemperatureUnit.F
+                result = c_val * 1.8 + 32
             Case Else
                 result = c_val
         End Select
@@ -126,7 +126,7 @@ Public Class FileFolderUtilities
             Return String.Empty
         End If
 
-        Dim pos1 = path.Replace(aaa.ado.y(), aaa.ado.t()).LastIndexOf(aaa.ado.t())
+        Dim pos1 = path.Replace(aaa.ado.Text5106(), aaa.ado.Text5107()).LastIndexOf(aaa.ado.Text5107())
         If pos1 > 0 Then
             Return path.Substring(0, pos1)
         Else
@@ -139,7 +139,7 @@ Public Class FileFolderUtilities
             Return String.Empty
         End If
 
-        Dim pos1 = path.Replace(aaa.ado.y(), aaa.ado.t()).LastIndexOf(aaa.ado.t())
+        Dim pos1 = path.Replace(aaa.ado.Text5106(), aaa.ado.Text5107()).LastIndexOf(aaa.ado.Text5107())
         If pos1 > 0 Then
             Return path.Substring(pos1 + 1)
         Else
@@ -154,7 +154,7 @@ Public Class FileFolderUtilities
 
         Dim name1 As String = GetFileNameWithExtension(path)
 
-        Dim pos1 = name1.LastIndexOf(aaa.ado.Bl())
+        Dim pos1 = name1.LastIndexOf(aaa.ado.Text5108())
         If pos1 > 0 Then
             Return name1.Substring(0, pos1)
         Else
@@ -167,7 +167,7 @@ Public Class FileFolderUtilities
             Return String.Empty
         End If
 
-        Dim pos1 = path.LastIndexOf(aaa.ado.Bl())
+        Dim pos1 = path.LastIndexOf(aaa.ado.Text5108())
         If pos1 > 0 Then
             Return path.Substring(0, pos1)
         Else
@@ -183,37 +183,37 @@ Public Class FileFolderUtilities
     Public Shared Function GetFileType(filename As String) As FileTypes
         If String.IsNullOrWhiteSpace(filename) Then
             Return FileTypes.Folder
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fQ()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5109()) Then
             Return FileTypes.TextFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fq()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5110()) Then
             Return FileTypes.TextFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fR()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5111()) Then
             Return FileTypes.TextFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fr()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5112()) Then
             Return FileTypes.TextFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fS()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5113()) Then
             Return FileTypes.AudioFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fs()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5114()) Then
             Return FileTypes.AudioFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fT()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5115()) Then
             Return FileTypes.VideoFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.ft()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5116()) Then
             Return FileTypes.VideoFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fU()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5117()) Then
             Return FileTypes.VideoFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fu()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5118()) Then
             Return FileTypes.DataFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fV()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5119()) Then
             Return FileTypes.DataFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fv()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5120()) Then
             Return FileTypes.DataFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fW()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5121()) Then
             Return FileTypes.ImageFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fw()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5122()) Then
             Return FileTypes.ImageFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fX()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5123()) Then
             Return FileTypes.ImageFile
-        ElseIf filename.ToLower.EndsWith(aaa.ado.fx()) Then
+        ElseIf filename.ToLower.EndsWith(aaa.ado.Text5124()) Then
             Return FileTypes.ImageFile
         Else
             Return FileTypes.Other
@@ -226,7 +226,7 @@ Public Class FileFolderUtilities
         End If
 
         Dim name1 = GetFileNameWithExtension(path)
-        Dim ext_point = name1.LastIndexOf(aaa.ado.Bl())
+        Dim ext_point = name1.LastIndexOf(aaa.ado.Text5108())
         If ext_point > 0 Then
             Return name1.Substring(ext_point)
         Else
@@ -268,28 +268,28 @@ Public Class FileFolderUtilities
         If fileSize < k Then
             cvt_byte = ConvertBytes(fileSize, FileSizeUnits.B)
             If cvt_byte = -1 Then Return Nothing
-            Format(fileSize, aaa.ado.fY()).TrimEnd(trim_c)
-            result = CStr(Math.Round(cvt_byte)) + aaa.ado.fy()
+            Format(fileSize, aaa.ado.Text5125()).TrimEnd(trim_c)
+            result = CStr(Math.Round(cvt_byte)) + aaa.ado.Text5126()
         ElseIf fileSize >= k And fileSize < m Then
             cvt_byte = ConvertBytes(fileSize, FileSizeUnits.KB)
             If cvt_byte = -1 Then Return Nothing
-            Format(fileSize, aaa.ado.fY()).TrimEnd(trim_c)
-            result = CStr(Math.Round(cvt_byte)) + aaa.ado.fZ()
+            Format(fileSize, aaa.ado.Text5125()).TrimEnd(trim_c)
+            result = CStr(Math.Round(cvt_byte)) + aaa.ado.Text5127()
         ElseIf fileSize >= m And fileSize < g Then
             cvt_byte = ConvertBytes(fileSize, FileSizeUnits.MB)
             If cvt_byte = -1 Then Return Nothing
-            Format(fileSize, aaa.ado.fY()).TrimEnd(trim_c)
-            result = CStr(Math.Round(cvt_byte, 1)) + aaa.ado.fz()
+            Format(fileSize, aaa.ado.Text5125()).TrimEnd(trim_c)
+            result = CStr(Math.Round(cvt_byte, 1)) + aaa.ado.Text5128()
         ElseIf fileSize >= g And fileSize < t Then
             cvt_byte = ConvertBytes(fileSize, FileSizeUnits.GB)
             If cvt_byte = -1 Then Return Nothing
-            Format(fileSize, aaa.ado.fY()).TrimEnd(trim_c)
-            result = CStr(Math.Round(cvt_byte, 1)) + aaa.ado.GA()
+            Format(fileSize, aaa.ado.Text5125()).TrimEnd(trim_c)
+            result = CStr(Math.Round(cvt_byte, 1)) + aaa.ado.Text5129()
         ElseIf fileSize >= t And fileSize < p Then
             cvt_byte = ConvertBytes(fileSize, FileSizeUnits.TB)
             If cvt_byte = -1 Then Return Nothing
-            Format(fileSize, aaa.ado.fY()).TrimEnd(trim_c)
-            result = CStr(Math.Round(cvt_byte, 1)) + aaa.ado.Ga()
+            Format(fileSize, aaa.ado.Text5125()).TrimEnd(trim_c)
+            result = CStr(Math.Round(cvt_byte, 1)) + aaa.ado.Text5130()
         Else
             Return Nothing
         End If
@@ -309,7 +309,7 @@ Public Class FileFolderUtilities
         Dim fix_dlg As New Windows.Forms.OpenFileDialog With {.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Personal), .ValidateNames = True, .CheckFileExists = True, .CheckPathExists = True}
 
         If String.IsNullOrWhiteSpace(filters) Then
-            fix_dlg.Filter = A.D.B().Strings.Dialog_ImageChooseFiles_Desc & aaa.ado.GB()
+            fix_dlg.Filter = A.D.B().Strings.Dialog_ImageChooseFiles_Desc & aaa.ado.Text5131()
         Else
             fix_dlg.Filter = filters
         End If
