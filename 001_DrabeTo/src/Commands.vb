@@ -76,3 +76,20 @@ Public Class SimpleCommand
     End Sub
 
 End Class
+
+''' <summary>
+''' True for False and False for True (a locked page's tab is disabled).
+''' </summary>
+Public Class InverseBooleanConverter
+    Implements System.Windows.Data.IValueConverter
+
+    Public Shared ReadOnly Property Instance As New InverseBooleanConverter
+
+    Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
+        Return Not CBool(value)
+    End Function
+
+    Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack
+        Return Not CBool(value)
+    End Function
+End Class

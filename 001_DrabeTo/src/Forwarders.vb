@@ -113,13 +113,4 @@ Public Module AppForwarders
     ''' </summary>
     Public Property Depthmeters As IEnumerable
 
-    ''' <summary>
-    ''' Version of the program, as the assembly carries it.
-    ''' </summary>
-    Public ReadOnly Property ApplicationVersion As String
-        Get
-            Return GetType(App).Assembly.GetName().Version.ToString
-        End Get
-    End Property
-
 End Module

@@ -8,7 +8,7 @@ Imports System.Windows.Documents
 ''' <example>Cette classe remplace le classe NavigationService qui agit directement sur la Frame. Donc pour une implémentation basique, il suffit de remplacer l'objet nservice
 ''' par un objet issu de cette classe. Car en effet son implémentation est identique à celle de la classe NavigationService VB, et son fonctionnement est accepté par l'objet Frame.</example>
 ''' </summary>
-Public Class PageNavigator
+Partial Public Class PageNavigator
     Private _loadingdone As Boolean = False
     Private _divedone As Boolean = False
 
@@ -232,7 +232,7 @@ Public Class PageNavigator
             _currentvideopage = Nothing
         End If
         If TypeOf CurrentPage Is MainMenu_ViewModel Then
-            CType(CurrentPage, MainMenu_ViewModel).NotifyPropertyChanged(WndMainVM.VideoPageMenus)
+            CType(CurrentPage, MainMenu_ViewModel).NotifyPropertyChanged(NameOf(MainMenu_ViewModel.ExternalVideoMenu))
         End If
         ' DiveViewModel is only set by ShowDiveMenu, which has to run before this.
         DiveViewModel.UpdatePage()

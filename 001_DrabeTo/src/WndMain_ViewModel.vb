@@ -13,6 +13,15 @@ Partial Public Class WndMain_ViewModel
     Public ReadOnly Property TopMenu As New TopMenu_ViewModel
 
     ''' <summary>
+    ''' The texts of the language chosen, for the views.
+    ''' </summary>
+    Public ReadOnly Property Strings As ILanguageStrings
+        Get
+            Return A.D.GetAPP_Settings.Strings
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Set by Config.IsFullScreen; the window goes full screen (no border, maximized).
     ''' </summary>
     Public Property IsFullScreen As Boolean

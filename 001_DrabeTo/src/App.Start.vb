@@ -1,0 +1,57 @@
+Imports System.Windows
+
+''' <summary>
+''' The start sequence and the navigator under its short name (App.DBG).
+''' </summary>
+Partial Public Class App
+
+    ''' <summary>
+    ''' The navigator of the main and video windows.
+    ''' </summary>
+    Public Shared ReadOnly Property DBG As PageNavigator
+        Get
+            Return A.D.Navigator
+        End Get
+    End Property
+
+    Private Const SensorsFileName As String = "Sensors.xml"
+
+    ''' <summary>
+    ''' Settings, then the main window on the loading page, then the modules in the order the
+    ''' loading page names them, then the dive menu, the dive dashboard and the main menu.
+    ''' </summary>
+    Private Async Sub App_Startup(sender As Object, e As StartupEventArgs) Handles Me.Startup
+        Dim cfg As New Config
+        A.D.Settings = cfg
+        cfg.LoadConfiguration()
+
+        Dim nav As New PageNavigator
+        A.D.Navigator = nav
+        Dim loading As New LoadingMenu_ViewModel
+        nav.ShowWindow(loading)
+
+        loading.ProgressText = cfg.Strings.Main_Menu_LoadingSystemData
+        loading.ProgressText = cfg.Strings.Main_Menu_LoadingLicenses
+        LicenseLibrary.LicenseModule.LM_LoadLicenses(cfg.SerialKeys_NAS)
+
+        loading.ProgressText = cfg.Strings.Main_Menu_LoadingProjects
+        A.D.Projects = New ProjectManager(New XmlFile_AxProjects(DataDirectoryPath))
+        A.D.Projects.Load()
+
+        loading.ProgressText = cfg.Strings.Main_Menu_LoadingSensors
+        SensorsLibrary.SensorModule.SM_Initialize(Dispatcher, DataDirectoryPath & SensorsFileName)
+
+        loading.ProgressText = cfg.Strings.Main_Menu_LoadingVideoSystem
+        Await VideoLibrary.VideoModule.VM_Start_Async()
+
+        loading.ProgressText = cfg.Strings.Main_Menu_LoadingActiveDives
+        A.D.AtvDives = New ActiveDivesManager
+
+        loading.ProgressText = cfg.Strings.Main_Menu_ApplicationReady
+        nav.ShowDiveMenu()
+        nav.ShowDive()
+
+        If cfg.ServerActive Then A.LocalStreamServer.StartServer(cfg.ServerPort)
+    End Sub
+
+End Class

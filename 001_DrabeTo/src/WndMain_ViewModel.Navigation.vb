@@ -1,0 +1,83 @@
+Imports System.Windows.Input
+
+''' <summary>
+''' The main window's page and the menus it opens, through the navigator (A.D.Navigator).
+''' </summary>
+Partial Public Class WndMain_ViewModel
+
+    ''' <summary>
+    ''' The page shown in the main window.
+    ''' </summary>
+    Public ReadOnly Property CurrentPage As IPage
+        Get
+            Return A.D.Navigator.CurrentPage
+        End Get
+    End Property
+
+    Public ReadOnly Property CanNavigateBack As Boolean
+        Get
+            Return A.D.Navigator.CanNavigateBack
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' True while the video menu is in its own window.
+    ''' </summary>
+    Public ReadOnly Property ExternalVideoMenu As Boolean
+        Get
+            Return A.D.Navigator.ExternalVideoMenu
+        End Get
+    End Property
+
+    Public ReadOnly Property BackCommand As ICommand = New SimpleCommand(Sub(p) A.D.Navigator.NavigateBack())
+    Public ReadOnly Property HomeCommand As ICommand = New SimpleCommand(Sub(p) A.D.Navigator.NavigateMainMenu())
+
+    ''' <summary>
+    ''' Called by the navigator after it changed the page.
+    ''' </summary>
+    Friend Sub NotifyPageChanged()
+        NotifyPropertyChanged(NameOf(CurrentPage))
+        NotifyPropertyChanged(NameOf(CanNavigateBack))
+        NotifyPropertyChanged(NameOf(ExternalVideoMenu))
+    End Sub
+
+    Friend Sub OpenFoldersMenu()
+        A.D.Navigator.NavigateMain(New FoldersMenu_ViewModel)
+    End Sub
+
+    Friend Sub OpenDiveMenu()
+        A.D.Navigator.NavigateDive()
+    End Sub
+
+    Friend Sub OpenArchivedDivesMenu()
+        A.D.Navigator.NavigateMain(New ArchivedDivesMenu_ViewModel)
+    End Sub
+
+    Friend Sub OpenVideoMenu()
+        A.D.Navigator.NavigateVideo()
+    End Sub
+
+    Friend Sub OpenBusinessMenu()
+        A.D.Navigator.NavigateMain(New BusinessMenu_ViewModel)
+    End Sub
+
+    Friend Sub OpenSensorsMenu()
+        A.D.Navigator.NavigateMain(New SensorsMenu_ViewModel)
+    End Sub
+
+    Friend Sub OpenOptionsMenu()
+        A.D.Navigator.NavigateMain(New OptionsMenu_ViewModel)
+    End Sub
+
+    ''' <summary>
+    ''' Moves the video menu into its own window.
+    ''' </summary>
+    Friend Sub OpenVideoWindow()
+        A.D.Navigator.NavigateVideoExternal()
+    End Sub
+
+    Friend Sub GoToDiveMenu()
+        A.D.Navigator.NavigateDive()
+    End Sub
+
+End Class
