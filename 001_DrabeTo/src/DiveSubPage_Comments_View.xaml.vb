@@ -1,4 +1,4 @@
-Imports Jalvitra_DataStorageLibrary
+Imports DataStorageLibrary
 
 
 ''' <summary>

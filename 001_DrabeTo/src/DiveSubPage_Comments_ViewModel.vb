@@ -1,4 +1,4 @@
-Imports Jalvitra_DataStorageLibrary
+Imports DataStorageLibrary
 
 
 ''' <summary>
@@ -9,7 +9,7 @@ Public Class DiveSubPage_Comments_ViewModel
     Inherits ObservableObject
     Implements ISubPage
 
-    Private ReadOnly mDive As Jalvitra_DataStorageLibrary.AxDive
+    Private ReadOnly mDive As AxDive
 
     Private mDescriptionLocked As Boolean = False
 
@@ -67,9 +67,7 @@ Public Class DiveSubPage_Comments_ViewModel
         Me.Dive.BailoutValues.Add(newStr)
     End Sub
 
-    Friend Sub UpdatePage() Implements ISubPage.UpdatePage
-    End Sub
-    Friend Sub ClosePage() Implements ISubPage.ClosePage
+    Friend Sub CloseSubPage(Optional keepalive As Boolean = False) Implements ISubPage.CloseSubPage
     End Sub
 
 End Class

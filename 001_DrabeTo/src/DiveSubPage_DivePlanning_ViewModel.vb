@@ -103,7 +103,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         Me.ChartObject.Content = wfh
 
         UpdateDive()
-        Load_Workloads()
+        Load_Workloads(SelectedTable)
 
         ' Removing before adding keeps exactly one subscription per editor. Both editors share the
         ' same handler.
@@ -112,6 +112,13 @@ Public Class DiveSubPage_DivePlanning_ViewModel
 
         RemoveHandler Planning.CustomEditor.ScheduleComputed, AddressOf DefaultEditor_ScheduleComputed
         AddHandler Planning.CustomEditor.ScheduleComputed, AddressOf DefaultEditor_ScheduleComputed
+    End Sub
+    ''' <summary>
+    ''' The options page's form: a template page whose editor may be locked.
+    ''' </summary>
+    Public Sub New(ByVal Planning As PlanningTemplate, ByVal lock As Boolean, ByVal genericdiver As Boolean)
+        Me.New(Planning, genericdiver)
+        _Locked = lock
     End Sub
     ''' <summary>
     ''' Builds the page for an existing dive. Without a stored planning, a new template is made from
@@ -144,6 +151,10 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         If LicenseLibrary.LicenseModule.LM_Unlocked_DCIEM = True Then
             Families.Add(Strings.Table_Family_DCIEM_Air)
             Families.Add(Strings.Table_Family_DCIEM_Trimix)
+        End If
+
+        If LicenseLibrary.LicenseModule.LM_Unlocked_McDermott = True Then
+            Families.Add(Strings.Table_Family_McD_Trimix)
         End If
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_MT92 = True Then
@@ -189,7 +200,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         Me.ChartObject.Content = wfh
 
         UpdateDive()
-        Load_Workloads()
+        Load_Workloads(SelectedTable)
 
         RemoveHandler DefaultEditor.ScheduleComputed, AddressOf DefaultEditor_ScheduleComputed
         AddHandler DefaultEditor.ScheduleComputed, AddressOf DefaultEditor_ScheduleComputed
@@ -957,6 +968,14 @@ Public Class DiveSubPage_DivePlanning_ViewModel
 
             ExistingDiveVM.UpdateSummaryWindow()
         End If
+    End Sub
+
+    Friend Sub ApplyChanges()
+        SaveToDive()
+    End Sub
+
+    Friend Sub ClosePage()
+        CloseSubPage()
     End Sub
 
     Friend Sub CloseSubPage(Optional selection As Boolean = False) Implements ISubPage.CloseSubPage

@@ -145,7 +145,7 @@ Public Class OptionSubPage_Planning_ViewModel
     End Sub
     Private Sub DeletePlanningExec()
         Dim msg = My.Resources.Info_Massage_Dialog_1 & Me.SelectedPlanning.RefName & My.Resources.Info_Massage_Dialog_2
-        Dim msgBox = New Wnd_MsgBox(msg, MbButtons.YesOnly, DDMApp.MainWindow)
+        Dim msgBox = New Wnd_MsgBox(msg, MbButtons.YesNo, DDMApp.MainWindow)
         msgBox.ShowDialog()
 
         ' Removed from both lists. The selection then falls back to index 0, the default planning,
@@ -165,7 +165,7 @@ Public Class OptionSubPage_Planning_ViewModel
     ''' Clears and refills the list, then selects the default planning at index 0. The constructor
     ''' calls this, so a new instance always has a selection.
     ''' </summary>
-    Friend Sub UpdatePage() Implements ISubPage.UpdatePage
+    Friend Sub UpdatePage()
         Me.PlanningTemplates.Clear()
         Me.PlanningTemplates.Add(DDMSystem.GetInstance.DefaultPlanning)
         For Each p In DDMSystem.GetInstance.PlanningTemplates
@@ -173,7 +173,7 @@ Public Class OptionSubPage_Planning_ViewModel
         Next
         Me.SelectedPlanning = Me.PlanningTemplates(0)
     End Sub
-    Friend Sub ClosePage() Implements ISubPage.ClosePage
+    Friend Sub ClosePage(Optional keepalive As Boolean = False) Implements ISubPage.CloseSubPage
         If Me.DivePlanningVM IsNot Nothing Then
             Me.DivePlanningVM.ClosePage()
             Me.mDivePlanningVM = Nothing

@@ -1,0 +1,133 @@
+Imports System.Collections.ObjectModel
+Imports System.Windows.Input
+
+''' <summary>
+''' The dive menu: project, active dives, archived dives, dashboard and dive options pages. It
+''' opens on the active dives.
+''' </summary>
+Public Class DiveMenu_ViewModel
+    Inherits AxMenuVM
+
+    Public Overrides ReadOnly Property PageName As String
+        Get
+            Return A.D.GetAPP_Settings.Strings.Dive_Menu_Title
+        End Get
+    End Property
+
+    Private ReadOnly _activedives As DivePage_ActiveDives_ViewModel
+
+    Public Sub New()
+        MyBase.New(Nothing)
+        _activedives = New DivePage_ActiveDives_ViewModel(Me)
+        Pages.Add(New DivePage_Project_ViewModel(Me))
+        Pages.Add(_activedives)
+        Pages.Add(New DivePage_ArchivedDives_ViewModel(Me))
+        Pages.Add(New DivePage_Dashboard_ViewModel(Me))
+        Pages.Add(New OptionsPage_Presets_ViewModel(Me))
+        _currentpage = _activedives
+    End Sub
+End Class
+
+''' <summary>
+''' The running dives. A new dive takes the diver chosen, the current project, the numbering
+''' and system of the settings, and a copy of the default planning.
+''' </summary>
+Public Class DivePage_ActiveDives_ViewModel
+    Inherits AxPageVM
+
+    Public Overrides ReadOnly Property PageName As String
+        Get
+            Return A.D.GetAPP_Settings.Strings.Dive_ActiveDives_Pagename
+        End Get
+    End Property
+
+    Public ReadOnly Property ActiveDives As ObservableCollection(Of Dive_Active_ViewModel)
+        Get
+            Return A.D.GetAtvDives.ActiveDives
+        End Get
+    End Property
+
+    Public ReadOnly Property NewDiveCommand As ICommand = New SimpleCommand(Sub(p) NewDive(TryCast(p, AxEmployee)))
+
+    Public Sub New(menu As AxMenuVM)
+        MyBase.New(menu)
+    End Sub
+
+    Private Sub NewDive(diver As AxEmployee)
+        If diver Is Nothing Then Return
+        Dim wnd As New WndDiveNew_View(New WndDiveNew_ViewModel(diver))
+        wnd.ShowDialog()
+
+        Dim cfg As Config = A.D.GetAPP_Settings
+        Dim prj As AxProject = A.D.GetProject.MyProject
+        Dim d As New AxDive(diver, prj.DiveProject, prj.Path)
+        cfg.DiveNumber += 1
+        d.DiveNumber = cfg.DiveNumber
+        d.DiveNumberPrefix = cfg.DivePrefix
+        d.SystemID = cfg.SystemID
+        d.SystemName = cfg.SystemName
+        d.Outline.ApplyNewPlanningTemplate(New DecoLibrary.PlanningTemplate(cfg.DefaultPlanning_NAS, diver.GetRepetitiveDiveData, diver.GetDiverRiskFactorData))
+        A.D.GetAtvDives.NewDive(d)
+    End Sub
+
+    Friend Overrides Sub UpdatePage()
+        NotifyPropertyChanged(NameOf(ActiveDives))
+    End Sub
+End Class
+
+''' <summary>
+''' The archived dives of the current project, from its quick-reference list.
+''' </summary>
+Public Class DivePage_ArchivedDives_ViewModel
+    Inherits AxPageVM
+
+    Public Overrides ReadOnly Property PageName As String
+        Get
+            Return A.D.GetAPP_Settings.Strings.Dive_ArchivedDives_Pagename
+        End Get
+    End Property
+
+    Public ReadOnly Property ArchivedDives As New ObservableCollection(Of ArchivedDive_ViewModel)
+
+    Public Sub New(menu As AxMenuVM)
+        MyBase.New(menu)
+    End Sub
+
+    Friend Overrides Sub UpdatePage()
+        ArchivedDives.Clear()
+        Dim prj As AxProject = A.D.GetProject.MyProject
+        If prj Is Nothing Then Return
+        Dim folder As String = prj.Path
+        If Not folder.EndsWith(IO.Path.DirectorySeparatorChar) Then folder &= IO.Path.DirectorySeparatorChar
+        For Each qr As AxDiveQuickRef In New XmlFile_AxDivesQuickRef(folder, prj.DiveProject.ProjectID).GetObjects()
+            ArchivedDives.Add(New ArchivedDive_ViewModel(qr, folder, False))
+        Next
+    End Sub
+
+    Friend Overrides Sub ClosePage(Optional p0 As Boolean = False)
+        If Not p0 Then ArchivedDives.Clear()
+    End Sub
+End Class
+
+''' <summary>
+''' The dive dashboard page: the active dives with the dashboard of the first one.
+''' </summary>
+Public Class DivePage_Dashboard_ViewModel
+    Inherits AxPageVM
+
+    Public Overrides ReadOnly Property PageName As String
+        Get
+            Return A.D.GetAPP_Settings.Strings.Dive_Dashboard_Pagename
+        End Get
+    End Property
+
+    Public ReadOnly Property ActiveDives As ObservableCollection(Of Dive_Active_ViewModel)
+        Get
+            Return A.D.GetAtvDives.ActiveDives
+        End Get
+    End Property
+
+    Public Sub New(menu As AxMenuVM)
+        MyBase.New(menu)
+    End Sub
+End Class
