@@ -282,6 +282,14 @@ Public Class LiveMeasurements
     End Sub
 
     ''' <summary>
+    ''' Called when the dive's planning changes. Readings are recorded as they arrive, so there is
+    ''' no interval to change; the trace is redrawn in the depth unit of the new table family.
+    ''' </summary>
+    Friend Sub UpdateSampleRate()
+        PlotList()
+    End Sub
+
+    ''' <summary>
     ''' Redraws so the series picks up the new color.
     ''' </summary>
     Friend Sub SetColor(ByVal aa As Integer, ByVal rr As Integer, gg As Integer, bb As Integer)

@@ -48,6 +48,7 @@ Public Class DivePage_ActiveDives_ViewModel
     End Property
 
     Public ReadOnly Property NewDiveCommand As ICommand = New SimpleCommand(Sub(p) NewDive(TryCast(p, AxEmployee)))
+    Public ReadOnly Property FinishDiveCommand As ICommand = New SimpleCommand(Sub(p) FinishDive(TryCast(p, Dive_Active_ViewModel)))
 
     Public Sub New(menu As AxMenuVM)
         MyBase.New(menu)
@@ -68,6 +69,16 @@ Public Class DivePage_ActiveDives_ViewModel
         d.SystemName = cfg.SystemName
         d.Outline.ApplyNewPlanningTemplate(New DecoLibrary.PlanningTemplate(cfg.DefaultPlanning_NAS, diver.GetRepetitiveDiveData, diver.GetDiverRiskFactorData))
         A.D.GetAtvDives.NewDive(d)
+    End Sub
+
+    ''' <summary>
+    ''' A finished dive is archived as its first revision and leaves the active dives.
+    ''' </summary>
+    Private Sub FinishDive(vm As Dive_Active_ViewModel)
+        If vm Is Nothing Then Return
+        Dim archive As New ArchivedDive_ViewModel(New AxDiveQuickRef(vm.Dive), DivePage_ArchivedDives_ViewModel.ArchivePath, False)
+        archive.AddRevision(vm.Dive, True)
+        A.D.GetAtvDives.Remove(vm)
     End Sub
 
     Friend Overrides Sub UpdatePage()
@@ -93,12 +104,19 @@ Public Class DivePage_ArchivedDives_ViewModel
         MyBase.New(menu)
     End Sub
 
+    ''' <summary>
+    ''' The folder of the archived dives and of their quick-reference lists, as the employee
+    ''' export and import use it.
+    ''' </summary>
+    Friend Shared Function ArchivePath() As String
+        Return DataInterface.DataRootPath & SqlStrings.DataFolderName
+    End Function
+
     Friend Overrides Sub UpdatePage()
         ArchivedDives.Clear()
         Dim prj As AxProject = A.D.GetProject.MyProject
         If prj Is Nothing Then Return
-        Dim folder As String = prj.Path
-        If Not folder.EndsWith(IO.Path.DirectorySeparatorChar) Then folder &= IO.Path.DirectorySeparatorChar
+        Dim folder As String = ArchivePath()
         For Each qr As AxDiveQuickRef In New XmlFile_AxDivesQuickRef(folder, prj.DiveProject.ProjectID).GetObjects()
             ArchivedDives.Add(New ArchivedDive_ViewModel(qr, folder, False))
         Next
