@@ -1,0 +1,17 @@
+''' <summary>
+''' The planning page's names for the settings (the program's Config) and for the style of its
+''' chart.
+''' </summary>
+Friend Module GVL
+    Friend ReadOnly Property DecoSettings As Config
+        Get
+            Return A.D.GetAPP_Settings
+        End Get
+    End Property
+
+    Friend ReadOnly Property XL_Data As New ChartStyles
+
+    Friend Class ChartStyles
+        Friend ReadOnly Property Chart As New PlotLibrary.ChartTemplate
+    End Class
+End Module
