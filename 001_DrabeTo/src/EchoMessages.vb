@@ -54,3 +54,12 @@ Friend NotInheritable Class EchoMessages
         Return aaa.ado.Text3016()
     End Function
 End Class
+
+''' <summary>
+''' The text shown where a value is not available, kept in the hidden table (aaa.ado).
+''' </summary>
+Friend NotInheritable Class ShA
+    Friend Shared Function NA() As String
+        Return aaa.ado.Text3017()
+    End Function
+End Class

@@ -1,7 +1,7 @@
 Namespace Global.aaa
 ''' <summary>
 ''' Texts of the dive pages and of the live measurements, read from the same table as the
-''' accessors in ado.vb (indices 3000 to 3016).
+''' accessors in ado.vb (indices 3000 to 3017).
 ''' </summary>
 Partial Friend Class ado
     Public Shared Function Text3000() As String
@@ -70,6 +70,10 @@ Partial Friend Class ado
 
     Public Shared Function Text3016() As String
         Return If(CachedStrings(3016), DecodeString(3016, 300109, 5))
+    End Function
+
+    Public Shared Function Text3017() As String
+        Return If(CachedStrings(3017), DecodeString(3017, 300102, 3))
     End Function
 End Class
 End Namespace

@@ -1,0 +1,159 @@
+Imports System.Xml
+Imports DecoLibrary
+Imports DrabeTo
+
+''' <summary>
+''' Dives: a dive planned and saved, its live readings, its comments and its archived revisions,
+''' through the program's own classes.
+''' </summary>
+Public Class DiveTests
+    Implements IDisposable
+
+    Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), "drabeto-dive-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        ' The program's hidden text table is not in the repository: its cache gets placeholder
+        ' names, so that the element and property names read from it exist.
+        HiddenTable.Fill()
+        Directory.CreateDirectory(_folder)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(_folder, True)
+    End Sub
+
+    Private Function NewDive(depth As Double, bottomtime As Double) As AxDive
+        Dim d As New AxDive(Nothing, New DiveProject("P1"), _folder) With {.DiveNumberPrefix = "D", .DiveNumber = 7}
+        d.Outline.ApplyNewPlanningTemplate(New PlanningTemplate(TableFamily.USN, DepthUnit.FSW, depth, bottomtime, 1))
+        Return d
+    End Function
+
+    <Fact>
+    Public Sub PlannedDive_HasTheScheduleOfItsTemplate()
+        Dim d = NewDive(100, 40)
+
+        Assert.True(New Dive_ViewModel(d).PlannedDive)
+        Assert.Equal(100.0, d.Outline.FirstLevel.Depth)
+        Assert.True(d.Outline.SelectedDecoSchedule.Decompression)
+        Assert.NotEmpty(d.Outline.SelectedDecoSchedule.Steps)
+    End Sub
+
+    <Fact>
+    Public Sub UnplannedDive_KeepsNoPlanning()
+        Dim d = NewDive(60, 30)
+        d.Outline.ApplyUnplannedDive(32, TableFamily.USN, DepthUnit.FSW, d.Outline.DecoTableManager.SelectedTable)
+
+        Assert.False(New Dive_ViewModel(d).PlannedDive)
+        Assert.Equal(32.0, d.Outline.OxygenLevel)
+    End Sub
+
+    <Fact>
+    Public Sub Dive_SavedAndLoaded_KeepsItsNumberPlanAndComments()
+        Dim d = NewDive(60, 30)
+        d.DiveComments.Add(New TimeStampedString("first", Nothing))
+        d.BailoutValues.Add(New TimeStampedString("150", "bar"))
+
+        Dim loaded As New AxDive(d.CreateXmlNode(New XmlDocument, "Dive"))
+
+        Assert.False(loaded.XmlLoadingFailed)
+        Assert.Equal(d.ID, loaded.ID)
+        Assert.Equal("D", loaded.DiveNumberPrefix)
+        Assert.Equal(7.0, loaded.DiveNumber)
+        Assert.Equal("P1", loaded.Project.ProjectID)
+        Assert.Equal(60.0, loaded.Outline.FirstLevel.Depth)
+        Assert.True(New Dive_ViewModel(loaded).PlannedDive)
+        Assert.Equal("first", loaded.DiveComments.Single.Value)
+        Assert.Equal({"150", "bar"}, {loaded.BailoutValues.Single.Value, loaded.BailoutValues.Single.Value2})
+        Assert.True(New AxDive(CType(Nothing, XmlNode)).XmlLoadingFailed)
+    End Sub
+
+    <Fact>
+    Public Sub Comments_AddedOnThePage_ReachTheDive()
+        Dim d = NewDive(60, 30)
+        Dim page As New DiveSubPage_Comments_ViewModel(d, False)
+
+        page.AddDiveCommentCommand.Execute(Nothing)
+        page.DiveCommentVMs.Single.Value = "tools down"
+
+        Assert.Equal("tools down", d.DiveComments.Single.Value)
+
+        ' A locked page keeps the text as it is.
+        page.DescriptionLocked = True
+        page.DiveCommentVMs.Single.Value = "changed"
+        Assert.Equal("tools down", d.DiveComments.Single.Value)
+    End Sub
+
+    <Fact>
+    Public Sub LiveReadings_ReachTheDiveAndItsDataFile_AndBlankAfterTheTimeout()
+        Dim d = NewDive(60, 30)
+        Dim live = d.LiveMeasurements
+
+        live.Add(2.0, 0, 1.0, 20)
+        live.Add(2.5, 0, 1.0, 20)
+
+        ' 1.5 bar above the surface is 1.5 x 32.6336 fsw; air (21 % O2) at that depth.
+        Assert.Equal(48.9504, live.Depth, 4)
+        Assert.Equal(0.21 * 2.5, live.CurrentPPO2, 6)
+        Assert.Equal(48.9504, live.CurrentEAD, 4)
+        Assert.Equal(2, File.ReadAllLines(d.DiveDataFullPath).Length)
+        Assert.Equal(2, live.ActiveSeries.Points.Count)
+
+        live.CheckTimeout()
+        Assert.False(Double.IsNaN(live.Depth))
+        Threading.Thread.Sleep(2100)
+        live.CheckTimeout()
+        Assert.True(Double.IsNaN(live.Depth))
+    End Sub
+
+    <Fact>
+    Public Sub ArchivedDive_RevisionsAddedUpdatedAndDeleted_WithTheQuickReferenceList()
+        Dim rev0 = NewDive(60, 30)
+        Dim root As String = _folder & Path.DirectorySeparatorChar
+        Dim dives As New XmlFile_AxDives(root & rev0.ID & DataStorageLibrary.XmlFileStorage.Extension, rev0.ID)
+        Dim byProject As New XmlFile_AxDivesQuickRef(root, rev0.Project.ProjectID)
+        Dim header As New AxDiveQuickRef(rev0)
+        Assert.True(dives.Add(rev0, True))
+        Assert.True(byProject.Add(header, True))
+
+        Dim rev1 = rev0.NewRevision()
+        rev1.Outline.ApplyNewPlanningTemplate(New PlanningTemplate(TableFamily.USN, DepthUnit.FSW, 100, 40, 1))
+        Assert.True(dives.Add(rev1, True))
+        header.Update(rev1)
+        Assert.True(byProject.Update(header))
+
+        Dim archived As New ArchivedDive_ViewModel(byProject.GetSingle(rev0.ID), root, False)
+        archived.Refresh_FullDive()
+        Assert.Equal(2, archived.Revisions.Count)
+        Assert.Equal(1, archived.LatestRevision.Data.RevNum)
+        Assert.Equal(rev0.ID, archived.LatestRevision.Data.Rev0ID)
+        Assert.Equal(header.RefText1, byProject.GetSingle(rev0.ID).RefText1)
+
+        rev1.DiveComments.Add(New TimeStampedString("edited", Nothing))
+        Assert.True(dives.Update(rev1))
+        archived.LatestRevision.Refresh()
+        Assert.Equal("edited", archived.LatestRevision.Data.DiveComments.Single.Value)
+
+        Assert.True(dives.Delete(rev0))
+        Assert.Equal({rev1.ID}, dives.GetReferences().Select(Function(r) r.ID).ToArray())
+    End Sub
+
+End Class
+
+''' <summary>
+''' Placeholder names for the program's hidden text table (never its texts).
+''' </summary>
+Friend Module HiddenTable
+    Friend Sub Fill()
+        SyncLock GetType(HiddenTable)
+            If aaa.ado.CachedStrings Is Nothing OrElse aaa.ado.CachedStrings.Length < 4000 Then
+                Dim t = Enumerable.Range(0, 4000).Select(Function(i) "h" & i).ToArray()
+                If aaa.ado.CachedStrings IsNot Nothing Then
+                    For i = 0 To aaa.ado.CachedStrings.Length - 1
+                        If aaa.ado.CachedStrings(i) IsNot Nothing Then t(i) = aaa.ado.CachedStrings(i)
+                    Next
+                End If
+                aaa.ado.CachedStrings = t
+            End If
+        End SyncLock
+    End Sub
+End Module
