@@ -73,7 +73,7 @@ Partial Friend Class ado
     End Function
 
     Public Shared Function Text3017() As String
-        Return If(CachedStrings(3017), DecodeString(3017, 300102, 3))
+        Return If(CachedStrings(3017), DecodeString(3017, 300114, 3))
     End Function
 End Class
 End Namespace
