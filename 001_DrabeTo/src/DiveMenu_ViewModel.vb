@@ -47,7 +47,16 @@ Public Class DivePage_ActiveDives_ViewModel
         End Get
     End Property
 
-    Public ReadOnly Property NewDiveCommand As ICommand = New SimpleCommand(Sub(p) NewDive(TryCast(p, AxEmployee)))
+    ''' <summary>
+    ''' The divers a new dive can be made for.
+    ''' </summary>
+    Public ReadOnly Property Divers As ObservableCollection(Of AxEmployee_ViewModel)
+        Get
+            Return DataInterface.Data.Employees
+        End Get
+    End Property
+
+    Public ReadOnly Property NewDiveCommand As ICommand = New SimpleCommand(Sub(p) NewDive(TryCast(p, AxEmployee_ViewModel)?.AxEmployee))
     Public ReadOnly Property FinishDiveCommand As ICommand = New SimpleCommand(Sub(p) FinishDive(TryCast(p, Dive_Active_ViewModel)))
 
     Public Sub New(menu As AxMenuVM)
@@ -118,7 +127,9 @@ Public Class DivePage_ArchivedDives_ViewModel
         If prj Is Nothing Then Return
         Dim folder As String = ArchivePath()
         For Each qr As AxDiveQuickRef In New XmlFile_AxDivesQuickRef(folder, prj.DiveProject.ProjectID).GetObjects()
-            ArchivedDives.Add(New ArchivedDive_ViewModel(qr, folder, False))
+            Dim ad As New ArchivedDive_ViewModel(qr, folder, False)
+            ad.Refresh_FullDive()
+            ArchivedDives.Add(ad)
         Next
     End Sub
 
