@@ -145,8 +145,8 @@ End Class
 Friend Module HiddenTable
     Friend Sub Fill()
         SyncLock GetType(HiddenTable)
-            If aaa.ado.CachedStrings Is Nothing OrElse aaa.ado.CachedStrings.Length < 4000 Then
-                Dim t = Enumerable.Range(0, 4000).Select(Function(i) "h" & i).ToArray()
+            If aaa.ado.CachedStrings Is Nothing OrElse aaa.ado.CachedStrings.Length < 5000 Then
+                Dim t = Enumerable.Range(0, 5000).Select(Function(i) "h" & i).ToArray()
                 If aaa.ado.CachedStrings IsNot Nothing Then
                     For i = 0 To aaa.ado.CachedStrings.Length - 1
                         If aaa.ado.CachedStrings(i) IsNot Nothing Then t(i) = aaa.ado.CachedStrings(i)

@@ -1,79 +1,79 @@
 Namespace Global.aaa
 ''' <summary>
 ''' Texts of the dive pages and of the live measurements, read from the same table as the
-''' accessors in ado.vb (indices 3000 to 3017).
+''' accessors in ado.vb (indices 4000 to 4017).
 ''' </summary>
 Partial Friend Class ado
-    Public Shared Function Text3000() As String
-        Return If(CachedStrings(3000), DecodeString(3000, 300000, 4))
+    Public Shared Function Text4000() As String
+        Return If(CachedStrings(4000), DecodeString(4000, 400000, 4))
     End Function
 
-    Public Shared Function Text3001() As String
-        Return If(CachedStrings(3001), DecodeString(3001, 300004, 5))
+    Public Shared Function Text4001() As String
+        Return If(CachedStrings(4001), DecodeString(4001, 400004, 5))
     End Function
 
-    Public Shared Function Text3002() As String
-        Return If(CachedStrings(3002), DecodeString(3002, 300009, 11))
+    Public Shared Function Text4002() As String
+        Return If(CachedStrings(4002), DecodeString(4002, 400009, 11))
     End Function
 
-    Public Shared Function Text3003() As String
-        Return If(CachedStrings(3003), DecodeString(3003, 300020, 8))
+    Public Shared Function Text4003() As String
+        Return If(CachedStrings(4003), DecodeString(4003, 400020, 8))
     End Function
 
-    Public Shared Function Text3004() As String
-        Return If(CachedStrings(3004), DecodeString(3004, 300028, 3))
+    Public Shared Function Text4004() As String
+        Return If(CachedStrings(4004), DecodeString(4004, 400028, 3))
     End Function
 
-    Public Shared Function Text3005() As String
-        Return If(CachedStrings(3005), DecodeString(3005, 300031, 12))
+    Public Shared Function Text4005() As String
+        Return If(CachedStrings(4005), DecodeString(4005, 400031, 12))
     End Function
 
-    Public Shared Function Text3006() As String
-        Return If(CachedStrings(3006), DecodeString(3006, 300043, 1))
+    Public Shared Function Text4006() As String
+        Return If(CachedStrings(4006), DecodeString(4006, 400043, 1))
     End Function
 
-    Public Shared Function Text3007() As String
-        Return If(CachedStrings(3007), DecodeString(3007, 300044, 1))
+    Public Shared Function Text4007() As String
+        Return If(CachedStrings(4007), DecodeString(4007, 400044, 1))
     End Function
 
-    Public Shared Function Text3008() As String
-        Return If(CachedStrings(3008), DecodeString(3008, 300045, 1))
+    Public Shared Function Text4008() As String
+        Return If(CachedStrings(4008), DecodeString(4008, 400045, 1))
     End Function
 
-    Public Shared Function Text3009() As String
-        Return If(CachedStrings(3009), DecodeString(3009, 300046, 1))
+    Public Shared Function Text4009() As String
+        Return If(CachedStrings(4009), DecodeString(4009, 400046, 1))
     End Function
 
-    Public Shared Function Text3010() As String
-        Return If(CachedStrings(3010), DecodeString(3010, 300047, 20))
+    Public Shared Function Text4010() As String
+        Return If(CachedStrings(4010), DecodeString(4010, 400047, 20))
     End Function
 
-    Public Shared Function Text3011() As String
-        Return If(CachedStrings(3011), DecodeString(3011, 300067, 5))
+    Public Shared Function Text4011() As String
+        Return If(CachedStrings(4011), DecodeString(4011, 400067, 5))
     End Function
 
-    Public Shared Function Text3012() As String
-        Return If(CachedStrings(3012), DecodeString(3012, 300072, 5))
+    Public Shared Function Text4012() As String
+        Return If(CachedStrings(4012), DecodeString(4012, 400072, 5))
     End Function
 
-    Public Shared Function Text3013() As String
-        Return If(CachedStrings(3013), DecodeString(3013, 300077, 11))
+    Public Shared Function Text4013() As String
+        Return If(CachedStrings(4013), DecodeString(4013, 400077, 11))
     End Function
 
-    Public Shared Function Text3014() As String
-        Return If(CachedStrings(3014), DecodeString(3014, 300088, 10))
+    Public Shared Function Text4014() As String
+        Return If(CachedStrings(4014), DecodeString(4014, 400088, 10))
     End Function
 
-    Public Shared Function Text3015() As String
-        Return If(CachedStrings(3015), DecodeString(3015, 300098, 11))
+    Public Shared Function Text4015() As String
+        Return If(CachedStrings(4015), DecodeString(4015, 400098, 11))
     End Function
 
-    Public Shared Function Text3016() As String
-        Return If(CachedStrings(3016), DecodeString(3016, 300109, 5))
+    Public Shared Function Text4016() As String
+        Return If(CachedStrings(4016), DecodeString(4016, 400109, 5))
     End Function
 
-    Public Shared Function Text3017() As String
-        Return If(CachedStrings(3017), DecodeString(3017, 300114, 3))
+    Public Shared Function Text4017() As String
+        Return If(CachedStrings(4017), DecodeString(4017, 400114, 3))
     End Function
 End Class
 End Namespace
