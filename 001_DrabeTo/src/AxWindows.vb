@@ -20,6 +20,18 @@ Public Class AxWindow
         End Set
     End Property
 
+    ''' <summary>
+    ''' False shows the window without its icon (a tool window's title bar).
+    ''' </summary>
+    Public Property ShowIcon As Boolean
+        Get
+            Return WindowStyle <> WindowStyle.ToolWindow
+        End Get
+        Set(value As Boolean)
+            WindowStyle = If(value, WindowStyle.SingleBorderWindow, WindowStyle.ToolWindow)
+        End Set
+    End Property
+
 End Class
 
 ''' <summary>

@@ -67,6 +67,10 @@ Public Class DiveSubPage_Comments_ViewModel
         Me.Dive.BailoutValues.Add(newStr)
     End Sub
 
+    Friend Sub UpdatePage() Implements ISubPage.UpdatePage
+    End Sub
+    Friend Sub ClosePage() Implements ISubPage.ClosePage
+    End Sub
     Friend Sub CloseSubPage(Optional keepalive As Boolean = False) Implements ISubPage.CloseSubPage
     End Sub
 

@@ -621,7 +621,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         UpdateDive()
         Custom_NotifyCommands()
     End Sub
-    Friend Sub UpdateDive()
+    Friend Sub UpdateDive() Implements ISubPage.UpdatePage
         NotifyPropertyChanged(NameOf(DefaultEditor))
 
         Planning.UpdateOutputSeries_Planning()
@@ -974,7 +974,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         SaveToDive()
     End Sub
 
-    Friend Sub ClosePage()
+    Friend Sub ClosePage() Implements ISubPage.ClosePage
         CloseSubPage()
     End Sub
 

@@ -165,7 +165,7 @@ Public Class OptionSubPage_Planning_ViewModel
     ''' Clears and refills the list, then selects the default planning at index 0. The constructor
     ''' calls this, so a new instance always has a selection.
     ''' </summary>
-    Friend Sub UpdatePage()
+    Friend Sub UpdatePage() Implements ISubPage.UpdatePage
         Me.PlanningTemplates.Clear()
         Me.PlanningTemplates.Add(DDMSystem.GetInstance.DefaultPlanning)
         For Each p In DDMSystem.GetInstance.PlanningTemplates
@@ -173,11 +173,14 @@ Public Class OptionSubPage_Planning_ViewModel
         Next
         Me.SelectedPlanning = Me.PlanningTemplates(0)
     End Sub
-    Friend Sub ClosePage(Optional keepalive As Boolean = False) Implements ISubPage.CloseSubPage
+    Friend Sub ClosePage() Implements ISubPage.ClosePage
         If Me.DivePlanningVM IsNot Nothing Then
             Me.DivePlanningVM.ClosePage()
             Me.mDivePlanningVM = Nothing
         End If
+    End Sub
+    Friend Sub CloseSubPage(Optional keepalive As Boolean = False) Implements ISubPage.CloseSubPage
+        ClosePage()
     End Sub
 
 #End Region

@@ -13,9 +13,9 @@ Public Class WndLogComments_View
     WindowStartupLocation = Windows.WindowStartupLocation.CenterOwner
 
     If datacontext Is Nothing Then
-      DataContext = Me
+      Me.DataContext = Me
     Else
-      DataContext = datacontext
+      Me.DataContext = datacontext
     End If
   End Sub
   Public Sub Button_Click(sender As Object, e As RoutedEventArgs)

@@ -15,6 +15,9 @@ Public Class DiveTests
         ' The program's hidden text table is not in the repository: its cache gets placeholder
         ' names, so that the element and property names read from it exist.
         HiddenTable.Fill()
+        ' Config's constructor installs WPF resources, which Mono does not have: the readings take
+        ' the settings object with its fields at their defaults, as before the start loads them.
+        If A.D.GetAPP_Settings Is Nothing Then A.D.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
         Directory.CreateDirectory(_folder)
     End Sub
 
