@@ -35,8 +35,7 @@ Partial Public Class App
         LicenseLibrary.LicenseModule.LM_LoadLicenses(cfg.SerialKeys_NAS)
 
         loading.ProgressText = cfg.Strings.Main_Menu_LoadingProjects
-        A.D.Projects = New ProjectManager(New XmlFile_AxProjects(DataDirectoryPath))
-        A.D.Projects.Load()
+        DataInterface.Initialize(DataDirectoryPath)
 
         loading.ProgressText = cfg.Strings.Main_Menu_LoadingSensors
         SensorsLibrary.SensorModule.SM_Initialize(Dispatcher, DataDirectoryPath & SensorsFileName)

@@ -45,6 +45,7 @@ Public Class BusinessMenu_ViewModel
         Pages.Add(New BusinessPage_Objects_ViewModel(Me, BusinessObjectTypes.Employee))
         Pages.Add(New BusinessPage_Objects_ViewModel(Me, BusinessObjectTypes.Contact))
         Pages.Add(New BusinessPage_Objects_ViewModel(Me, BusinessObjectTypes.Location))
+        Pages.Add(New DivePage_DataExport_ViewModel(Me))
         _currentpage = Pages(0)
     End Sub
 End Class
