@@ -93,3 +93,41 @@ Public Class LocationStoreTests
         End Using
     End Sub
 End Class
+
+''' <summary>
+''' The description a project gives its dives, saved inside the project's entry and read back.
+''' (The project entry itself formats its dates through Config, which needs WPF.)
+''' </summary>
+Public Class DiveProjectTests
+
+    <Fact>
+    Public Sub AProjectDescriptionIsSavedAndReadBack()
+        Dim p As New DiveProject("p1") With {.TasksDescription = "Inspection", .Checklists = True, .Checklist_Name1 = "Bell",
+            .MyCompany = New AxContact With {.CompanyName = "Subsea Works"}, .Client = New Contact With {.LastName = "Port"},
+            .Location = New Location With {.Name = "North quay"}}
+        p.DivingTypes.AddRange({"Surface supplied", "Scuba"})
+        Dim doc As New XmlDocument()
+        Dim back As New DiveProject(p.CreateXmlNode(doc, "DiveProject"))
+
+        Assert.False(back.XmlLoadingFailed)
+        Assert.Equal("p1", back.ProjectID)
+        Assert.Equal("Inspection", back.TasksDescription)
+        Assert.True(back.Checklists)
+        Assert.Equal("Bell", back.Checklist_Name1)
+        Assert.Equal("Subsea Works", back.MyCompany.CompanyName)
+        Assert.Equal("Port", back.Client.LastName)
+        Assert.Equal("North quay", back.Location.Name)
+        Assert.Equal({"Surface supplied", "Scuba"}, back.DivingTypes)
+        Assert.True(back.CheckValidProject)
+
+        ' The project page's two editors each take over their own part.
+        Dim other As New DiveProject("p2")
+        other.UpdateDive(back)
+        Assert.Equal("Bell", other.Checklist_Name1)
+        Assert.Null(other.MyCompany)
+        other.UpdateProject(back)
+        Assert.Equal("Subsea Works", other.MyCompany.CompanyName)
+
+        Assert.True(New DiveProject(doc.CreateElement("DiveProject")).XmlLoadingFailed)
+    End Sub
+End Class
