@@ -114,3 +114,17 @@ Public Module AppForwarders
     Public Property Depthmeters As IEnumerable
 
 End Module
+
+''' <summary>
+''' The settings under the name the live data charts use (DecoModule.Deco: default depth unit,
+''' temperature unit).
+''' </summary>
+Public Module DecoModule
+
+    Public ReadOnly Property Deco As Config
+        Get
+            Return A.D.GetAPP_Settings
+        End Get
+    End Property
+
+End Module
