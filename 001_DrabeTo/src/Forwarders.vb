@@ -128,3 +128,14 @@ Public Module DecoModule
     End Property
 
 End Module
+
+''' <summary>
+''' The settings under the name the dive log and the employees use (AppData.Settings()).
+''' </summary>
+Public NotInheritable Class AppData
+
+    Public Shared Function Settings() As Config
+        Return A.D.GetAPP_Settings
+    End Function
+
+End Class
