@@ -53,4 +53,15 @@ Partial Public Class App
         If cfg.ServerActive Then A.LocalStreamServer.StartServer(cfg.ServerPort)
     End Sub
 
+    ''' <summary>
+    ''' However the program ends (CloseApp or the main window closed): the settings are saved, the
+    ''' stream server and the sensors stopped. The processes kept by My.Application.Janitor end with
+    ''' the program.
+    ''' </summary>
+    Private Sub App_Exit(sender As Object, e As ExitEventArgs) Handles Me.Exit
+        If A.D.Settings IsNot Nothing Then A.D.Settings.SaveConfiguration()
+        A.LocalStreamServer.StopServer()
+        SensorsLibrary.SensorModule.SM_Close()
+    End Sub
+
 End Class

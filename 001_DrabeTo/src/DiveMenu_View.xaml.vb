@@ -1,7 +1,7 @@
 ''' <summary>
 ''' This class declares no members.
 ''' </summary>
-Public Class DiveMenu_ViewDiveMenu_View
+Public Class DiveMenu_View
 
 
 End Class

@@ -13,8 +13,8 @@ Namespace Global.A
         End Function
 
         ''' <summary>
-        ''' After the user confirms: closes the pages and the video window, saves the settings, stops the
-        ''' stream server, the sensors and the video, and ends the program (Janitor's processes end with it).
+        ''' After the user confirms: closes the video window and the pages, closes the cameras and ends
+        ''' the program; App's Exit handler then saves the settings and stops the other modules.
         ''' </summary>
         Public Shared Async Sub CloseApp()
             Dim msg As New Wnd_MsgBox(Settings.Strings.Dialog_CloseApplication, MbButtons.YesNo, App.MainMenu)
@@ -24,9 +24,6 @@ Namespace Global.A
             If Navigator.ExternalVideoMenu Then Navigator.WndVideo.Close()
             Navigator.ClearMain()
             If Navigator.CurrentPage IsNot Nothing Then Navigator.CurrentPage.ClosePage()
-            Settings.SaveConfiguration()
-            LocalStreamServer.StopServer()
-            SensorsLibrary.SensorModule.SM_Close()
             Await VideoLibrary.VideoModule.VM_Close_Async()
             Application.Current.Shutdown()
         End Sub
