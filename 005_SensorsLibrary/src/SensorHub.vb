@@ -40,6 +40,10 @@ Public Class SensorHub
     Const TIMEOUT_READ As Integer = 500
     Const TIMEOUT_PROBE As Integer = 150
     Const TIMEOUT_STREAM As Integer = 1500
+    ''' <summary>
+    ''' A wait this long (ms) for the next NMEA line means the GPS paused between bursts.
+    ''' </summary>
+    Const NMEA_PAUSE As Integer = 100
 
     Private ReadOnly serialport As SerialPort
     Private ReadOnly host As String
@@ -85,7 +89,7 @@ Public Class SensorHub
             Else
                 tcp?.Close()
                 tcp = New TcpClient With {.NoDelay = True}
-                If Not tcp.ConnectAsync(host, hostport).Wait(1000) OrElse Not tcp.Connected Then
+                If Not tcp.ConnectAsync(host, hostport).Wait(3000) OrElse Not tcp.Connected Then
                     tcp.Close()
                     tcp = Nothing
                     Throw New IOException("No connection to " & PortName)
@@ -572,29 +576,33 @@ Public Class SensorHub
 #Region "Streams"
 
     ''' <summary>
-    ''' One burst of NMEA sentences: the lines that start with "$" from a fresh start, up to the
-    ''' first sentence type seen twice. Throws when nothing comes within the timeout.
+    ''' One burst of NMEA sentences: a GPS sends its sentences together, then pauses. Lines up
+    ''' to the first pause are skipped (the burst may have been joined in the middle); the lines
+    ''' that start with "$" are then taken up to the next pause. Throws when nothing comes.
     ''' </summary>
     Friend Function Nmea_ReadBurst(Optional timeout As Integer = TIMEOUT_STREAM) As List(Of String)
         SyncLock buslock
             Prepare(BAUD_NMEA, timeout)
             Discard()
             Dim lines As New List(Of String)
-            Dim seen As New HashSet(Of String)
+            Dim inburst = False
             Dim started = Now
             Do
-                Dim line As String
+                Dim waited = Now
+                Dim first As Integer
                 Try
-                    line = ReadLine().Trim
+                    first = ReadByte()
                 Catch ex As TimeoutException
                     If lines.Count > 0 Then Exit Do
                     Throw
                 End Try
-                If line.StartsWith("$") AndAlso line.Length >= 10 Then
-                    If Not seen.Add(line.Substring(3, 3) & If(line.Substring(3, 3) = "GSV", line.Split(","c)(2), "")) Then Exit Do
-                    lines.Add(line)
+                If (Now - waited).TotalMilliseconds > NMEA_PAUSE Then
+                    If lines.Count > 0 Then Exit Do
+                    inburst = True
                 End If
-            Loop While (Now - started).TotalMilliseconds < timeout
+                Dim line = (ChrW(first) & ReadLine()).Trim
+                If inburst AndAlso line.StartsWith("$") Then lines.Add(line)
+            Loop While (Now - started).TotalMilliseconds < 2 * timeout
             Return lines
         End SyncLock
     End Function
