@@ -14,6 +14,15 @@ Public Class VidMenu_ViewModel
 
     Friend Pages1 As VidPage_SingleDisplay_ViewModel
 
+    ''' <summary>
+    ''' The single view page, which the pages refresh after a change of the camera slots.
+    ''' </summary>
+    Friend ReadOnly Property VideoPage As VidPage_SingleDisplay_ViewModel
+        Get
+            Return Pages1
+        End Get
+    End Property
+
     Private VMulti As VidPage_MultiDisplay_ViewModel
     Private VOpts As VidPage_Options_ViewModel
 

@@ -1,6 +1,6 @@
 Imports System.Collections.ObjectModel
 Imports System.Windows.Input
-Imports Axsub_VideoLibrary
+Imports VideoLibrary
 
 ''' <summary>
 ''' Lists connected cameras by name and keeps one selected, preferring the serial stored in
@@ -133,7 +133,7 @@ Public Class VidPage_CamSelector_ViewModel
         End If
     End Sub
 
-    Friend Overrides Sub ClosePage()
+    Friend Overrides Sub ClosePage(Optional keepalive As Boolean = False)
         If Me.SelectedDevice IsNot Nothing Then
             Me.SelectedDevice.Unincorporate()
             Me._SelectedDevice = Nothing

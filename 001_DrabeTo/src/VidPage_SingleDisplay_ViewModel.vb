@@ -642,7 +642,7 @@ Public Class VidPage_SingleDisplay_ViewModel : Inherits AxPageVM
     End Sub
 
     Private Sub SetAsAvailable(cam As Camera_ViewModel)
-        If UnassignedDevices.Contains(SelectedDevice) = False AndAlso cam IsNot Nothing Then
+        If UnassignedDevices.Contains(cam) = False AndAlso cam IsNot Nothing Then
 
             ' ElseIf clears at most one slot, which relies on a camera never being in two slots.
             If cam Is Video1 Then
@@ -655,7 +655,7 @@ Public Class VidPage_SingleDisplay_ViewModel : Inherits AxPageVM
                 RemoveVideo4()
             End If
 
-            UnassignedDevices.Add(SelectedDevice)
+            UnassignedDevices.Add(cam)
 
             NotifyPropertyChanged(NameOf(SelectVideo1Enabled))
             NotifyPropertyChanged(NameOf(SelectVideo2Enabled))

@@ -20,9 +20,9 @@ Public Class WndVideoSnapshotTextEdit_View
 
     ' Without a view model, the window becomes its own DataContext.
     If datacontext Is Nothing Then
-      DataContext = Me
+      Me.DataContext = Me
     Else
-      DataContext = datacontext
+      Me.DataContext = datacontext
     End If
   End Sub
 

@@ -23,6 +23,11 @@ Public Class WndVideo_ViewModel
             Return VideoControlerSingleton.GetInstance.CurrentVideoPage
         End Get
     End Property
+    ''' <summary>
+    ''' The name of CurrentPage, which the navigator notifies when the video page changes.
+    ''' </summary>
+    Public ReadOnly Property Page As String = NameOf(CurrentPage)
+
     Public ReadOnly Property Title As String
         Get
             Return DDMSystem.GetInstance.Strings.Video_Menu_Window

@@ -81,6 +81,21 @@ Public Class Camera
         Return Task.Run(Sub() _device.StopStreamLocal())
     End Function
 
+    ''' <summary>
+    ''' Saves the picture shown in the preview to path and returns it.
+    ''' </summary>
+    Public Function TakeSnapshot(path As String) As System.Windows.Media.Imaging.BitmapImage
+        Return _device.TakeSnapshot(path)
+    End Function
+
+    Public Sub StartPreview()
+        _device.StartPreview()
+    End Sub
+
+    Public Sub StopPreview()
+        _device.StopPreview()
+    End Sub
+
     Public Sub StartStreamOnline()
         _device.StartStreamOnline()
     End Sub
