@@ -41,7 +41,7 @@ Partial Public Class App
         SensorsLibrary.SensorModule.SM_Initialize(Dispatcher, DataDirectoryPath & SensorsFileName)
 
         loading.ProgressText = cfg.Strings.Main_Menu_LoadingVideoSystem
-        Await VideoLibrary.VideoModule.VM_Start_Async()
+        Await StartVideo_Async(cfg, nav.WndMain)
 
         loading.ProgressText = cfg.Strings.Main_Menu_LoadingActiveDives
         A.D.AtvDives = New ActiveDivesManager

@@ -1263,7 +1263,7 @@ Public Class Config
         Set(value As Boolean)
             If _serverActive = value Then Exit Property
             _serverActive = value
-
+            If value Then A.LocalStreamServer.StartServer(ServerPort) Else A.LocalStreamServer.StopServer()
             _configChanged = True
         End Set
     End Property
@@ -1274,7 +1274,7 @@ Public Class Config
         Set(value As Integer)
             If _serverPort = value Then Exit Property
             _serverPort = value
-
+            A.LocalStreamServer.Port = value
             _configChanged = True
         End Set
     End Property

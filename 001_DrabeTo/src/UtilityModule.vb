@@ -389,7 +389,7 @@ Friend Module LocalStreamServer
                 cam.StartLocalStreamAsync()
             Next
         Catch ex As Net.Sockets.SocketException
-            Windows.MessageBox.Show(aaa.ado.Gb() & Port.ToString() & aaa.ado.GC())
+            Windows.MessageBox.Show(aaa.ado.Text6000() & Port.ToString() & aaa.ado.Text6001())
         End Try
     End Sub
 
@@ -404,9 +404,9 @@ Friend Module LocalStreamServer
     End Sub
 
     Private Sub SendResponseHeader(client As TcpClient, status As String, content_type As String, Optional content_length As Integer = -1)
-        client.Client.Send(Encoding.UTF8.GetBytes(aaa.ado.Gc() & status & aaa.ado.GD() & content_type & aaa.ado.aS() &
-                (If(content_length = -1, aaa.ado.GE(), aaa.ado.Gd() + content_length.ToString())) & aaa.ado.aS() &
-                (If(status = aaa.ado.Ge(), aaa.ado.GF(), aaa.ado.aM())) & aaa.ado.aS()))
+        client.Client.Send(Encoding.UTF8.GetBytes(aaa.ado.Text6002() & status & aaa.ado.Text6003() & content_type & aaa.ado.Text6004() &
+                (If(content_length = -1, aaa.ado.Text6005(), aaa.ado.Text6006() + content_length.ToString())) & aaa.ado.Text6004() &
+                (If(status = aaa.ado.Text6007(), aaa.ado.Text6008(), aaa.ado.Text6009())) & aaa.ado.Text6004()))
     End Sub
 
     Private Sub AcceptClientCallback(async_result As IAsyncResult)
@@ -426,18 +426,18 @@ Friend Module LocalStreamServer
 
             Dim sstr1() As String = buf1_s.Split(New Char() {" "c}, 4)
 
-            If sstr1(0).ToUpper() <> aaa.ado.Gf() Then
-                SendResponseHeader(binary_client, aaa.ado.GG(), aaa.ado.Gg(), 0)
+            If sstr1(0).ToUpper() <> aaa.ado.Text6010() Then
+                SendResponseHeader(binary_client, aaa.ado.Text6011(), aaa.ado.Text6012(), 0)
                 binary_client.Close()
                 Return
             End If
 
             If Not String.IsNullOrWhiteSpace(D.B().ServerUsername) Or Not String.IsNullOrWhiteSpace(D.B().ServerPassword) Then
                 Dim lpass1 As String =
-                Convert.ToBase64String(Encoding.UTF8.GetBytes(D.B().ServerUsername & aaa.ado.GH() & D.B().ServerPassword))
+                Convert.ToBase64String(Encoding.UTF8.GetBytes(D.B().ServerUsername & aaa.ado.Text6013() & D.B().ServerPassword))
 
-                If Not sstr1(3).Contains(aaa.ado.Gh() & lpass1) Then
-                    SendResponseHeader(binary_client, aaa.ado.Ge(), aaa.ado.Gg(), 0)
+                If Not sstr1(3).Contains(aaa.ado.Text6014() & lpass1) Then
+                    SendResponseHeader(binary_client, aaa.ado.Text6007(), aaa.ado.Text6012(), 0)
                     binary_client.Close()
                     Return
                 End If
@@ -445,12 +445,12 @@ Friend Module LocalStreamServer
 
             Dim url1 As String = sstr1(1)
 
-            If url1.StartsWith(aaa.ado.GI()) AndAlso url1.EndsWith(aaa.ado.fT()) Then
+            If url1.StartsWith(aaa.ado.Text6015()) AndAlso url1.EndsWith(aaa.ado.Text6016()) Then
                 Dim cam_sn As String = url1.Substring(7, url1.LastIndexOf("."c) - 7)
                 Dim cam As Camera = VideoModule.VM_Cameras.Where(Function(w_cam) w_cam.SerialNumber = cam_sn).FirstOrDefault()
 
                 If cam IsNot Nothing Then
-                    SendResponseHeader(binary_client, aaa.ado.Gi(), aaa.ado.GJ(), -1)
+                    SendResponseHeader(binary_client, aaa.ado.Text6017(), aaa.ado.Text6018(), -1)
 
                     Dim last_stream_pos_on_server As UInt32 = 0
                     Dim vframe_bin_buf(4194304) As Byte
@@ -466,45 +466,45 @@ Friend Module LocalStreamServer
 
                             Exit Do
                         Else
-                            binary_client.Client.Send(Encoding.ASCII.GetBytes(Convert.ToString(vframe_size, 16) & aaa.ado.aS()))
+                            binary_client.Client.Send(Encoding.ASCII.GetBytes(Convert.ToString(vframe_size, 16) & aaa.ado.Text6004()))
                             binary_client.Client.Send(vframe_bin_buf, vframe_size, SocketFlags.None)
-                            binary_client.Client.Send(Encoding.ASCII.GetBytes(aaa.ado.aS()))
+                            binary_client.Client.Send(Encoding.ASCII.GetBytes(aaa.ado.Text6004()))
                         End If
                     Loop
                 Else
-                    SendResponseHeader(binary_client, aaa.ado.Gj(), aaa.ado.Gg(), 0)
+                    SendResponseHeader(binary_client, aaa.ado.Text6019(), aaa.ado.Text6012(), 0)
                     binary_client.Close()
                 End If
-            ElseIf url1.StartsWith(aaa.ado.GI()) AndAlso url1.EndsWith(aaa.ado.GK()) Then
+            ElseIf url1.StartsWith(aaa.ado.Text6015()) AndAlso url1.EndsWith(aaa.ado.Text6020()) Then
                 Dim cam_sn As String = url1.Substring(7, url1.LastIndexOf("."c) - 7)
 
                 If VideoModule.VM_Cameras.Where(Function(w_cam) w_cam.SerialNumber = cam_sn).FirstOrDefault() IsNot Nothing Then
-                    Dim playlist_text_buf() As Byte = Encoding.ASCII.GetBytes(aaa.ado.Gk() & cam_sn & aaa.ado.GL() & cam_sn & aaa.ado.Gl())
+                    Dim playlist_text_buf() As Byte = Encoding.ASCII.GetBytes(aaa.ado.Text6021() & cam_sn & aaa.ado.Text6022() & cam_sn & aaa.ado.Text6023())
 
-                    SendResponseHeader(binary_client, aaa.ado.Gi(), aaa.ado.GM(), playlist_text_buf.Length)
+                    SendResponseHeader(binary_client, aaa.ado.Text6017(), aaa.ado.Text6024(), playlist_text_buf.Length)
                     binary_client.Client.Send(playlist_text_buf)
 
                     binary_client.Close()
                 Else
-                    SendResponseHeader(binary_client, aaa.ado.Gj(), aaa.ado.Gg(), 0)
+                    SendResponseHeader(binary_client, aaa.ado.Text6019(), aaa.ado.Text6012(), 0)
                     binary_client.Close()
                 End If
-            ElseIf url1.StartsWith(aaa.ado.Gm()) Then
+            ElseIf url1.StartsWith(aaa.ado.Text6025()) Then
                 Dim info_bin_buf() As Byte = Encoding.UTF8.GetBytes(B.j())
 
-                SendResponseHeader(binary_client, aaa.ado.Gi(), aaa.ado.Gg(), info_bin_buf.Length)
+                SendResponseHeader(binary_client, aaa.ado.Text6017(), aaa.ado.Text6012(), info_bin_buf.Length)
                 binary_client.Client.Send(info_bin_buf)
 
                 binary_client.Close()
-            ElseIf url1 = aaa.ado.GN() Then
+            ElseIf url1 = aaa.ado.Text6026() Then
                 Dim controls_bin_buf() As Byte = Encoding.UTF8.GetBytes(B.i())
 
-                SendResponseHeader(binary_client, aaa.ado.Gi(), aaa.ado.Gn(), controls_bin_buf.Length)
+                SendResponseHeader(binary_client, aaa.ado.Text6017(), aaa.ado.Text6027(), controls_bin_buf.Length)
                 binary_client.Client.Send(controls_bin_buf)
 
                 binary_client.Close()
-            ElseIf url1 = aaa.ado.y() OrElse url1 = aaa.ado.GO() Then
-                Dim srv_data_string As String = aaa.ado.Go()
+            ElseIf url1 = aaa.ado.Text6028() OrElse url1 = aaa.ado.Text6029() Then
+                Dim srv_data_string As String = aaa.ado.Text6030()
 
                 Dim cams_desc As List(Of String) = VideoModule.VM_Cameras.Select(Function(w_cam) w_cam.DeviceName).ToList()
                 cams_desc.Sort(New DrabeTo.StringUtilities.LogicalStringComparer())
@@ -512,19 +512,19 @@ Friend Module LocalStreamServer
                 For Each cam_desc As String In cams_desc
                     Dim cam As Camera = VideoModule.VM_Cameras.Where(Function(w_cam) w_cam.DeviceName = cam_desc).FirstOrDefault()
 
-                    srv_data_string &= aaa.ado.GP() & cam.SerialNumber & aaa.ado.Gp() & cam.DeviceName & aaa.ado.dV() & cam.SerialNumber & aaa.ado.GQ()
+                    srv_data_string &= aaa.ado.Text6031() & cam.SerialNumber & aaa.ado.Text6032() & cam.DeviceName & aaa.ado.Text6033() & cam.SerialNumber & aaa.ado.Text6034()
                 Next
 
-                srv_data_string &= aaa.ado.Gq()
+                srv_data_string &= aaa.ado.Text6035()
 
                 Dim srv_data_bin_buf() As Byte = Encoding.UTF8.GetBytes(srv_data_string)
 
-                SendResponseHeader(binary_client, aaa.ado.Gi(), aaa.ado.Gg(), srv_data_bin_buf.Length)
+                SendResponseHeader(binary_client, aaa.ado.Text6017(), aaa.ado.Text6012(), srv_data_bin_buf.Length)
                 binary_client.Client.Send(srv_data_bin_buf)
 
                 binary_client.Close()
             Else
-                SendResponseHeader(binary_client, aaa.ado.Gj(), aaa.ado.Gg(), 0)
+                SendResponseHeader(binary_client, aaa.ado.Text6019(), aaa.ado.Text6012(), 0)
                 binary_client.Close()
             End If
         Catch ex As Exception

@@ -39,8 +39,7 @@ Public Module VideoGlobals
 
     ''' <summary>
     ''' Starts the video module: registers the ONVIF camera driver, hands the module the window that
-    ''' receives device messages and the cameras of the settings, opens them, then starts the local
-    ''' stream server on the settings' port when the settings ask for it.
+    ''' receives device messages and the cameras of the settings, and opens them.
     ''' </summary>
     Friend Async Function StartVideo_Async(cfg As Config, window As Window) As Task
         OnvifRegistration.Register()
@@ -49,16 +48,6 @@ Public Module VideoGlobals
         RemoveHandler VideoModule.VM_CamerasChanged, AddressOf UpdateCameraList
         AddHandler VideoModule.VM_CamerasChanged, AddressOf UpdateCameraList
         Await VideoModule.VM_Start_Async()
-        A.LocalStreamServer.Port = cfg.ServerPort
-        If cfg.ServerActive Then A.LocalStreamServer.StartServer(cfg.ServerPort)
-    End Function
-
-    ''' <summary>
-    ''' Stops the local stream server and closes the cameras.
-    ''' </summary>
-    Friend Async Function StopVideo_Async() As Task
-        A.LocalStreamServer.StopServer()
-        Await VideoModule.VM_Close_Async()
     End Function
 
     ''' <summary>

@@ -4,11 +4,11 @@ Namespace Global.A
 ''' </summary>
 Friend Module B
     Friend Function i() As String
-        Return aaa.ado.LocalStreamControls()
+        Return aaa.ado.Text6036()
     End Function
 
     Friend Function j() As String
-        Return aaa.ado.LocalStreamInfo()
+        Return aaa.ado.Text6037()
     End Function
 End Module
 End Namespace
