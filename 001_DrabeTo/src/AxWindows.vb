@@ -50,6 +50,18 @@ Public Class AxPopupWindow
         Close()
     End Sub
 
+    ''' <summary>
+    ''' False shows the window without its icon (a tool window's title bar).
+    ''' </summary>
+    Public Property ShowIcon As Boolean
+        Get
+            Return WindowStyle <> WindowStyle.ToolWindow
+        End Get
+        Set(value As Boolean)
+            WindowStyle = If(value, WindowStyle.SingleBorderWindow, WindowStyle.ToolWindow)
+        End Set
+    End Property
+
     Protected Overrides Sub OnKeyDown(e As System.Windows.Input.KeyEventArgs)
         MyBase.OnKeyDown(e)
         If e.Key = System.Windows.Input.Key.Escape Then

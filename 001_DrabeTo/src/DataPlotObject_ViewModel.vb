@@ -193,7 +193,7 @@ Public Class DataPlotObject_ViewModel
 		Set(value As SolidColorBrush)
 			_SelectedBrush = value
 			If DataObject.Color.A <> _SelectedBrush.Color.A Or DataObject.Color.R <> _SelectedBrush.Color.R Or DataObject.Color.G <> _SelectedBrush.Color.G Or DataObject.Color.B <> _SelectedBrush.Color.B Then
-				DataObject.Color = Drawing.Color.FromArgb(_SelectedBrush.Color.A, _SelectedBrush.Color.R, _SelectedBrush.Color.G, _SelectedBrush.Color.B)
+				DataObject.Color = System.Drawing.Color.FromArgb(_SelectedBrush.Color.A, _SelectedBrush.Color.R, _SelectedBrush.Color.G, _SelectedBrush.Color.B)
 				DataObject.ReDrawSeries()
 				NotifyPropertyChanged(NameOf(SelectedBrush))
 			End If

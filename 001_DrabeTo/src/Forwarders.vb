@@ -48,6 +48,11 @@ Public NotInheritable Class AppGlobals
         End Get
     End Property
 
+    ''' <summary>
+    ''' The look of the program's charts (colours and font of a WinChart).
+    ''' </summary>
+    Public Shared ReadOnly Property GDIObjects As New PlotLibrary.ChartTemplate
+
 End Class
 
 ''' <summary>
