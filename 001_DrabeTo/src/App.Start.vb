@@ -15,6 +15,10 @@ Partial Public Class App
     End Property
 
     Private Const SensorsFileName As String = "Sensors.xml"
+    ''' <summary>
+    ''' Folder of the Modbus devices' raw readings (CSV), in the data folder.
+    ''' </summary>
+    Private Const RawDataFolderName As String = "RawData"
 
     ''' <summary>
     ''' Settings, then the main window on the loading page, then the modules in the order the
@@ -38,6 +42,7 @@ Partial Public Class App
         DataInterface.Initialize(DataDirectoryPath)
 
         loading.ProgressText = cfg.Strings.Main_Menu_LoadingSensors
+        SensorsLibrary.SensorModule.SM_RawData = DataDirectoryPath & RawDataFolderName & IO.Path.DirectorySeparatorChar
         SensorsLibrary.SensorModule.SM_Initialize(Dispatcher, DataDirectoryPath & SensorsFileName)
 
         loading.ProgressText = cfg.Strings.Main_Menu_LoadingVideoSystem

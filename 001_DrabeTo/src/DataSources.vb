@@ -1,7 +1,6 @@
 Imports System.ComponentModel
 Imports System.Collections.ObjectModel
 Imports DecoLibrary
-Imports HardwareLibrary.CustomEventArgs
 Imports VideoLibrary
 Imports SensorsLibrary
 Imports PlotLibrary
@@ -372,6 +371,7 @@ Public Class Depthmeter_ViewModel
             Return False
         Else
             Dim vm As New WndSetDmReference_ViewModel(DepthMeter)
+            Call New WndSetDmReference_View(vm).ShowDialog()
             ' The handler ignores its arguments, so Nothing is accepted. It re-notifies the
             ' reference fields and recomputes the warning as a non-assign-all call, so a
             ' latched warning is left unchanged.

@@ -52,7 +52,6 @@ Public Class PositioningDevice
                         _Precision = item
                     ElseIf TypeOf item Is NmeaSpecificData Then
                         _SpecificData = item
-                        _Position = New NmeaPosition With {.Latitude = _SpecificData.Latitude, .Longitude = _SpecificData.Longitude, .UtcTime = _SpecificData.Date, .IsValid = _SpecificData.IsValid}
                     ElseIf TypeOf item Is NmeaSpeedDirection Then
                         _SpeedDirection = item
                     ElseIf TypeOf item Is NmeaTimeDate Then

@@ -1235,5 +1235,113 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property Modbus_Input_Id() As String
+            Get
+                Return ResourceManager.GetString("Modbus_Input_Id", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Modbus_New_Defaultname() As String
+            Get
+                Return ResourceManager.GetString("Modbus_New_Defaultname", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property MSG_DeviceAddressAlreadyExist() As String
+            Get
+                Return ResourceManager.GetString("MSG_DeviceAddressAlreadyExist", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property MSG_NoGoodAddress() As String
+            Get
+                Return ResourceManager.GetString("MSG_NoGoodAddress", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property MSG_DoYouWantToDeleteModbus1() As String
+            Get
+                Return ResourceManager.GetString("MSG_DoYouWantToDeleteModbus1", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property MSG_DoYouWantToDeleteModbus2() As String
+            Get
+                Return ResourceManager.GetString("MSG_DoYouWantToDeleteModbus2", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property MSG_DoYouWantToDeleteAllModbus() As String
+            Get
+                Return ResourceManager.GetString("MSG_DoYouWantToDeleteAllModbus", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property MSG_ModbusFound() As String
+            Get
+                Return ResourceManager.GetString("MSG_ModbusFound", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property MSG_NoDevice() As String
+            Get
+                Return ResourceManager.GetString("MSG_NoDevice", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property MSG_UnsaveModificationInModbus() As String
+            Get
+                Return ResourceManager.GetString("MSG_UnsaveModificationInModbus", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property PlaceholderString() As String
+            Get
+                Return ResourceManager.GetString("PlaceholderString", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property UM_Pressure_Bar() As String
+            Get
+                Return ResourceManager.GetString("UM_Pressure_Bar", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property UM_Degrees_Celsius() As String
+            Get
+                Return ResourceManager.GetString("UM_Degrees_Celsius", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property UM_Millimeter() As String
+            Get
+                Return ResourceManager.GetString("UM_Millimeter", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property UM_Inch() As String
+            Get
+                Return ResourceManager.GetString("UM_Inch", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property BeforeDepthUm() As String
+            Get
+                Return ResourceManager.GetString("BeforeDepthUm", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property AfterDepthUm() As String
+            Get
+                Return ResourceManager.GetString("AfterDepthUm", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property Deco_Gas_Realtime() As String
+            Get
+                Return ResourceManager.GetString("Deco_Gas_Realtime", resourceCulture)
+            End Get
+        End Property
+
     End Module
 End Namespace
