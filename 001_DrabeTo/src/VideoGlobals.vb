@@ -91,6 +91,15 @@ Public Module VideoGlobals
     End Property
 
     ''' <summary>
+    ''' The program's version, shown in the title of the video window.
+    ''' </summary>
+    Friend ReadOnly Property ApplicationVersion As String
+        Get
+            Return GetType(VideoGlobals).Assembly.GetName().Version.ToString()
+        End Get
+    End Property
+
+    ''' <summary>
     ''' The navigator's video window state under the names of the video files.
     ''' </summary>
     Friend NotInheritable Class VideoContainer
