@@ -78,3 +78,14 @@ Public Class DataInterface
     End Function
 
 End Class
+
+''' <summary>
+''' The program's data under the name the dive log uses.
+''' </summary>
+Partial Public NotInheritable Class AppGlobals
+    Public Shared ReadOnly Property Database As DataInterface
+        Get
+            Return DataInterface.Data
+        End Get
+    End Property
+End Class
