@@ -818,9 +818,9 @@ Partial Public Class DiveLog_Template2
 
         'Project comments
         Dim commentsText As String = Template_Str.TemplateStrNone
-        ' Blank comments are skipped. If all of them are blank, the box is left out and only the
-        ' heading prints.
-        For Each comment As String In project.Comments
+        ' The comments are taken line by line. Blank lines are skipped. If all of them are blank,
+        ' the box is left out and only the heading prints.
+        For Each comment As String In If(project.Comments, String.Empty).Split(ControlChars.Lf)
             If Not String.IsNullOrWhiteSpace(comment) Then
                 commentsText += comment
                 commentsText += Template_Str.DiveLog_Template2_NewLine

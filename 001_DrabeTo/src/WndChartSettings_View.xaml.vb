@@ -11,9 +11,9 @@ Public Class WndChartSettings_View
     WindowStartupLocation = Windows.WindowStartupLocation.CenterOwner
 
     If datacontext Is Nothing Then
-      DataContext = Me
+      Me.DataContext = Me
     Else
-      DataContext = datacontext
+      Me.DataContext = datacontext
     End If
   End Sub
 
