@@ -103,9 +103,9 @@ Public Class RtuPeer
     Public Property BadCrc As Boolean
 
     Public Sub New(ParamArray slaves() As Integer)
-        For Each a In slaves
-            Holding(a) = New UShort(63) {}
-            Inputs(a) = New UShort(63) {}
+        For Each slave In slaves
+            Holding(slave) = New UShort(63) {}
+            Inputs(slave) = New UShort(63) {}
         Next
     End Sub
 
