@@ -2,7 +2,7 @@ Imports System.Collections.ObjectModel
 Imports System.Windows.Input
 
 ''' <summary>
-''' The dive menu: project, active dives, archived dives, dashboard and dive options pages. It
+''' The dive menu: project, active dives, archived dives, dashboard, team and dive options pages. It
 ''' opens on the active dives.
 ''' </summary>
 Public Class DiveMenu_ViewModel
@@ -23,6 +23,7 @@ Public Class DiveMenu_ViewModel
         Pages.Add(_activedives)
         Pages.Add(New DivePage_ArchivedDives_ViewModel(Me))
         Pages.Add(New DivePage_Dashboard_ViewModel(Me))
+        Pages.Add(New DivePage_Team_ViewModel(Me))
         Pages.Add(New OptionsPage_Presets_ViewModel(Me))
         _currentpage = _activedives
     End Sub
@@ -158,5 +159,74 @@ Public Class DivePage_Dashboard_ViewModel
 
     Public Sub New(menu As AxMenuVM)
         MyBase.New(menu)
+    End Sub
+End Class
+
+''' <summary>
+''' The team of an active dive: its supervisor, four named divers and the tenders, picked among
+''' the employees.
+''' </summary>
+Public Class DivePage_Team_ViewModel
+    Inherits AxPageVM
+
+    Public Overrides ReadOnly Property PageName As String
+        Get
+            Return A.D.GetAPP_Settings.Strings.Dive_Team_Pagename
+        End Get
+    End Property
+
+    Public ReadOnly Property ActiveDives As ObservableCollection(Of Dive_Active_ViewModel)
+        Get
+            Return A.D.GetAtvDives.ActiveDives
+        End Get
+    End Property
+
+    Private _selected As Dive_Active_ViewModel
+    Public Property SelectedDive As Dive_Active_ViewModel
+        Get
+            Return _selected
+        End Get
+        Set(value As Dive_Active_ViewModel)
+            _selected = value
+            NotifyPropertyChanged(NameOf(SelectedDive))
+            NotifyPropertyChanged(NameOf(Team))
+        End Set
+    End Property
+
+    Public ReadOnly Property Team As DiveTeam
+        Get
+            Return _selected?.Dive.Team
+        End Get
+    End Property
+
+    Public ReadOnly Property People As IEnumerable(Of AxEmployee)
+        Get
+            Return DataInterface.Data.Employees.Select(Function(e) e.AxEmployee).ToList
+        End Get
+    End Property
+
+    Public ReadOnly Property AddTenderCommand As ICommand = New SimpleCommand(Sub(p) AddTo(Team?.Tenders, TryCast(p, Employee)))
+    Public ReadOnly Property RemoveTenderCommand As ICommand = New SimpleCommand(Sub(p) RemoveFrom(Team?.Tenders, TryCast(p, Employee)))
+
+    Public Sub New(menu As AxMenuVM)
+        MyBase.New(menu)
+    End Sub
+
+    Private Sub AddTo(list As List(Of Employee), e As Employee)
+        If list Is Nothing OrElse e Is Nothing OrElse list.Contains(e) Then Return
+        list.Add(e)
+        NotifyPropertyChanged(NameOf(Team))
+    End Sub
+
+    Private Sub RemoveFrom(list As List(Of Employee), e As Employee)
+        If list Is Nothing OrElse e Is Nothing Then Return
+        list.Remove(e)
+        NotifyPropertyChanged(NameOf(Team))
+    End Sub
+
+    Friend Overrides Sub UpdatePage()
+        If _selected Is Nothing OrElse Not ActiveDives.Contains(_selected) Then SelectedDive = ActiveDives.FirstOrDefault
+        NotifyPropertyChanged(NameOf(ActiveDives))
+        NotifyPropertyChanged(NameOf(People))
     End Sub
 End Class
