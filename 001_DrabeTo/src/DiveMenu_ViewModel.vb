@@ -190,12 +190,22 @@ Public Class DivePage_Team_ViewModel
             _selected = value
             NotifyPropertyChanged(NameOf(SelectedDive))
             NotifyPropertyChanged(NameOf(Team))
+            NotifyPropertyChanged(NameOf(Tenders))
         End Set
     End Property
 
     Public ReadOnly Property Team As DiveTeam
         Get
             Return _selected?.Dive.Team
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A copy of the team's tenders, taken anew after each change so that the list shown follows.
+    ''' </summary>
+    Public ReadOnly Property Tenders As List(Of Employee)
+        Get
+            Return Team?.Tenders.ToList
         End Get
     End Property
 
@@ -215,13 +225,13 @@ Public Class DivePage_Team_ViewModel
     Private Sub AddTo(list As List(Of Employee), e As Employee)
         If list Is Nothing OrElse e Is Nothing OrElse list.Contains(e) Then Return
         list.Add(e)
-        NotifyPropertyChanged(NameOf(Team))
+        NotifyPropertyChanged(NameOf(Tenders))
     End Sub
 
     Private Sub RemoveFrom(list As List(Of Employee), e As Employee)
         If list Is Nothing OrElse e Is Nothing Then Return
         list.Remove(e)
-        NotifyPropertyChanged(NameOf(Team))
+        NotifyPropertyChanged(NameOf(Tenders))
     End Sub
 
     Friend Overrides Sub UpdatePage()
