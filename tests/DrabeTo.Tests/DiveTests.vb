@@ -71,7 +71,7 @@ Public Class DiveTests
     End Sub
 
     <Fact>
-    Public Sub Comments_AddedOnThePage_ReachTheDive()
+    Public Sub CommentsAndBailoutValues_AddedOnThePage_ReachTheDive()
         Dim d = NewDive(60, 30)
         Dim page As New DiveSubPage_Comments_ViewModel(d, False)
 
@@ -79,6 +79,11 @@ Public Class DiveTests
         page.DiveCommentVMs.Single.Value = "tools down"
 
         Assert.Equal("tools down", d.DiveComments.Single.Value)
+
+        ' A bailout value is stamped with the bailout pressure unit of the settings.
+        page.AddBailoutCommand.Execute(Nothing)
+        Assert.Equal(A.D.GetAPP_Settings.BailoutPressureUnit.ToString, d.BailoutValues.Single.Value2)
+        Assert.Same(d.BailoutValues.Single.Value2, page.BailoutVMs.Single.Value2)
 
         ' A locked page keeps the text as it is.
         page.DescriptionLocked = True
