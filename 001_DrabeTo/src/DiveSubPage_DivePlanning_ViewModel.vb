@@ -47,31 +47,31 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         End If
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_DCIEM = True Then
-            Families.Add(Strings.Table_Family_DCIEM_Air)
-            Families.Add(Strings.Table_Family_DCIEM_Trimix)
+            Families.Add(DecoLibrary.Strings.Table_Family_DCIEM_Air)
+            Families.Add(DecoLibrary.Strings.Table_Family_DCIEM_Trimix)
         End If
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_McDermott = True Then
-            Families.Add(Strings.Table_Family_McD_Trimix)
+            Families.Add(DecoLibrary.Strings.Table_Family_McD_Trimix)
         End If
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_MT92 = True Then
-            Families.Add(Strings.Table_Family_MT92)
+            Families.Add(DecoLibrary.Strings.Table_Family_MT92)
         End If
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_Norwegian = True Then
-            Families.Add(Strings.Table_Family_Norwegian)
+            Families.Add(DecoLibrary.Strings.Table_Family_Norwegian)
         End If
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_USN = True Then
-            Families.Add(Strings.Table_Family_USN_ExN2)
+            Families.Add(DecoLibrary.Strings.Table_Family_USN_ExN2)
         End If
 
         If GVL.DecoSettings.EnableSaturation = True Then
-            Families.Add(Strings.Table_Family_Sat)
+            Families.Add(DecoLibrary.Strings.Table_Family_Sat)
         End If
         ' CFSTT is always offered, so Families is never empty and Families(0) below always exists.
-        Families.Add(Strings.Table_Family_CFSTT)
+        Families.Add(DecoLibrary.Strings.Table_Family_CFSTT)
 
         ' If the licence does not offer the planning's family, the first listed family is used
         ' instead, which changes the planning's family through the SelectedFamily setter.
@@ -149,30 +149,30 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         _Generic = False
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_DCIEM = True Then
-            Families.Add(Strings.Table_Family_DCIEM_Air)
-            Families.Add(Strings.Table_Family_DCIEM_Trimix)
+            Families.Add(DecoLibrary.Strings.Table_Family_DCIEM_Air)
+            Families.Add(DecoLibrary.Strings.Table_Family_DCIEM_Trimix)
         End If
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_McDermott = True Then
-            Families.Add(Strings.Table_Family_McD_Trimix)
+            Families.Add(DecoLibrary.Strings.Table_Family_McD_Trimix)
         End If
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_MT92 = True Then
-            Families.Add(Strings.Table_Family_MT92)
+            Families.Add(DecoLibrary.Strings.Table_Family_MT92)
         End If
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_Norwegian = True Then
-            Families.Add(Strings.Table_Family_Norwegian)
+            Families.Add(DecoLibrary.Strings.Table_Family_Norwegian)
         End If
 
         If LicenseLibrary.LicenseModule.LM_Unlocked_USN = True Then
-            Families.Add(Strings.Table_Family_USN_ExN2)
+            Families.Add(DecoLibrary.Strings.Table_Family_USN_ExN2)
         End If
 
         If GVL.DecoSettings.EnableSaturation = True Then
-            Families.Add(Strings.Table_Family_Sat)
+            Families.Add(DecoLibrary.Strings.Table_Family_Sat)
         End If
-        Families.Add(Strings.Table_Family_CFSTT)
+        Families.Add(DecoLibrary.Strings.Table_Family_CFSTT)
 
         Dim selectedfamily_string As String = DecoStringUtilities.GetTableFamilyStr(Planning.DecoTableManager.Family)
         ' Unlike the other constructor, this one appends the dive's current family even when it is
@@ -267,10 +267,10 @@ Public Class DiveSubPage_DivePlanning_ViewModel
 
             ' The chamber and saturation flags are recomputed on every set, even when the family
             ' does not change. A Nothing value throws at Equals.
-            _ChamberDive = (value.Equals(Strings.Table_Family_CFSTT))
+            _ChamberDive = (value.Equals(DecoLibrary.Strings.Table_Family_CFSTT))
             NotifyPropertyChanged(NameOf(IsChamberDive))
 
-            _SaturationDive = (value.Equals(Strings.Table_Family_Sat))
+            _SaturationDive = (value.Equals(DecoLibrary.Strings.Table_Family_Sat))
             NotifyPropertyChanged(NameOf(IsSaturationDive))
 
             If Planning.DecoTableManager.Family <> oldfamily_f Then
@@ -719,7 +719,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
                         TimeAt = StartAt.AddMinutes(Time)
                         Time += mltm
 
-                        Dim mlvm As New DecoStep_ViewModel(Strings.Dive_Step_ChangeDepth, lvl.Depth, mltm, TimeAt, Time)
+                        Dim mlvm As New DecoStep_ViewModel(DecoLibrary.Strings.Dive_Step_ChangeDepth, lvl.Depth, mltm, TimeAt, Time)
                         mlvm.ColorBrush = descentcolor
                         DiveSteps.Add(mlvm)
                     End If
@@ -799,7 +799,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
                     TimeAt = StartAt.AddMinutes(Time)
                     Time += ascspeed
 
-                    Dim ascvm As New DecoStep_ViewModel(Strings.Dive_Step_Ascent, 0, ascspeed, TimeAt, Time)
+                    Dim ascvm As New DecoStep_ViewModel(DecoLibrary.Strings.Dive_Step_Ascent, 0, ascspeed, TimeAt, Time)
                     ascvm.ColorBrush = descentcolor
                     ds_vms.Add(ascvm)
                 End If
@@ -926,7 +926,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
                             TimeAt = StartAt.AddMinutes(Time)
                             Time += AscentSpeed
 
-                            Dim ascvm As New DecoStep_ViewModel(Strings.Dive_Step_Ascent, 0,
+                            Dim ascvm As New DecoStep_ViewModel(DecoLibrary.Strings.Dive_Step_Ascent, 0,
                                                                 AscentSpeed, TimeAt, Time)
                             ' The closing ascent takes the colour for the current stripe without
                             ' advancing it.
@@ -1005,7 +1005,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         ' set.
         Dim oldworkload As DecoLibrary.Workloads = Default_ModRiskFactors.Workload
         ' The Table_Entirely name is replaced by the selected table before matching.
-        If table_name.Equals(Strings.Table_Entirely) = True Then
+        If table_name.Equals(DecoLibrary.Strings.Table_Entirely) = True Then
             table_name = SelectedTable
         End If
         Dim newworkload_v As DecoLibrary.Workloads
@@ -1018,15 +1018,15 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         ' Tables whose name contains the workload marker drop Low_Medium and map it to Low. Other
         ' tables drop the Light and Heavy entries and map Low or Medium to Low_Medium. Any other
         ' workload carries over unchanged.
-        If table_name.Contains(Strings.Table_Contains_Workload) = True Then
+        If table_name.Contains(DecoLibrary.Strings.Table_Contains_Workload) = True Then
             If oldworkload = DecoLibrary.Workloads.Low_Medium Then newworkload_v = DecoLibrary.Workloads.Low Else newworkload_v = oldworkload
 
-            WorkloadSource.Remove(Strings.Table_Low_Medium)
+            WorkloadSource.Remove(DecoLibrary.Strings.Table_Low_Medium)
         Else
             If oldworkload = DecoLibrary.Workloads.Low OrElse oldworkload = DecoLibrary.Workloads.Medium Then newworkload_v = DecoLibrary.Workloads.Low_Medium Else newworkload_v = oldworkload
 
-            WorkloadSource.Remove(Strings.Table_Light)
-            WorkloadSource.Remove(Strings.Table_Heavy)
+            WorkloadSource.Remove(DecoLibrary.Strings.Table_Light)
+            WorkloadSource.Remove(DecoLibrary.Strings.Table_Heavy)
         End If
 
         ' The collection is replaced rather than cleared, so this notification is what rebinds the
