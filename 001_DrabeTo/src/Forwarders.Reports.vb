@@ -1,17 +1,4 @@
-' The program's stores and folders under the names the dive log uses.
-
-Partial Public NotInheritable Class AppGlobals
-
-    ''' <summary>
-    ''' The program's stores (employees, contacts, locations, projects).
-    ''' </summary>
-    Public Shared ReadOnly Property Database As DataInterface
-        Get
-            Return DataInterface.Data
-        End Get
-    End Property
-
-End Class
+' The program's folders under the names the dive log uses.
 
 Partial Public NotInheritable Class AppData
 
