@@ -114,6 +114,31 @@ Public Class DiveTests
     End Sub
 
     <Fact>
+    Public Sub ProjectPage_Closed_PushesTheDescriptionIntoTheProjectAndTheActiveDives()
+        Dim oldProjects = A.D.Projects, oldDives = A.D.AtvDives
+        Try
+            Dim pm As New ProjectManager(New XmlFile_AxProjects(_folder))
+            A.D.Projects = pm
+            pm.SetCurrent(pm.AddProject(New AxProject("Pier", _folder, False, False), False))
+            Dim dives As New ActiveDivesManager
+            A.D.AtvDives = dives
+            Dim running = dives.NewDive(NewDive(60, 30))
+
+            Dim page As New DivePage_Project_ViewModel(Nothing)
+            page.UpdatePage()
+            page.ProjectDescriptionVM.TempProject.ProjectDescription = "Pier repair"
+            page.ClosePage()
+
+            Assert.Equal("Pier repair", pm.MyProject.DiveProject.ProjectDescription)
+            Assert.Equal("Pier repair", running.Dive.Project.ProjectDescription)
+            dives.Remove(running)
+        Finally
+            A.D.Projects = oldProjects
+            A.D.AtvDives = oldDives
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ArchivedDive_RevisionsAddedUpdatedAndDeleted_WithTheQuickReferenceList()
         Dim rev0 = NewDive(60, 30)
         Dim root As String = _folder & Path.DirectorySeparatorChar
