@@ -48,6 +48,11 @@ Public Class ArchivedDive_Revision_ViewModel
 
     Public ReadOnly Property UpdateCommand As ICommand = New SimpleCommand(Sub() _parent.Update(Me))
     Public ReadOnly Property DeleteCommand As ICommand = New SimpleCommand(Sub() _parent.Delete(Me))
+    ''' <summary>
+    ''' Writes the dive log PDF of this revision; the planning series are drawn when the archive
+    ''' was opened to create dive charts.
+    ''' </summary>
+    Public ReadOnly Property DiveLogCommand As ICommand = New SimpleCommand(Sub() AxDiveLog.CreatePDF(Data, _parent.Revisions.Count - 1, _createDiveChart, _createDiveChart, _createDiveChart))
 
     Friend Sub LoadData()
         _data = _db.GetSingle(DataID)

@@ -107,8 +107,7 @@ Public Class AxDiveLog
         '--------------------------------------------
         Try
             Using pp As New System.Diagnostics.Process()
-                pp.StartInfo.FileName = "C:\Windows\System32\cmd.exe"
-                pp.StartInfo.Arguments = FullFilePathName
+                pp.StartInfo.FileName = FullFilePathName
                 pp.StartInfo.UseShellExecute = True
                 pp.StartInfo.RedirectStandardOutput = False
                 pp.Start()
