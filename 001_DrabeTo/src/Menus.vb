@@ -65,6 +65,7 @@ Public Class OptionsMenu_ViewModel
     Public Sub New()
         MyBase.New(Nothing)
         Pages.Add(New OptionsPage_Presets_ViewModel(Me))
+        Pages.Add(New OptionsPage_License_ViewModel(Me))
         _currentpage = Pages(0)
     End Sub
 End Class
