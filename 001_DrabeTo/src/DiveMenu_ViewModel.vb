@@ -58,6 +58,15 @@ Public Class DivePage_ActiveDives_ViewModel
         End Get
     End Property
 
+    ''' <summary>
+    ''' The depth meters of the sensors menu; the one picked for a dive feeds its live readings.
+    ''' </summary>
+    Public ReadOnly Property Depthmeters As IEnumerable
+        Get
+            Return AppForwarders.Depthmeters
+        End Get
+    End Property
+
     Public ReadOnly Property NewDiveCommand As ICommand = New SimpleCommand(Sub(p) NewDive(TryCast(p, AxEmployee_ViewModel)?.AxEmployee))
     Public ReadOnly Property FinishDiveCommand As ICommand = New SimpleCommand(Sub(p) FinishDive(TryCast(p, Dive_Active_ViewModel)))
 
@@ -95,6 +104,7 @@ Public Class DivePage_ActiveDives_ViewModel
 
     Friend Overrides Sub UpdatePage()
         NotifyPropertyChanged(NameOf(ActiveDives))
+        NotifyPropertyChanged(NameOf(Depthmeters))
     End Sub
 End Class
 
