@@ -42,9 +42,7 @@ Public Class WinChart
                     area.AxisX.ScaleView.Zoomable = True
                 End If
                 c.ChartAreas.Add(area)
-                If Template.ShowLegend Then
-                    c.Legends.Add(New Legend())
-                End If
+                c.Legends.Add(New Legend("Default") With {.Enabled = Template.ShowLegend})
                 pChart = c
                 For Each s As AxSeries In pSeries
                     Show(s)

@@ -68,10 +68,20 @@ Public Class DataPlot_ViewModel
     End Sub
 
     ''' <summary>
-    ''' Keeps the chart setup in the data plots file (the chart settings window calls it on close).
+    ''' Keeps the chart setup in the data plots file.
     ''' </summary>
     Friend Sub Save()
         If Not _store.Update(Plot) Then _store.Add(Plot)
+    End Sub
+
+    ''' <summary>
+    ''' When the chart settings window closes: the setup is saved, the channels stop reading and
+    ''' the chart is released.
+    ''' </summary>
+    Friend Sub Close()
+        Save()
+        Plot.StopsAndResets()
+        Chart.Dispose()
     End Sub
 
 End Class

@@ -23,7 +23,7 @@ Public Class WndChartSettings2_View
     ''' passed in.
     ''' </summary>
     Public Sub AxPopupWindow_Closed(sender As Object, e As EventArgs)
-        TryCast(Me.DataContext, DataPlot_ViewModel)?.Save()
+        TryCast(Me.DataContext, DataPlot_ViewModel)?.Close()
         Me.DataContext = Nothing
     End Sub
 
