@@ -81,7 +81,7 @@ Public Class DivePage_ActiveDives_ViewModel
 
         Dim cfg As Config = A.D.GetAPP_Settings
         Dim prj As AxProject = A.D.GetProject.MyProject
-        Dim d As New AxDive(diver, prj.DiveProject, prj.Path)
+        Dim d As New AxDive(diver, New DiveProject(prj, prj.DiveProject.ProjectID, True), prj.Path)
         cfg.DiveNumber += 1
         d.DiveNumber = cfg.DiveNumber
         d.DiveNumberPrefix = cfg.DivePrefix
