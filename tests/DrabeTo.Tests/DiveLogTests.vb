@@ -22,35 +22,60 @@ End Module
 ''' formats, so it is written here to a named file), and read back.
 ''' </summary>
 Public Class DiveLogTests
+    Implements IDisposable
 
-    <Fact>
-    Public Sub DiveLog_HasTheDiverAndTheStagesOfTheDive()
+    Private ReadOnly _root As String = Path.Combine(Path.GetTempPath(), "drabeto-divelog-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
         HiddenTable.Fill()
         ' Without readings the template logs a graphic error in a folder under My Documents whose
         ' name is hidden: its placeholder is made an invalid path, so no folder is left behind.
         Dim slot = Array.IndexOf(aaa.ado.CachedStrings, Template_Str.DocumentationGraphicError_DorvitorDatasDebug)
         aaa.ado.CachedStrings(slot) = "h" & ControlChars.NullChar
-        Dim root = Path.Combine(Path.GetTempPath(), "drabeto-divelog-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(root)
-        Try
-            Dim d = NewDive("Annika", 60, 50, root)
-            Dim file = Path.Combine(root, "divelog.pdf")
-            Dim doc As New PdfFileWriter.PdfDocument(PdfFileWriter.PaperType.Letter, False, PdfFileWriter.UnitOfMeasure.Inch, file)
-            Dim dlt As New DiveLog_Template2(True, True, True)
-            dlt.Draw(d, doc, 0)
-            doc.CreateFile()
-            dlt.Dispose()
+        Directory.CreateDirectory(_root)
+    End Sub
 
-            Using pdf = UglyToad.PdfPig.PdfDocument.Open(file)
-                Assert.Equal(1, pdf.NumberOfPages)
-                Dim text = String.Join(" ", pdf.GetPages().SelectMany(Function(p) p.GetWords()).Select(Function(w) w.Text))
-                Assert.Contains("Annika", text)
-                Dim stopStep = d.Outline.SelectedDecoSchedule.Steps(1)
-                Assert.Contains(stopStep.Name & " " & stopStep.Gas & " " & stopStep.Depth, text)
-            End Using
-        Finally
-            Directory.Delete(root, True)
-        End Try
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(_root, True)
+    End Sub
+
+    ''' <summary>
+    ''' Draws the log of d and returns the words of each page.
+    ''' </summary>
+    Private Function DrawLog(d As AxDive) As List(Of String)
+        Dim file = Path.Combine(_root, "divelog.pdf")
+        Dim doc As New PdfFileWriter.PdfDocument(PdfFileWriter.PaperType.Letter, False, PdfFileWriter.UnitOfMeasure.Inch, file)
+        Dim dlt As New DiveLog_Template2(True, True, True)
+        dlt.Draw(d, doc, 0)
+        doc.CreateFile()
+        dlt.Dispose()
+        Using pdf = UglyToad.PdfPig.PdfDocument.Open(file)
+            Return pdf.GetPages().Select(Function(p) String.Join(" ", p.GetWords().Select(Function(w) w.Text))).ToList()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub DiveLog_HasTheDiverAndTheStagesOfTheDive()
+        Dim d = NewDive("Annika", 60, 50, _root)
+        Dim pages = DrawLog(d)
+
+        Assert.Equal(1, pages.Count)
+        Assert.Contains("Annika", pages(0))
+        Dim stopStep = d.Outline.SelectedDecoSchedule.Steps(1)
+        Assert.Contains(stopStep.Name & " " & stopStep.Gas & " " & stopStep.Depth, pages(0))
+    End Sub
+
+    <Fact>
+    Public Sub DiveLog_MovesADescriptionTooLongForThePageToASecondPage()
+        Dim d = NewDive("Annika", 60, 50, _root)
+        d.Project.ProjectDescription = String.Join(" ", Enumerable.Range(1, 400).Select(Function(i) "word" & i))
+        Dim pages = DrawLog(d)
+
+        Assert.Equal(2, pages.Count)
+        Assert.DoesNotContain("word1 ", pages(0))
+        ' Once: the overflow page's contents are added to it only once.
+        Assert.Equal(1, pages(1).Split(" "c).Count(Function(w) w = "word1"))
+        Assert.Contains("word400", pages(1))
     End Sub
 
 End Class
