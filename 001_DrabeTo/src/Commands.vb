@@ -93,3 +93,20 @@ Public Class InverseBooleanConverter
         Return Not CBool(value)
     End Function
 End Class
+
+''' <summary>
+''' Menu tabs run across (True), the page list down (False).
+''' </summary>
+Public Class TabsOrientationConverter
+    Implements System.Windows.Data.IValueConverter
+
+    Public Shared ReadOnly Property Instance As New TabsOrientationConverter
+
+    Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
+        Return If(CBool(value), System.Windows.Controls.Orientation.Horizontal, System.Windows.Controls.Orientation.Vertical)
+    End Function
+
+    Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack
+        Return System.Windows.Data.Binding.DoNothing
+    End Function
+End Class
