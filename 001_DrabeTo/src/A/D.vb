@@ -11,8 +11,8 @@ Namespace Global.A
 
         Friend Shared Settings As Config
         Friend Shared Projects As ProjectManager
-        ''' <summary>The dive area's manager of the dives running on this system.</summary>
-        Friend Shared AtvDives As Object
+        ''' <summary>The dives running on this system.</summary>
+        Friend Shared AtvDives As ActiveDivesManager
 
         Public Shared Function GetAPP_Settings() As Config
             Return Settings
@@ -29,7 +29,7 @@ Namespace Global.A
             Return Projects
         End Function
 
-        Public Shared Function GetAtvDives() As Object
+        Public Shared Function GetAtvDives() As ActiveDivesManager
             Return AtvDives
         End Function
 
