@@ -16,6 +16,8 @@ Public Class StatsReportTests
             Using wb As New XLWorkbook(xlsx)
                 Dim ws = wb.Worksheets.First()
                 Assert.Equal(3, ws.LastRowUsed().RowNumber())
+                Assert.Equal(TS.Diver, ws.Cell(1, 3).GetString())
+                Assert.True(ws.Cell(1, 3).Style.Font.Bold)
                 Assert.Equal(dives(0).Diver.Name, ws.Cell(2, 3).GetString())
                 Assert.Equal(dives(1).Diver.Name, ws.Cell(3, 3).GetString())
                 Assert.Equal(TS.InDeco, ws.Cell(2, 14).GetString())
