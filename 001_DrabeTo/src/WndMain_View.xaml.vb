@@ -14,7 +14,7 @@ Public Class WndMain_View
     ''' Called by Config when the menu-tabs setting changes: the menus show their pages as tabs.
     ''' </summary>
     Friend Sub MenuTabs()
-        CType(DataContext, WndMain_ViewModel).NotifyPropertyChanged(NameOf(WndMain_ViewModel.IsMenuTabs))
+        CType(DataContext, WndMain_ViewModel).NotifyMenuTabs()
     End Sub
 
 End Class

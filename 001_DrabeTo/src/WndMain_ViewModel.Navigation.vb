@@ -41,6 +41,18 @@ Partial Public Class WndMain_ViewModel
         NotifyPropertyChanged(NameOf(ExternalVideoMenu))
     End Sub
 
+    ''' <summary>
+    ''' The menu-tabs setting changed: the window and the menu shown lay their tabs out again.
+    ''' </summary>
+    Friend Sub NotifyMenuTabs()
+        NotifyPropertyChanged(NameOf(IsMenuTabs))
+        Dim menu = TryCast(CurrentPage, AxMenuVM)
+        If menu IsNot Nothing Then
+            menu.NotifyPropertyChanged(NameOf(AxMenuVM.IsMenuTabs))
+            menu.NotifyPropertyChanged(NameOf(AxMenuVM.HideTabs))
+        End If
+    End Sub
+
     Friend Sub OpenFoldersMenu()
         A.D.Navigator.NavigateMain(New FoldersMenu_ViewModel)
     End Sub
