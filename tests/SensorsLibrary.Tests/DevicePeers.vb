@@ -301,6 +301,8 @@ Public Class LorrotroPeer
         ip = IPAddress.Parse(address)
         serial = serialnumber
         listener = New TcpListener(ip, 5021)
+        ' A run just before leaves the port in TIME_WAIT.
+        listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         listener.Start()
         udp = New UdpClient(New IPEndPoint(ip, 0))
         Dim t As New Thread(AddressOf Serve) With {.IsBackground = True}
