@@ -39,7 +39,7 @@ Public Class ProjectManager
         Next
         Dim last As AxProject_ViewModel = _Projects.OrderByDescending(Function(p) p.RefTimeStamp).FirstOrDefault()
         If last Is Nothing Then
-            last = AddProject(New AxProject(StringUtilities.DateTS(Now, Globals.Settings.DateFormat), Globals.Settings.ProjectRootPath, False), True)
+            last = AddProject(New AxProject(Now.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture), Globals.Settings.ProjectRootPath, False), True)
         End If
         If last IsNot Nothing Then _MyProject = last.AxProject
     End Sub

@@ -131,3 +131,156 @@ Public Class DiveProjectTests
         Assert.True(New DiveProject(doc.CreateElement("DiveProject")).XmlLoadingFailed)
     End Sub
 End Class
+
+''' <summary>
+''' The contacts store: a company saved, listed and read back, and the first contact.
+''' </summary>
+Public Class ContactStoreTests
+
+    <Fact>
+    Public Sub AContactIsSavedAndReadBack()
+        Using folder As New DataFolder
+            Dim store As New XmlFile_AxContacts(folder.Path)
+            Assert.Null(store.GetFirst())
+            Dim ct As New AxContact With {.CompanyName = "Subsea Works", .FirstName = "Ann", .LastName = "Lee", .PicturePath = "logo.png"}
+            Assert.True(store.Add(ct, False))
+
+            Dim r = Assert.Single(New XmlFile_AxContacts(folder.Path).GetReferences())
+            Assert.Equal("Subsea Works", r.RefName)
+            Assert.Equal("Ann Lee", r.RefText1)
+            Assert.Equal("logo.png", store.GetFirst().PicturePath)
+            Assert.True(store.Delete(ct))
+            Assert.Null(store.GetSingle(ct.ID))
+        End Using
+    End Sub
+End Class
+
+''' <summary>
+''' An employee exported with his dives to a zip and imported into an empty folder. Employee.vb
+''' writes and reads its elements under blank names, so both stop there, with the exceptions and
+''' results the code gives. The hidden table holds placeholder names (HiddenTable).
+''' </summary>
+Public Class EmployeeExportTests
+
+    Private Shared ReadOnly Methods As Reflection.MethodInfo() = GetType(Data_AxEmployeesExportImport).GetMethods(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+
+    Public Sub New()
+        HiddenTable.Fill()
+    End Sub
+
+    <Fact>
+    Public Sub AnEmployeeIsNotStored()
+        Using folder As New DataFolder
+            Dim store As New XmlFile_AxEmployees(folder.Path)
+            Assert.Throws(Of ArgumentException)(Sub() store.Add(New AxEmployee With {.FirstName = "Ann"}, False))
+            Assert.Empty(store.GetReferences())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheExportStopsAtTheEmployeesElements()
+        Using folder As New DataFolder
+            Dim emp As New AxEmployee With {.FirstName = "Ann"}
+            Dim vm As New AxEmployee_ViewModel(emp, New XmlFile_AxEmployees(folder.Path))
+            Dim export = Methods.Single(Function(m) m.Name = "Export" AndAlso m.GetParameters().Length = 3)
+            ' The export's working folder goes beside the zip: both stay inside the data folder.
+            Dim zip As String = Directory.CreateDirectory(folder.Path & "out").FullName & IO.Path.DirectorySeparatorChar & "employee.zip"
+            Dim ex = Assert.Throws(Of Reflection.TargetInvocationException)(Sub() export.Invoke(Nothing, {zip, vm, New DataInterface_ArchivedDives(emp.ID, False)}))
+            Assert.IsType(Of ArgumentException)(ex.InnerException)
+            Assert.False(File.Exists(zip))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnImportedEmployeeIsNotRead()
+        Using folder As New DataFolder
+            ' The zip the export would make: the employee's file with his element.
+            Dim content As String = Directory.CreateDirectory(folder.Path & "content").FullName
+            Dim doc As New XmlDocument()
+            doc.AppendChild(doc.CreateElement(SqlStrings.ExportNodeSubfolderBasedDataRoot))
+            XmlUtilities.AppendChild(doc, doc.DocumentElement.AppendChild(doc.CreateElement(SqlStrings.AxEmployeeDocElement)), Guid.NewGuid().ToString(), NameOf(AxEmployee.ID))
+            doc.Save(content & SqlStrings.EmployeeXmlFilename)
+            Dim zip As String = Directory.CreateDirectory(folder.Path & "out").FullName & IO.Path.DirectorySeparatorChar & "employee.zip"
+            IO.Compression.ZipFile.CreateFromDirectory(content, zip)
+
+            Dim import = Methods.Single(Function(m) m.Name = "Import" AndAlso m.GetParameters().Length = 1)
+            Assert.Null(import.Invoke(Nothing, {zip}))
+        End Using
+    End Sub
+End Class
+
+''' <summary>
+''' Tests that open the program's data as the start does (DataInterface, A.D): they share its
+''' state, so they run alone.
+''' </summary>
+<CollectionDefinition(ProgramData.Name, DisableParallelization:=True)>
+Public Class ProgramData
+    Public Const Name As String = "Program data"
+
+    ''' <summary>
+    ''' Opens the stores on the folder, with settings pointing there. Config's constructor needs
+    ''' WPF, so the settings are an uninitialized Config.
+    ''' </summary>
+    Public Shared Function Open(folder As DataFolder) As DataInterface
+        If A.D.GetAPP_Settings Is Nothing Then A.D.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
+        A.D.Settings.ProjectRootPath = folder.Path
+        A.D.Settings.LogExportPath = folder.Path
+        Return DataInterface.Initialize(folder.Path)
+    End Function
+End Class
+
+''' <summary>
+''' The project registry: a first project made at start, a project registered with its folders,
+''' made current and found current at the next start, and removed.
+''' </summary>
+<Collection(ProgramData.Name)>
+Public Class ProjectStoreTests
+
+    <Fact>
+    Public Sub AProjectIsRegisteredMadeCurrentAndRemoved()
+        Using folder As New DataFolder
+            Dim manager = ProgramData.Open(folder).Projects
+            Dim first As AxProject = Assert.Single(manager.Projects).AxProject
+            Assert.Same(first, manager.MyProject)
+
+            ' A new project copies the current one's description.
+            first.DiveProject.TasksDescription = "Inspection"
+            Dim p As New AxProject("Pipeline", folder.Path, True)
+            Dim vm = manager.AddProject(p, True)
+            Assert.True(vm.ValidPath)
+            Assert.True(Directory.Exists(folder.Path & "Pipeline" & Globals.LogFolderSuffix))
+            Assert.False(vm.Current)
+
+            Dim back As AxProject = New XmlFile_AxProjects(folder.Path).GetSingle(p.ID)
+            Assert.Equal("Pipeline", back.Name)
+            Assert.Equal(folder.Path, back.Path)
+            Assert.Equal(p.ID, back.DiveProject.ProjectID)
+            Assert.Equal("Inspection", back.DiveProject.TasksDescription)
+
+            vm.SetProjectAsCurrent()
+            Assert.Same(p, A.D.GetProject.MyProject)
+            Assert.True(vm.Current)
+            Assert.Equal(p.ID, ProgramData.Open(folder).Projects.MyProject.ID)
+
+            Assert.True(A.D.GetProject.RemoveProject(first))
+            Assert.Equal({p.ID}, New XmlFile_AxProjects(folder.Path).GetReferences().Select(Function(r) r.ID))
+            Assert.False(A.D.GetProject.RemoveProject(first))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AProjectWithoutItsDescriptionGetsOne()
+        Using folder As New DataFolder
+            ProgramData.Open(folder)
+            Dim file As String = Directory.GetFiles(folder.Path, "*.xml").Single()
+            Dim doc As New XmlDocument()
+            doc.Load(file)
+            Dim entry As XmlNode = doc.SelectSingleNode("//" & xName.OrgProjectNode)
+            entry.RemoveChild(entry.Item(NameOf(DiveProject)))
+            doc.Save(file)
+
+            Dim p = ProgramData.Open(folder).Projects.MyProject
+            Assert.Equal(p.ID, p.DiveProject.ProjectID)
+        End Using
+    End Sub
+End Class
