@@ -10,6 +10,14 @@ Partial Friend Class ado
     Friend Shared efr() As String
 
     ''' <summary>
+    ''' Reads an entry of this generation from the same table as ado.vb's accessors and keeps it in efr.
+    ''' </summary>
+    Private Shared Function efs(index As Integer, offset As Integer, length As Integer) As String
+        efr(index) = DecodeString(index, offset, length)
+        Return efr(index)
+    End Function
+
+    ''' <summary>
     ''' Every accessor follows this pattern. The binary If returns the efr slot when it is not
     ''' Nothing and evaluates the efs call only when the slot is Nothing. The entry number appears
     ''' three times: in the method name, in the efr index and as the first efs argument. All three
