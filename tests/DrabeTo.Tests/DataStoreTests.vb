@@ -156,6 +156,60 @@ Public Class ContactStoreTests
 End Class
 
 ''' <summary>
+''' An employee exported with his dives to a zip and imported into an empty folder. Employee.vb
+''' writes and reads its elements under blank names, so both stop there, with the exceptions and
+''' results the code gives. The hidden table holds placeholder names (HiddenTable).
+''' </summary>
+Public Class EmployeeExportTests
+
+    Private Shared ReadOnly Methods As Reflection.MethodInfo() = GetType(Data_AxEmployeesExportImport).GetMethods(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+
+    Public Sub New()
+        HiddenTable.Fill()
+    End Sub
+
+    <Fact>
+    Public Sub AnEmployeeIsNotStored()
+        Using folder As New DataFolder
+            Dim store As New XmlFile_AxEmployees(folder.Path)
+            Assert.Throws(Of ArgumentException)(Sub() store.Add(New AxEmployee With {.FirstName = "Ann"}, False))
+            Assert.Empty(store.GetReferences())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheExportStopsAtTheEmployeesElements()
+        Using folder As New DataFolder
+            Dim emp As New AxEmployee With {.FirstName = "Ann"}
+            Dim vm As New AxEmployee_ViewModel(emp, New XmlFile_AxEmployees(folder.Path))
+            Dim export = Methods.Single(Function(m) m.Name = "Export" AndAlso m.GetParameters().Length = 3)
+            ' The export's working folder goes beside the zip: both stay inside the data folder.
+            Dim zip As String = Directory.CreateDirectory(folder.Path & "out").FullName & IO.Path.DirectorySeparatorChar & "employee.zip"
+            Dim ex = Assert.Throws(Of Reflection.TargetInvocationException)(Sub() export.Invoke(Nothing, {zip, vm, New DataInterface_ArchivedDives(emp.ID, False)}))
+            Assert.IsType(Of ArgumentException)(ex.InnerException)
+            Assert.False(File.Exists(zip))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnImportedEmployeeIsNotRead()
+        Using folder As New DataFolder
+            ' The zip the export would make: the employee's file with his element.
+            Dim content As String = Directory.CreateDirectory(folder.Path & "content").FullName
+            Dim doc As New XmlDocument()
+            doc.AppendChild(doc.CreateElement(SqlStrings.ExportNodeSubfolderBasedDataRoot))
+            XmlUtilities.AppendChild(doc, doc.DocumentElement.AppendChild(doc.CreateElement(SqlStrings.AxEmployeeDocElement)), Guid.NewGuid().ToString(), NameOf(AxEmployee.ID))
+            doc.Save(content & SqlStrings.EmployeeXmlFilename)
+            Dim zip As String = Directory.CreateDirectory(folder.Path & "out").FullName & IO.Path.DirectorySeparatorChar & "employee.zip"
+            IO.Compression.ZipFile.CreateFromDirectory(content, zip)
+
+            Dim import = Methods.Single(Function(m) m.Name = "Import" AndAlso m.GetParameters().Length = 1)
+            Assert.Null(import.Invoke(Nothing, {zip}))
+        End Using
+    End Sub
+End Class
+
+''' <summary>
 ''' Tests that open the program's data as the start does (DataInterface, A.D): they share its
 ''' state, so they run alone.
 ''' </summary>
