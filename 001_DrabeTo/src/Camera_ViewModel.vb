@@ -11,6 +11,7 @@ Public Class Camera_ViewModel
 
     Private ReadOnly _holders As New List(Of Object)
     Private ReadOnly _snapshotCommand As New SimpleCommand(Sub(p) TakeSnapshot())
+    Private ReadOnly _fullScreenCommand As New SimpleCommand(Sub(p) ShowFullScreen())
 
     Public Sub New(cam As Camera)
         _Camera = cam
@@ -95,6 +96,24 @@ Public Class Camera_ViewModel
             Dim paintVM As New WndVideoSnapshotPaint_ViewModel(path)
             paintVM.ShowDialog()
         End If
+    End Sub
+
+    Public ReadOnly Property FullScreenCommand As ICommand
+        Get
+            Return _fullScreenCommand
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Shows the preview in the full-screen window, in the camera's picture ratio, until it closes.
+    ''' </summary>
+    Private Sub ShowFullScreen()
+        If Camera Is Nothing Then Exit Sub
+        Dim wnd As New WndVideoFullScreen(Camera.Settings.Ratio)
+        AddHandler wnd.Shown, Sub() Camera.RedrawPreview(wnd.VideoPanel1.Handle, wnd.VideoPanel1.ClientRectangle)
+        AddHandler wnd.VideoPanel1.Click, Sub() wnd.Close()
+        wnd.ShowDialog()
+        NotifyPropertyChanged(NameOf(StreamPreview))
     End Sub
 
     Public Sub Incorporate()

@@ -88,6 +88,13 @@ Public Class Camera
         Return _device.TakeSnapshot(path)
     End Function
 
+    ''' <summary>
+    ''' Draws the preview into the window handle, in rect.
+    ''' </summary>
+    Public Sub RedrawPreview(handle As IntPtr, rect As System.Drawing.Rectangle)
+        _device.RedrawPreview(handle, rect)
+    End Sub
+
     Public Sub StartPreview()
         _device.StartPreview()
     End Sub
