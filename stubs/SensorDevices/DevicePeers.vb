@@ -1,12 +1,13 @@
+' Stand-in device peers (devices are not rebuilt), started by the tests that need them. Each listens on loopback at a
+' port the OS picks and answers as the device would, working its replies out from the request
+' and from the values it holds.
+
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
 Imports System.Threading
 
-' Stand-in device peers for the tests (devices are not rebuilt). Each listens on loopback at a
-' port the OS picks and answers as the device would, working its replies out from the request
-' and from the values it holds.
 
 ''' <summary>
 ''' A serial device server on 127.0.0.1: one thread per connection runs Talk.
