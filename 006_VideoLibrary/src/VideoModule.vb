@@ -62,16 +62,21 @@ Public Module VideoModule
 
     ''' <summary>
     ''' Opens the camera at address and adds it to the list; an address already open gives its camera.
-    ''' Nothing when the address is empty or no driver factory is registered.
+    ''' Nothing when the address is empty, no driver factory is registered or the camera cannot be opened.
     ''' </summary>
     Public Async Function VM_AddCamera_Async(address As String) As Task(Of Camera)
         If String.IsNullOrWhiteSpace(address) OrElse VM_OnvifFactory Is Nothing Then Return Nothing
         Dim cam As Camera = VM_Cameras.FirstOrDefault(Function(c) c.SerialNumber = address)
         If cam IsNot Nothing Then Return cam
 
-        ' The driver is created on the calling thread, which owns the message window.
-        cam = New Camera(VM_OnvifFactory(VM_Handle, address), address)
-        Await Task.Run(Sub() cam.Initialize())
+        ' The driver is created on the calling thread, which owns the message window. A camera
+        ' that cannot be reached or opened is left out.
+        Try
+            cam = New Camera(VM_OnvifFactory(VM_Handle, address), address)
+            Await Task.Run(Sub() cam.Initialize())
+        Catch ex As Exception
+            Return Nothing
+        End Try
         SyncLock _cameras
             _cameras.Add(cam)
         End SyncLock

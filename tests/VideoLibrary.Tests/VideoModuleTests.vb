@@ -23,6 +23,21 @@ Public Class VideoModuleTests
     End Function
 
     <Fact>
+    Public Async Function ACameraWhoseDriverCannotBeOpenedIsLeftOut() As Task
+        VideoModule.VM_OnvifFactory = Function(handle As IntPtr, address As String) As IVideoDevice
+                                          Throw New InvalidOperationException("no camera at " & address)
+                                      End Function
+        Try
+            Dim cam = Await VideoModule.VM_AddCamera_Async("127.0.0.9")
+
+            Assert.Null(cam)
+            Assert.Empty(VideoModule.VM_Cameras)
+        Finally
+            VideoModule.VM_OnvifFactory = Nothing
+        End Try
+    End Function
+
+    <Fact>
     Public Sub OverlayChangesAreSeenUntilTheDeviceHasAppliedThem()
         Dim overlays As New Overlays()
         overlays.TxtOSD.DiverText = "Diver A"
