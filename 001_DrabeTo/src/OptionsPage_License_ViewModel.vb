@@ -83,6 +83,7 @@ Public Class OptionsPage_License_ViewModel
         Select Case LicenseModule.LM_AddLicense(NewKey)
             Case LicenseResult.AddedSuccessfully
                 _message = strings.Dialog_LicenseModule_AddedSuccessfully
+                SensorsLibrary.SensorModule.SM_Unlocked_Lorrotro = LicenseModule.LM_Unlocked_Lorrotro
                 A.D.GetAPP_Settings.SaveConfiguration(True)
                 UpdatePage()
             Case LicenseResult.KeyExisting
