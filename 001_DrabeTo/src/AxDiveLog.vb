@@ -29,7 +29,7 @@ Public Class AxDiveLog
         ' different names.
         Dim Filename As String = StringUtilities.FileNameDateTime(Now()) & "" & s
 
-        Dim FilenameExtension As String = ".pdf"
+        Dim FilenameExtension As String = ""
 
         Dim FullFilePathName As String = AppData.Path_Program_Subfolder_LogDiveLogPDF() & "" & Filename & FilenameExtension
 
