@@ -94,6 +94,16 @@ Public Class Planning
         End Get
     End Property
 
+    ''' <summary>
+    ''' The gas name the schedules' steps carry: air at 21 % oxygen, else nitrox with its percentage.
+    ''' </summary>
+    Friend ReadOnly Property GasName As String
+        Get
+            If _oxygen = 21 Then Return Strings.Gas_Air
+            Return Strings.Gas_Nitrox & _oxygen.ToString(CultureInfo.InvariantCulture)
+        End Get
+    End Property
+
     Friend ReadOnly Property StartOrNow As Date
         Get
             If StartTime = Nothing Then Return Now

@@ -233,7 +233,7 @@ Public Class ScheduleEditor
         Dim fd = tm.FamilyDetail
         Dim table = tm.Table
         Dim o2 = _owner.OxygenLevel
-        Dim gas = If(o2 = 21, Strings.Gas_Air, Strings.Gas_Nitrox & o2.ToString(CultureInfo.InvariantCulture))
+        Dim gas = _owner.GasName
         Dim first = _owner.FirstLevel
         Dim incr = AdditionalBottomTimeIncrements
 
@@ -385,9 +385,7 @@ Public Class CustomScheduleEditor
             Dim d = TableValue_Depths(_depthIndex)
             TableValue_BottomTimes.AddRange(t.Times(d))
             _btIndex = Math.Max(0, Math.Min(_btIndex, TableValue_BottomTimes.Count - 1))
-            Dim o2 = _owner.OxygenLevel
-            Dim gas = If(o2 = 21, Strings.Gas_Air, Strings.Gas_Nitrox & o2.ToString(CultureInfo.InvariantCulture))
-            _DecoSchedule = t.Lookup(d, TableValue_BottomTimes(_btIndex), 0, gas, _owner.DecoTableManager.FamilyDetail.WaterAscentSpeed)
+            _DecoSchedule = t.Lookup(d, TableValue_BottomTimes(_btIndex), 0, _owner.GasName, _owner.DecoTableManager.FamilyDetail.WaterAscentSpeed)
         End If
         NotifyPropertyChanged(String.Empty)
         RaiseEvent ScheduleComputed(Me, EventArgs.Empty)
