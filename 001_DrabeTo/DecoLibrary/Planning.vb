@@ -381,10 +381,9 @@ Public Class PlanningTemplate
     Public Sub New(n As XmlNode)
         MyBase.New(TableFamily.USN, DepthUnit.FSW)
         Try
-            XmlLoadingFailed = Not ReadXml(n)
-            If Not XmlLoadingFailed Then RefName = XmlUtilities.LoadElement_String(n, "Name")
+            LoadFromXmlNode(n)
         Catch ex As Exception
-            XmlLoadingFailed = True
+            _XmlLoadingFailed = True
         End Try
     End Sub
 
@@ -399,7 +398,7 @@ Public Class PlanningTemplate
 
     Public Sub LoadFromXmlNode(n As XmlNode) Implements IXmlObject.LoadFromXmlNode
         _XmlLoadingFailed = Not ReadXml(n)
-        RefName = XmlUtilities.LoadElement_String(n, "Name")
+        If Not _XmlLoadingFailed Then RefName = XmlUtilities.LoadElement_String(n, "Name")
     End Sub
 
     Public Overrides Function ToString() As String
