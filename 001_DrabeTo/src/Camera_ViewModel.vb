@@ -82,7 +82,7 @@ Public Class Camera_ViewModel
         If Camera Is Nothing Then Exit Sub
         Dim taken As Date = Date.Now
         Dim project = A.D.GetProject()?.MyProject
-        Dim folder As String = If(project Is Nothing, IO.Path.GetTempPath(), project.Path & Globals.ImageFolderSuffix)
+        Dim folder As String = If(project Is Nothing, IO.Path.GetTempPath(), project.Path & project.Name & Globals.ImageFolderSuffix)
         IO.Directory.CreateDirectory(folder)
         Dim path As String = IO.Path.Combine(folder, taken.ToString("yyyy-MM-ddTHH-mm-ss") & "-" & Name & ".bmp")
         Dim image = Camera.TakeSnapshot(path)
