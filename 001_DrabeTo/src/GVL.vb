@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The planning page's names for the settings (the program's Config) and for the style of its
-''' chart.
+''' chart (the program's one chart template, AppGlobals.GDIObjects).
 ''' </summary>
 Friend Module GVL
     Friend ReadOnly Property DecoSettings As Config
@@ -12,6 +12,10 @@ Friend Module GVL
     Friend ReadOnly Property XL_Data As New ChartStyles
 
     Friend Class ChartStyles
-        Friend ReadOnly Property Chart As New PlotLibrary.ChartTemplate
+        Friend ReadOnly Property Chart As PlotLibrary.ChartTemplate
+            Get
+                Return AppGlobals.GDIObjects
+            End Get
+        End Property
     End Class
 End Module
