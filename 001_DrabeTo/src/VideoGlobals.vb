@@ -122,12 +122,6 @@ Public Module VideoGlobals
             End Get
         End Property
 
-        Public ReadOnly Property VideoMenuWindow As WndExternalVideo_View
-            Get
-                Return Navigator.WndVideo
-            End Get
-        End Property
-
         Public ReadOnly Property DisplayVidWin As WndExternalVideo_View
             Get
                 Return Navigator.WndVideo
