@@ -33,7 +33,7 @@ Public Class DataInterface_ArchivedDives
     End Sub
 
     Public Sub Load()
-        Dim root As String = If(_rootPath, DataInterface.DataRootPath + SqlStrings.DataFolderName)
+        Dim root As String = If(_rootPath, DivePage_ArchivedDives_ViewModel.ArchivePath())
         _ArchivedDives.Clear()
         For Each header In New XmlFile_AxDivesQuickRef(root, _empID).GetObjects()
             _ArchivedDives.Add(New ArchivedDive_ViewModel(header, root, _createCharts))
