@@ -325,7 +325,10 @@ namespace VideoLibrary.OnvifImaging
     [XmlType(Namespace = OnvifNs.Schema)]
     public enum IrCutFilterMode { ON, OFF, AUTO }
 
-    /// <summary>Members in schema order; settings read from the camera are sent back.</summary>
+    /// <summary>
+    /// Members in schema order; settings read from the camera are sent back. Each is optional: a
+    /// member the camera did not send is not sent back (XmlSerializer's *Specified members).
+    /// </summary>
     [XmlType(Namespace = OnvifNs.Schema)]
     public class ImagingSettings20
     {
@@ -333,5 +336,6 @@ namespace VideoLibrary.OnvifImaging
         public float ColorSaturation;
         public float Contrast;
         public IrCutFilterMode IrCutFilter;
+        [XmlIgnore] public bool BrightnessSpecified, ColorSaturationSpecified, ContrastSpecified, IrCutFilterSpecified;
     }
 }
