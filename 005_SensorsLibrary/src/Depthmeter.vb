@@ -89,7 +89,6 @@ Public Class Depthmeter
             _MaxPressure = p
             RaiseEvent NewMaxReading(Me, EventArgs.Empty)
         End If
-        ReadingDone()
     End Sub
 
     Protected Overrides Sub WriteSettings(xmlDoc As XmlDocument, node As XmlElement)
@@ -122,14 +121,11 @@ Public Class DepthmeterSimulation
     Private Sub Tick(sender As Object, e As EventArgs)
         Dim depth = 10 * (1 - Math.Cos((Now - started).TotalSeconds * Math.PI / 600))
         Apply(1.013 + depth / 10, 20 - depth / 2)
+        ReadingDone()
     End Sub
 
     Public Overrides Function ReadDataAsync() As Task
         Return Task.FromResult(0)
-    End Function
-
-    Protected Overrides Function ReadFromHub() As Boolean
-        Return False
     End Function
 
     Public Sub Close()
