@@ -33,7 +33,7 @@ Public Module SensorModule
     ''' Reserved addresses that create simulated depth meters instead of real ones when a dispatcher
     ''' is set.
     ''' </summary>
-    Private ReadOnly depthmetersimulationaddresses() As Integer = {-887, -888, -889, -890, -891, -892}
+    Friend ReadOnly depthmetersimulationaddresses() As Integer = {-887, -888, -889, -890, -891, -892}
 
     Private _gasanalyzerslock As New Object
     Private ReadOnly Property gasanalyzerslock As Object
@@ -45,7 +45,7 @@ Public Module SensorModule
     ''' Reserved addresses that create simulated gas analyzers instead of real ones when a
     ''' dispatcher is set.
     ''' </summary>
-    Private ReadOnly gasanalyzersimulationaddresses() As Integer = {-881, -882, -883, -884, -885, -886}
+    Friend ReadOnly gasanalyzersimulationaddresses() As Integer = {-881, -882, -883, -884, -885, -886}
 
     Private _modbuslock As New Object
     Private ReadOnly Property modbuslock As Object

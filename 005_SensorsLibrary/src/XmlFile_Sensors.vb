@@ -72,7 +72,7 @@ Friend Class XmlFile_Sensors
                 Dim address = LoadElement_Integer(node, "Address", 0)
                 Select Case LoadElement_Enum(Of SensorTypes)(node, "Type")
                     Case SensorTypes.Keller
-                        If dispatcher IsNot Nothing AndAlso address >= -892 AndAlso address <= -887 Then
+                        If dispatcher IsNot Nothing AndAlso depthmetersimulationaddresses.Contains(address) Then
                             Dim dm As New DepthmeterSimulation(dispatcher, address)
                             dm.LoadFromXmlNode(node)
                             list.Add(dm)
@@ -80,7 +80,7 @@ Friend Class XmlFile_Sensors
                             list.Add(New Depthmeter(node))
                         End If
                     Case SensorTypes.Lorrotro, SensorTypes.SatSystems
-                        If dispatcher IsNot Nothing AndAlso address >= -886 AndAlso address <= -881 Then
+                        If dispatcher IsNot Nothing AndAlso gasanalyzersimulationaddresses.Contains(address) Then
                             Dim ga As New GasAnalyzerSimulation(dispatcher, address)
                             ga.LoadFromXmlNode(node)
                             list.Add(ga)
