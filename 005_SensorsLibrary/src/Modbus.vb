@@ -381,7 +381,7 @@ Public Class Modbus
             ' Invoke blocks until the loop finishes, so haserror is final before it is tested
             ' below.
             If uidispatcher IsNot Nothing Then
-                uidispatcher.Invoke(System.Windows.Threading.DispatcherPriority.Normal, New Action(Sub()
+                uidispatcher.Invoke(System.Windows.Threading.DispatcherPriority.Send, New Action(Sub()
                                         SyncLock ParametersLock
                                             For i = 0 To Parameters.Count - 1
                                                 ' Only parameters with the Read bit set are polled.
