@@ -680,7 +680,8 @@ Public Class SensorHub
     ''' <summary>
     ''' Probes this hub for every licensed type asked for (Nothing means all): Keller 1..99,
     ''' Modbus and SatSystems 1..254, one listen for NMEA and Cygnus streams. Each probe adds
-    ''' StepSize to the scan progress. A known hub keeps the hub types it had.
+    ''' StepSize to the scan progress. A known hub keeps the hub types it had. A hub with none
+    ''' is closed: the module drops it, and its port must be free for the next sweep.
     ''' </summary>
     Friend Sub ListAllSlaves(results As List(Of SlaveSensor), hubfound As Boolean, types() As SensorTypes, scan As ScanningData)
         If Not hubfound Then HubTypes.Clear()
@@ -703,12 +704,13 @@ Public Class SensorHub
                 scan.ScanProgress_Local += scan.StepSize
             Next
         Next
+        If HubTypes.Count = 0 Then Close()
     End Sub
 
     ''' <summary>
     ''' Looks for each disconnected sensor on this hub; a sensor that answers gets this hub as
     ''' its Master and is listed in CapturedSlaves. A positioning device is looked for only on
-    ''' the port its Serial names.
+    ''' the port its Serial names. A hub that no sensor answered on is closed, as in ListAllSlaves.
     ''' </summary>
     Friend Sub CaptureSlaves(sensors As List(Of ISensorBase))
         CapturedSlaves.Clear()
@@ -722,6 +724,7 @@ Public Class SensorHub
                 If Not HubTypes.Contains(HubTypeOf(s.Type)) Then HubTypes.Add(HubTypeOf(s.Type))
             End If
         Next
+        If HubTypes.Count = 0 Then Close()
     End Sub
 
 #End Region
