@@ -32,13 +32,14 @@ Public MustInherit Class SensorDevice
 
     ''' <summary>
     ''' Reads once from the hub on a worker thread (ReadFromHub), then reports: a good read
-    ''' stamps the time and raises NewReading; a failed one counts towards Lost. A Lorrotro
-    ''' unit needs no hub: its broadcasts are read.
+    ''' stamps the time and raises NewReading; a failed one counts towards Lost. As for Modbus,
+    ''' only an open hub is read: a hub removed or dropped stays closed. A Lorrotro unit needs no
+    ''' hub: its broadcasts are read.
     ''' </summary>
     Public Overridable Async Function ReadDataAsync() As Task Implements ISensor.ReadDataAsync
         _IsReading = True
         Dim ok As Boolean = False
-        If Master IsNot Nothing OrElse Type = SensorTypes.Lorrotro Then
+        If (Master IsNot Nothing AndAlso Master.IsOpen) OrElse Type = SensorTypes.Lorrotro Then
             ok = Await Task.Run(Function()
                                     Try
                                         Return ReadFromHub()
