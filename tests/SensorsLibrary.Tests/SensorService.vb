@@ -2,6 +2,10 @@ Imports System.IO
 Imports System.Threading
 Imports System.Windows.Threading
 
+' Every test class of the assemblies that run the sensor service shares its module state
+' (SM_* lists, DS.*): they run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The sensor service as the program runs it: SM_Initialize on a thread of its own, whose
 ''' dispatcher then pumps the one-second timer (reads and hub sweeps). Unlicensed, as always in
