@@ -210,13 +210,9 @@ Public Class EmployeeExportTests
 End Class
 
 ''' <summary>
-''' Tests that open the program's data as the start does (DataInterface, A.D): they share its
-''' state, so they run alone.
+''' Tests that open the program's data as the start does (DataInterface, A.D).
 ''' </summary>
-<CollectionDefinition(ProgramData.Name, DisableParallelization:=True)>
 Public Class ProgramData
-    Public Const Name As String = "Program data"
-
     ''' <summary>
     ''' Opens the stores on the folder, with settings pointing there. Config's constructor needs
     ''' WPF, so the settings are an uninitialized Config.
@@ -233,7 +229,6 @@ End Class
 ''' The project registry: a first project made at start, a project registered with its folders,
 ''' made current and found current at the next start, and removed.
 ''' </summary>
-<Collection(ProgramData.Name)>
 Public Class ProjectStoreTests
 
     <Fact>

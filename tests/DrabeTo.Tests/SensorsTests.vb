@@ -105,14 +105,6 @@ Public Class SensorsTests
 
 End Class
 
-''' <summary>
-''' Runs alone: it switches the default culture of every thread.
-''' </summary>
-<CollectionDefinition("Culture", DisableParallelization:=True)>
-Public Class CultureCollection
-End Class
-
-<Collection("Culture")>
 Public Class PositioningDeviceCultureTests
 
     <Fact>

@@ -2,8 +2,9 @@ Imports System.IO
 Imports System.Threading
 Imports System.Windows.Threading
 
-' Every test class of the assemblies that run the sensor service shares its module state
-' (SM_* lists, DS.*): they run one after another.
+' The test classes of the assemblies that run the sensor service share its module state
+' (SM_* lists, DS.*), the program's data (A.D) and the threads' default culture: they run one
+' after another.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
