@@ -953,7 +953,8 @@ Public Class DiveSubPage_DivePlanning_ViewModel
     End Sub
     ''' <summary>
     ''' Does nothing for a page built without an existing dive. An Unplanned dive stores only the
-    ''' oxygen, family, depth unit and table; otherwise the whole template is applied. The sample
+    ''' oxygen, family, depth unit and table; otherwise the whole template is applied, and is the
+    ''' last planning a new dive may start from. The sample
     ''' rate and summary are refreshed afterwards.
     ''' </summary>
     Friend Sub SaveToDive()
@@ -963,6 +964,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
                                                                Planning.DecoTableManager.Family, GVL.DecoSettings.DefaultDepthUnit, Planning.DecoTableManager.SelectedTable)
             Else
                 ExistingDiveVM.Dive.Outline.ApplyNewPlanningTemplate(Planning)
+                A.D.GetAtvDives.LastPlanning = ExistingDiveVM.Dive.Outline.Planning
             End If
             ExistingDiveVM.Dive.LiveMeasurements.UpdateSampleRate()
 

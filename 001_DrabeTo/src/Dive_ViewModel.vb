@@ -51,8 +51,8 @@ Public Class Dive_ViewModel
 End Class
 
 ''' <summary>
-''' A running dive: the readings of its depthmeter reach the dive's live measurements, and the
-''' readouts blank when the readings stop.
+''' A running dive: the readings of its depthmeter reach the dive's live measurements and move it
+''' through its stages by its own alarms, and the readouts blank when the readings stop.
 ''' </summary>
 Public Class Dive_Active_ViewModel
     Inherits Dive_ViewModel
@@ -73,13 +73,17 @@ Public Class Dive_Active_ViewModel
         End Set
     End Property
 
+    Public ReadOnly Property Alarms As DiveAlarms
+
     Public Sub New(d As AxDive)
         MyBase.New(d)
+        Alarms = New DiveAlarms(True, d.Outline.DecoTableManager.FamilyDetail.DepthUnit, d.Outline)
         _timeout.Start()
     End Sub
 
     Private Sub Depthmeter_NewReading(sender As Object, e As EventArgs)
         Dive.LiveMeasurements.Add(_depthmeter, _depthmeter.Pressure)
+        Alarms.NewReading(Dive.LiveMeasurements.DifferencialPressure, _depthmeter.ReadingTimeStamp)
     End Sub
 
     Private Sub Timeout_Elapsed(sender As Object, e As Timers.ElapsedEventArgs) Handles _timeout.Elapsed
@@ -99,6 +103,11 @@ Public Class ActiveDivesManager
     Inherits ObservableObject
 
     Public ReadOnly Property ActiveDives As New ObservableCollection(Of Dive_Active_ViewModel)
+
+    ''' <summary>
+    ''' The planning last applied to a dive.
+    ''' </summary>
+    Friend Property LastPlanning As DecoLibrary.Planning
 
     Friend Function NewDive(d As AxDive) As Dive_Active_ViewModel
         Dim vm As New Dive_Active_ViewModel(d)

@@ -170,4 +170,109 @@ Public Class DiveTests
         Assert.Equal({rev1.ID}, dives.GetReferences().Select(Function(r) r.ID).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' Thresholds and actions as the settings give them (Config's field defaults are not set on
+    ''' the settings object the tests hold).
+    ''' </summary>
+    Private Shared Sub SetThresholds(started As DiveThresholdActions, bottom As DiveThresholdActions, left As DiveThresholdActions, surface As DiveThresholdActions)
+        Dim cfg = A.D.GetAPP_Settings
+        cfg.DiveStartedThreshold_Bar = 0.15 : cfg.DiveStartedAction = started
+        cfg.BottomReachedThreshold_Bar = 0.1 : cfg.BottomReachedAction = bottom
+        cfg.BottomLeftThreshold_Bar = 0.2 : cfg.BottomLeftAction = left
+        cfg.SurfaceReachedThreshold_Bar = 0.1 : cfg.SurfaceReachedAction = surface
+    End Sub
+
+    <Fact>
+    Public Async Function ActiveDive_FedByItsDepthMeter_MovesThroughItsStages() As Task
+        SensorsTests.DefaultSettings()
+        Dim auto = DiveThresholdActions.AutomaticAction
+        SetThresholds(auto, auto, auto, auto)
+        Dim running As New Dive_Active_ViewModel(NewDive(60, 30))
+        Dim outline = running.Dive.Outline
+        Dim menu As New SensorsMenu_ViewModel
+        Using peer As New KellerPeer(5, 1.0F, 12.0F)
+            Assert.True(menu.Pages.OfType(Of SensorsPage_VirtualPorts_ViewModel).Single.Add("127.0.0.1:" & peer.Port))
+            Assert.True(menu.Pages.OfType(Of SensorsPage_Depthmeters_ViewModel).Single.Add("5"))
+            ' The depth meter is picked on the active dives page, from the service's list.
+            Dim dm = New DivePage_ActiveDives_ViewModel(Nothing).Depthmeters.Cast(Of Depthmeter_ViewModel).Single(Function(d) d.DeviceAddress = "5")
+            Try
+                dm.DepthMeter.SurfaceReference = 1.0
+                running.Depthmeter = dm.DepthMeter
+                Assert.True(Await WaitFor(Function() running.Dive.LiveMeasurements.DifferencialPressure = 0))
+                Assert.Equal(DecoStatus.Stage0_dive_not_started, outline.DiveStatus)
+                peer.Pressure = 3.0F
+                Assert.True(Await WaitFor(Function() outline.DiveStatus = DecoStatus.Stage2_bottom_is_reached))
+                peer.Pressure = 2.5F
+                Assert.True(Await WaitFor(Function() outline.DiveStatus = DecoStatus.Stage3_dive_is_finished))
+                peer.Pressure = 1.05F
+                Assert.True(Await WaitFor(Function() outline.DiveStatus = DecoStatus.Stage4_surface_is_reached))
+
+                Assert.Equal(2.0, outline.MaxWaterDeltaP, 6)
+                Assert.True(outline.DiveStartedTime < outline.BottomReachedTime)
+                Assert.True(outline.BottomReachedTime < outline.AscentStartedTime)
+                Assert.True(outline.AscentStartedTime < outline.SurfaceReachedTime)
+            Finally
+                running.Dispose()
+                menu.Pages.OfType(Of SensorsPage_Depthmeters_ViewModel).Single.RemoveItem(dm)
+                SM_RemoveSensorHub("127.0.0.1:" & peer.Port)
+            End Try
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ThresholdAlarms_NotifyWaitsForTheSupervisor_DoNothingLeavesTheStage()
+        SetThresholds(DiveThresholdActions.Notify, DiveThresholdActions.Notify, DiveThresholdActions.Notify, DiveThresholdActions.DoNothing)
+        Dim running As New Dive_Active_ViewModel(NewDive(60, 30))
+        Dim outline = running.Dive.Outline
+        Dim alarms = running.Alarms.Alarms
+        Dim t0 As New Date(2026, 3, 2, 9, 0, 0)
+        Try
+            running.Alarms.NewReading(0.0, t0)
+            running.Alarms.NewReading(0.5, t0.AddMinutes(1))
+            ' Triggered, the stage waits for the supervisor; confirmed, it takes the reading's time.
+            Assert.Equal(DiveAlarmStatus.Triggered, alarms(0).Status)
+            Assert.Equal(DecoStatus.Stage0_dive_not_started, outline.DiveStatus)
+            Assert.False(alarms(1).ConfirmCommand.CanExecute(Nothing))
+            alarms(0).ConfirmCommand.Execute(Nothing)
+            Assert.Equal(t0.AddMinutes(1), outline.DiveStartedTime)
+
+            ' The bottom is reached when the descent stops; skipped, its time stays unset.
+            running.Alarms.NewReading(2.0, t0.AddMinutes(3))
+            Assert.Equal(DiveAlarmStatus.AwaitingTrigger, alarms(1).Status)
+            running.Alarms.NewReading(2.0, t0.AddMinutes(4))
+            alarms(1).SkipCommand.Execute(Nothing)
+            Assert.Equal(DiveAlarmStatus.Skipped, alarms(1).Status)
+            Assert.Equal(Nothing, outline.BottomReachedTime)
+
+            ' The bottom is left once the reading is the threshold above the deepest.
+            running.Alarms.NewReading(1.9, t0.AddMinutes(30))
+            Assert.Equal(DiveAlarmStatus.AwaitingTrigger, alarms(2).Status)
+            running.Alarms.NewReading(1.7, t0.AddMinutes(31))
+            alarms(2).ConfirmCommand.Execute(Nothing)
+            Assert.Equal(t0.AddMinutes(31), outline.AscentStartedTime)
+
+            running.Alarms.NewReading(0.05, t0.AddMinutes(40))
+            Assert.Equal(DiveAlarmStatus.Disabled, alarms(3).Status)
+            Assert.Equal(DecoStatus.Stage3_dive_is_finished, outline.DiveStatus)
+            Assert.Equal(2.0, outline.MaxWaterDeltaP)
+        Finally
+            running.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PresetAlarms_ShownInTheUnit_AreKeptInTheSettings()
+        SetThresholds(DiveThresholdActions.Notify, DiveThresholdActions.Notify, DiveThresholdActions.Notify, DiveThresholdActions.Notify)
+        Dim presets As New DiveAlarms(False, DepthUnit.FSW)
+        Assert.Equal(0.15 * Core.BarToFSWConverter, presets.Alarms(0).Threshold, 6)
+
+        presets.Alarms(0).Threshold = 10
+        presets.Alarms(3).Action = DiveThresholdActions.AutomaticAction
+        presets.CloseAlarms()
+
+        Assert.Equal(10 / Core.BarToFSWConverter, A.D.GetAPP_Settings.DiveStartedThreshold_Bar, 6)
+        Assert.Equal(DiveThresholdActions.AutomaticAction, A.D.GetAPP_Settings.SurfaceReachedAction)
+        Assert.Equal(0.1, A.D.GetAPP_Settings.BottomReachedThreshold_Bar)
+    End Sub
+
 End Class
