@@ -317,12 +317,11 @@ Public Class Planning
     End Function
 #End Region
 
+    ''' <summary>
+    ''' Clears the series. The planning's handlers join only its own parts and stay, so a template
+    ''' that a page disposes (the settings' own) still recomputes when it is shown again.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        RemoveHandler DecoTableManager.TableChanged, AddressOf Input_Changed
-        RemoveHandler FirstLevel.Changed, AddressOf Input_Changed
-        For Each l In Levels
-            RemoveHandler l.Changed, AddressOf Input_Changed
-        Next
         Series_Planning.Clear()
         Series_Max.Clear()
     End Sub

@@ -164,6 +164,21 @@ Public Class PlanningTests
     End Sub
 
     <Fact>
+    Public Sub TemplateDisposedByItsPage_StillRecomputesWhenShownAgain()
+        ' The settings' template: the options page disposes it when it closes, the next visit
+        ' listens to it again and changes depth and bottom time.
+        Dim p = Plan(60, 30)
+        p.Dispose()
+        Dim computed As Integer = 0
+        AddHandler p.ScheduleEditor.ScheduleComputed, Sub(s, e) computed += 1
+        p.DefaultEditor_ChangeDepth(130)
+        p.DefaultEditor_ChangeBT(50)
+        Assert.True(computed > 0)
+        Assert.Equal(130, p.SelectedDecoSchedule.TableDepthVal)
+        Assert.Equal(50, p.SelectedDecoSchedule.TableBottomTimeVal)
+    End Sub
+
+    <Fact>
     Public Sub DiveOutline_SelectsTheScheduleOfTheDiveAsDived()
         Dim o As New DiveOutline
         o.ApplyNewPlanningTemplate(Plan(60, 30))
