@@ -396,6 +396,7 @@ Public Class ProjectPage_Selection_ViewModel : Inherits AxPageVM
         Dim newProject As AxProject = New AxProject(tempTitle, NewProjectPath, True, NewProjectLogCopies, NewProjectLogCopiesPath)
         Dim newAxProject As AxProject_ViewModel = Globals.ProjectManager.AddProject(newProject, True)
         If Globals.ProjectManager.ConfirmProjectChange(newAxProject) Then
+            newAxProject.SetProjectAsCurrent()
             _AvailProjectsAll.Add(newAxProject)
             UpdateDisplayedProjects()
         End If
