@@ -394,6 +394,8 @@ Public Class Depthmeter_ViewModel
 
     Private Sub NewReference_EventHandler(sender As Object, e As EventArgs)
 
+        ' Saved with the sensor list whether typed in or taken from a reading.
+        SensorModule.SM_UpdateDepthmeter(DepthMeter)
         NotifyPropertyChanged(NameOf(ReferenceReading))
         NotifyPropertyChanged(NameOf(ReferenceReadingTimeStamp))
         NotifyPropertyChanged(NameOf(ReferenceSet))

@@ -662,7 +662,6 @@ Public Class WndSetDmReference_ViewModel
         Dim value As Double
         If Not Double.TryParse(ReferenceText, value) Then Return False
         Depthmeter.SurfaceReference = value
-        SM.SM_UpdateDepthmeter(Depthmeter)
         Return True
     End Function
 End Class

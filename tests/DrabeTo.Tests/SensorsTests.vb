@@ -59,6 +59,32 @@ Public Class SensorsTests
     End Function
 
     <Fact>
+    Public Async Function ReferenceTakenFromAReading_IsInTheSensorListLoadedAgain() As Task
+        DefaultSettings()
+        Dim menu As New SensorsMenu_ViewModel
+        Using peer As New KellerPeer(5, 1.5F, 12.0F)
+            menu.Pages.OfType(Of SensorsPage_VirtualPorts_ViewModel).Single.Add("127.0.0.1:" & peer.Port)
+            Dim page = menu.Pages.OfType(Of SensorsPage_Depthmeters_ViewModel).Single
+            Assert.True(page.Add("5"))
+            Dim vm = DS.DS_Depthmeters.Single(Function(d) d.DeviceAddress = "5")
+            Try
+                Assert.True(Await WaitFor(Function() vm.IsActive))
+                Dim reference As New WndSetDmReference_ViewModel(vm.DepthMeter)
+                reference.TakeReadingCommand.Execute(Nothing)
+
+                Dim saved As New XmlFile_Sensors(Nothing, SaveFile)
+                Assert.True(Await WaitFor(Function()
+                                              saved.LoadXmlDocument()
+                                              Return CType(saved.GetAllSensors.Single(Function(s) s.ID = vm.DepthMeter.ID), IDepthmeter).SurfaceReference = 1.5
+                                          End Function, 10))
+            Finally
+                page.RemoveItem(vm)
+                SM_RemoveSensorHub("127.0.0.1:" & peer.Port)
+            End Try
+        End Using
+    End Function
+
+    <Fact>
     Public Async Function GasAnalyzerAdded_ShowsItsReadingsWithTheirUnits() As Task
         DefaultSettings()
         Dim menu As New SensorsMenu_ViewModel
