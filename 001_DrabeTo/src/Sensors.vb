@@ -574,7 +574,16 @@ Public Class ThicknessGauge_ViewModel
         End Get
     End Property
 
-    Public ReadOnly Property SettingsCommand As ICommand = New SimpleCommand(Sub(x) Call New WndThicknessGaugeSettings_View(New WndThicknessGaugeSettings_ViewModel(Gauge)).ShowDialog())
+    Public ReadOnly Property SettingsCommand As ICommand = New SimpleCommand(Async Sub(x) Await ShowSettings())
+
+    ''' <summary>
+    ''' The settings are applied when the window is closed.
+    ''' </summary>
+    Private Function ShowSettings() As Task
+        Dim vm As New WndThicknessGaugeSettings_ViewModel(Gauge)
+        Call New WndThicknessGaugeSettings_View(vm).ShowDialog()
+        Return vm.Apply()
+    End Function
 
     Private Sub Handle_NewReading(sender As Object, e As EventArgs)
         NotifyPropertyChanged(NameOf(Reading))
@@ -607,8 +616,6 @@ Public Class WndThicknessGaugeSettings_ViewModel
     Public ReadOnly Property Ranges As Array = [Enum].GetValues(GetType(SensorHub.CygnusRange))
     Public ReadOnly Property Echoes As Array = [Enum].GetValues(GetType(SensorHub.CygnusEcho))
     Public ReadOnly Property Probes As Array = [Enum].GetValues(GetType(SensorHub.CygnusProbe))
-
-    Public ReadOnly Property ApplyCommand As ICommand = New SimpleCommand(Async Sub(x) Await Apply())
 
     Public Sub New(tg As IThicknessGauge)
         gauge = tg
