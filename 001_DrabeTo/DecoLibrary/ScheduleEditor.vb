@@ -133,6 +133,30 @@ Public Class ScheduleModifier_Repetitive
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Set
     End Property
+    ''' <summary>
+    ''' The last dive's group as the user enters it.
+    ''' </summary>
+    Public Property CustomGroup As String
+        Get
+            Return _custom.LastGroup
+        End Get
+        Set(value As String)
+            _custom.LastGroup = value
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Set
+    End Property
+    ''' <summary>
+    ''' When the last dive reached the surface, as the user enters it.
+    ''' </summary>
+    Public Property CustomSurfaceReached As Date
+        Get
+            Return _custom.LastSurfaceReached
+        End Get
+        Set(value As Date)
+            _custom.LastSurfaceReached = value
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Set
+    End Property
 
     Public ReadOnly Property IsRepetitiveActive As Boolean
     Public ReadOnly Property LD_AdjustedGroup As String = ""

@@ -623,6 +623,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
     End Sub
     Friend Sub UpdateDive() Implements ISubPage.UpdatePage
         NotifyPropertyChanged(NameOf(DefaultEditor))
+        NotifyPropertyChanged(NameOf(Default_ShowSlowAscentPenality))
 
         Planning.UpdateOutputSeries_Planning()
         Planning.UpdateOutputSeries_Max()
