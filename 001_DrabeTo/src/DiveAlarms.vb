@@ -65,10 +65,9 @@ Public Class DiveAlarms
     Friend Sub NewReading(deltaP As Double, time As Date)
         If deltaP > _outline.MaxWaterDeltaP Then _outline.MaxWaterDeltaP = deltaP
         Dim max As Double = _outline.MaxWaterDeltaP
-        For i As Integer = 0 To Alarms.Count - 1
-            Dim a As DiveAlarm = Alarms(i)
+        For Each a As DiveAlarm In Alarms
+            ' The loop stops at the first threshold not crossed, so those after it wait.
             If a.Crossed <> Nothing Then Continue For
-            If i > 0 AndAlso Alarms(i - 1).Crossed = Nothing Then Exit For
             Dim crossed As Boolean
             Select Case a.Stage
                 Case DecoStatus.Stage1_dive_is_started : crossed = deltaP >= a.Threshold_Bar
