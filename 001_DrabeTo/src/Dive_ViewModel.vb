@@ -104,10 +104,19 @@ Public Class ActiveDivesManager
 
     Public ReadOnly Property ActiveDives As New ObservableCollection(Of Dive_Active_ViewModel)
 
+    Private _lastPlanning As DecoLibrary.Planning
     ''' <summary>
-    ''' The planning last applied to a dive.
+    ''' The planning last applied to a dive, kept as a copy without that dive's start time, so that
+    ''' a new dive taking it starts unstarted.
     ''' </summary>
     Friend Property LastPlanning As DecoLibrary.Planning
+        Get
+            Return _lastPlanning
+        End Get
+        Set(value As DecoLibrary.Planning)
+            _lastPlanning = New DecoLibrary.PlanningTemplate(value, Nothing, Nothing) With {.StartTime = Nothing}
+        End Set
+    End Property
 
     Friend Function NewDive(d As AxDive) As Dive_Active_ViewModel
         Dim vm As New Dive_Active_ViewModel(d)

@@ -275,4 +275,34 @@ Public Class DiveTests
         Assert.Equal(0.1, A.D.GetAPP_Settings.BottomReachedThreshold_Bar)
     End Sub
 
+    <Fact>
+    Public Sub NewDiveFromTheLastPlanning_StartsUnstarted_WithTheDiversResidualTime()
+        Dim dives As New ActiveDivesManager
+        Dim diver As New AxEmployee
+        Dim first = NewDive(120, 35)
+        ' The dive planning page records the planning it applies (SaveToDive); the dive then runs.
+        dives.LastPlanning = first.Outline.Planning
+        first.Outline.DiveStartedTime = Now.AddMinutes(-94)
+        first.Outline.MaxWaterDeltaP = 120 / Core.BarToFSWConverter
+        first.Outline.AscentStartedTime = Now.AddMinutes(-59)
+        first.Outline.SurfaceReachedTime = Now.AddMinutes(-50)
+        diver.SetValuesFrom(first)
+
+        ' The diver's next dive, as the active dives page makes it with PlanningOverwriteWithLast on.
+        Dim second As New AxDive(diver, New DiveProject("P1"), _folder)
+        second.Outline.ApplyNewPlanningTemplate(New PlanningTemplate(dives.LastPlanning, diver.GetRepetitiveDiveData, diver.GetDiverRiskFactorData))
+
+        Assert.False(second.Outline.DiveIsStarted)
+        Assert.Equal(Nothing, second.Outline.Planning.StartTime)
+        Assert.Equal(120.0, second.Outline.FirstLevel.Depth)
+        Assert.Equal(35.0, second.Outline.FirstLevel.TargetTime)
+        Assert.True(second.Outline.Planning.ScheduleEditor.ModRepetitive.IsRepetitiveActive)
+        ' On the planning page's copy of the dive, a risk factor entered computes the schedule again.
+        Dim row = second.Outline.SelectedDecoSchedule
+        Dim copy As New PlanningTemplate(second.Outline.Planning, Nothing, Nothing)
+        copy.ScheduleEditor.ModRiskFactors.Sedentary = diver.Sedentary
+        Dim again = copy.SelectedDecoSchedule
+        Assert.Equal((row.TableDepth, row.TableBottomTime, row.RepetitionGroup), (again.TableDepth, again.TableBottomTime, again.RepetitionGroup))
+    End Sub
+
 End Class
