@@ -893,6 +893,10 @@ namespace RenvoLor
             if (m_aDump != null)
                 Marshal.ReleaseComObject(m_aDump);
             m_aDump = null;
+            m_graph.RemoveFilter(m_vDump);
+            if (m_vDump != null)
+                Marshal.ReleaseComObject(m_vDump);
+            m_vDump = null;
 
             // Release graph components
             if (m_graph != null)
