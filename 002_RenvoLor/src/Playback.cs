@@ -439,6 +439,7 @@ namespace RenvoLor
 
         public int Resume()
         {
+            if (m_media == null) return -1;
             m_running = true;
             return m_media.Run();
         }
