@@ -26,7 +26,7 @@ namespace RenvoLor
                 byte[] bytes = new byte[size];
                 Marshal.Copy(bufferPointer, bytes, 0, size);
 
-                sampleEvent(bytes, size);
+                sampleEvent?.Invoke(bytes, size);
             }
 
             Marshal.ReleaseComObject(mediaSample);
