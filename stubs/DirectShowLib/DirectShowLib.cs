@@ -1,5 +1,5 @@
 // Stand-in for the Windows DirectShow wrapper DirectShowLib (not served on the package feed).
-// Plain types in the shapes RenvoLor (002) calls, nothing else. No filter or capture device is ever
+// Plain types in the shapes RenvoLor calls, nothing else. No filter or capture device is ever
 // found: the device lists are empty, and creating a filter graph or a filter fails as Windows does
 // when the class is not registered (COMException 0x80040154).
 using System;
