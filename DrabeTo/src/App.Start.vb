@@ -10,7 +10,7 @@ Partial Public Class App
     ''' </summary>
     Public Shared ReadOnly Property DBG As PageNavigator
         Get
-            Return A.D.Navigator
+            Return A.AppState.Navigator
         End Get
     End Property
 
@@ -26,11 +26,11 @@ Partial Public Class App
     ''' </summary>
     Private Async Sub App_Startup(sender As Object, e As StartupEventArgs) Handles Me.Startup
         Dim cfg As New Config
-        A.D.Settings = cfg
+        A.AppState.Settings = cfg
         cfg.LoadConfiguration()
 
         Dim nav As New PageNavigator
-        A.D.Navigator = nav
+        A.AppState.Navigator = nav
         Dim loading As New LoadingMenu_ViewModel
         nav.ShowWindow(loading)
 
@@ -49,7 +49,7 @@ Partial Public Class App
         Await StartVideo_Async(cfg, nav.WndMain)
 
         loading.ProgressText = cfg.Strings.Main_Menu_LoadingActiveDives
-        A.D.AtvDives = New ActiveDivesManager
+        A.AppState.AtvDives = New ActiveDivesManager
 
         loading.ProgressText = cfg.Strings.Main_Menu_ApplicationReady
         nav.ShowDiveMenu()
@@ -64,7 +64,7 @@ Partial Public Class App
     ''' the program.
     ''' </summary>
     Private Sub App_Exit(sender As Object, e As ExitEventArgs) Handles Me.Exit
-        If A.D.Settings IsNot Nothing Then A.D.Settings.SaveConfiguration()
+        If A.AppState.Settings IsNot Nothing Then A.AppState.Settings.SaveConfiguration()
         A.LocalStreamServer.StopServer()
         SensorsLibrary.SensorModule.SM_Close()
     End Sub

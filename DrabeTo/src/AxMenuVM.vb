@@ -36,7 +36,7 @@ Public MustInherit Class AxMenuVM
     ''' </summary>
     Public Overridable ReadOnly Property IsMenuTabs As Boolean
         Get
-            Return A.D.GetAPP_Settings.IsMenuTabs
+            Return A.AppState.GetAPP_Settings.IsMenuTabs
         End Get
     End Property
 

@@ -21,11 +21,11 @@ Public Class BusinessPage_Objects_ViewModel
         Get
             Select Case _Type
                 Case BusinessObjectTypes.Contact
-                    Return A.D.GetAPP_Settings.Strings.Business_Contacts_Pagename
+                    Return A.AppState.GetAPP_Settings.Strings.Business_Contacts_Pagename
                 Case BusinessObjectTypes.Location
-                    Return A.D.GetAPP_Settings.Strings.Business_Locations_Pagename
+                    Return A.AppState.GetAPP_Settings.Strings.Business_Locations_Pagename
                 Case Else
-                    Return A.D.GetAPP_Settings.Strings.Business_Employees_Pagename
+                    Return A.AppState.GetAPP_Settings.Strings.Business_Employees_Pagename
             End Select
         End Get
     End Property
@@ -121,7 +121,7 @@ Public Class BusinessPage_Objects_ViewModel
     ''' An object without its name is refused with the business module's message.
     ''' </summary>
     Private Sub SaveObject()
-        Dim strings = A.D.GetAPP_Settings.Strings
+        Dim strings = A.AppState.GetAPP_Settings.Strings
         Dim missing As String = Nothing
         Dim saved As Boolean
         Select Case _Type
@@ -151,7 +151,7 @@ Public Class BusinessPage_Objects_ViewModel
     End Sub
 
     Private Sub DeleteObject()
-        Dim Wnd As New Wnd_MsgBox(A.D.GetAPP_Settings.Strings.Dialog_DeleteItem, MbButtons.YesNo, My.Application.MainWindow)
+        Dim Wnd As New Wnd_MsgBox(A.AppState.GetAPP_Settings.Strings.Dialog_DeleteItem, MbButtons.YesNo, My.Application.MainWindow)
         Wnd.ShowDialog()
         If Wnd.Result <> MbResult.Yes Then Return
         Dim item As ISavable = GetObject(SelectedReference.ID)

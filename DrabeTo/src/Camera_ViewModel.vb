@@ -28,7 +28,7 @@ Public Class Camera_ViewModel
 
     Public ReadOnly Property Name As String
         Get
-            If Camera Is Nothing Then Return A.D.GetAPP_Settings.Strings.Video_Label_BlankCamera
+            If Camera Is Nothing Then Return A.AppState.GetAPP_Settings.Strings.Video_Label_BlankCamera
             Return Camera.DeviceName
         End Get
     End Property
@@ -44,7 +44,7 @@ Public Class Camera_ViewModel
 
     Public ReadOnly Property StreamButtonToolTip As String
         Get
-            If StreamPreview Then Return A.D.GetAPP_Settings.Strings.Video_Label_CurrentlyDisplayed
+            If StreamPreview Then Return A.AppState.GetAPP_Settings.Strings.Video_Label_CurrentlyDisplayed
             Return Name
         End Get
     End Property
@@ -81,7 +81,7 @@ Public Class Camera_ViewModel
     Private Sub TakeSnapshot()
         If Camera Is Nothing Then Exit Sub
         Dim taken As Date = Date.Now
-        Dim project = A.D.GetProject()?.MyProject
+        Dim project = A.AppState.GetProject()?.MyProject
         Dim folder As String = If(project Is Nothing, IO.Path.GetTempPath(), project.Path & project.Name & Globals.ImageFolderSuffix)
         IO.Directory.CreateDirectory(folder)
         Dim path As String = IO.Path.Combine(folder, taken.ToString("yyyy-MM-ddTHH-mm-ss") & "-" & Name & ".bmp")

@@ -690,8 +690,8 @@ Public Class Config
                     Next
                 End If
 
-                If A.D.GetAtvDives IsNot Nothing Then
-                    For Each v In A.D.GetAtvDives.ActiveDives
+                If A.AppState.GetAtvDives IsNot Nothing Then
+                    For Each v In A.AppState.GetAtvDives.ActiveDives
                         v.Dive.Outline.DecoTableManager.UnitIfUnspecified = _depthUnit
                     Next
                 End If

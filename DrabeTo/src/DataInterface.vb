@@ -27,14 +27,14 @@ Public Class DataInterface
 
     ''' <summary>
     ''' Opens the stores in rootpath and makes them the program's data; the project registry is
-    ''' handed to A.D before it is read, as reading a project may copy the current one.
+    ''' handed to A.AppState before it is read, as reading a project may copy the current one.
     ''' </summary>
     Friend Shared Function Initialize(rootpath As String) As DataInterface
         If Not rootpath.EndsWith(IO.Path.DirectorySeparatorChar) Then rootpath &= IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(rootpath)
         DataRootPath = rootpath
         Data = New DataInterface(rootpath)
-        A.D.Projects = Data.Projects
+        A.AppState.Projects = Data.Projects
         Data.Projects.Load()
         Return Data
     End Function

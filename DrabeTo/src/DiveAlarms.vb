@@ -32,7 +32,7 @@ Public Class DiveAlarms
     ''' </summary>
     Public Sub New(activedive As Boolean, unit As DepthUnit, Optional outline As DiveOutline = Nothing)
         _outline = outline
-        Dim cfg As Config = A.D.GetAPP_Settings
+        Dim cfg As Config = A.AppState.GetAPP_Settings
         Alarms.Add(New DiveAlarm(Me, DecoStatus.Stage1_dive_is_started, cfg.DiveStartedAction, cfg.DiveStartedThreshold_Bar, unit, activedive))
         Alarms.Add(New DiveAlarm(Me, DecoStatus.Stage2_bottom_is_reached, cfg.BottomReachedAction, cfg.BottomReachedThreshold_Bar, unit, activedive))
         Alarms.Add(New DiveAlarm(Me, DecoStatus.Stage3_dive_is_finished, cfg.BottomLeftAction, cfg.BottomLeftThreshold_Bar, unit, activedive))
@@ -43,7 +43,7 @@ Public Class DiveAlarms
     ''' Keeps the alarms' actions and thresholds in the settings.
     ''' </summary>
     Friend Sub CloseAlarms()
-        Dim cfg As Config = A.D.GetAPP_Settings
+        Dim cfg As Config = A.AppState.GetAPP_Settings
         cfg.DiveStartedAction = Alarms(0).Action
         cfg.DiveStartedThreshold_Bar = Alarms(0).Threshold_Bar
         cfg.BottomReachedAction = Alarms(1).Action

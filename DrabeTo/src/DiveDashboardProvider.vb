@@ -5,7 +5,7 @@
 Public Class DiveDashboardProvider
     Friend Shared Function GetDiveDashboard() As DashBoardUC3_View
         Dim db As New DashBoardUC3_View
-        Dim atv = A.D.GetAtvDives
+        Dim atv = A.AppState.GetAtvDives
         If atv IsNot Nothing Then
             Dim show = Sub()
                            db.Dive = atv.ActiveDives.FirstOrDefault

@@ -11,14 +11,14 @@ Public Class DiveUC_DiveDescription_ViewModel
     Public ReadOnly Property TempProject As DiveProject
 
     Public Sub New()
-        Dim p As DiveProject = A.D.GetProject.MyProject.DiveProject
+        Dim p As DiveProject = A.AppState.GetProject.MyProject.DiveProject
         TempProject = New DiveProject(p.ProjectID)
         TempProject.UpdateProject(p)
         TempProject.UpdateDive(p)
     End Sub
 
     Friend Sub ApplyChanges()
-        A.D.GetProject.MyProject.DiveProject.UpdateDive(TempProject)
+        A.AppState.GetProject.MyProject.DiveProject.UpdateDive(TempProject)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -13,7 +13,7 @@ Public Class DivePage_DataExport_ViewModel
 
     Public Overrides ReadOnly Property PageName As String
         Get
-            Return A.D.GetAPP_Settings.Strings.Business_EmployeesSubmenu_Title
+            Return A.AppState.GetAPP_Settings.Strings.Business_EmployeesSubmenu_Title
         End Get
     End Property
     Public ReadOnly Property Employees As ObservableCollection(Of AxEmployee_ViewModel)

@@ -8,7 +8,7 @@ Public Class DivePage_Project_ViewModel
 
     Public Overrides ReadOnly Property PageName As String
         Get
-            Return A.D.GetAPP_Settings.Strings.Dive_Project_Pagename
+            Return A.AppState.GetAPP_Settings.Strings.Dive_Project_Pagename
         End Get
     End Property
 
@@ -72,7 +72,7 @@ Public Class DivePage_Project_ViewModel
             _projecthidden = ProjectDescriptionVM.ProjectPanelHidden
         End If
         _divedescription = New DiveUC_DiveDescription_ViewModel
-        _projectdescription = New DiveUC_ProjectDescription_ViewModel(A.D.GetProject.MyProject.DiveProject, False, _companyhidden, _clienthidden, _projecthidden)
+        _projectdescription = New DiveUC_ProjectDescription_ViewModel(A.AppState.GetProject.MyProject.DiveProject, False, _companyhidden, _clienthidden, _projecthidden)
         ' Both properties are raised because they now point to new instances, and bindings must
         ' switch to them.
         NotifyPropertyChanged(NameOf(Me.ProjectDescriptionVM))
@@ -86,9 +86,9 @@ Public Class DivePage_Project_ViewModel
             ProjectDescriptionVM.TempProject.AppValidationRequested = ProjectDescriptionVM.TempProject.CheckValidProject
             ProjectDescriptionVM.Dispose()
             'Update DiveProject in Main Title Bar
-            A.D.GetProject.MyProject.DiveProject.UpdateProject(ProjectDescriptionVM.TempProject)
+            A.AppState.GetProject.MyProject.DiveProject.UpdateProject(ProjectDescriptionVM.TempProject)
             'Update active dive MyProjects (may be used for Autosets processing and Escape Strategies)
-            For Each atvdive As Dive_Active_ViewModel In A.D.GetAtvDives.ActiveDives
+            For Each atvdive As Dive_Active_ViewModel In A.AppState.GetAtvDives.ActiveDives
                 ' Every active dive receives the same temp project, so they all end up with the
                 ' same project data.
                 atvdive.Dive.UpdateProject(ProjectDescriptionVM.TempProject)
@@ -100,7 +100,7 @@ Public Class DivePage_Project_ViewModel
         If Not DiveDescriptionVM Is Nothing Then
             DiveDescriptionVM.Dispose()
             'Update DiveDescription in Main Title Bar
-            A.D.GetProject.MyProject.DiveProject.UpdateDive(DiveDescriptionVM.TempProject)
+            A.AppState.GetProject.MyProject.DiveProject.UpdateDive(DiveDescriptionVM.TempProject)
         End If
     End Sub
 End Class

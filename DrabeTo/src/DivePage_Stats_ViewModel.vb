@@ -9,7 +9,7 @@ Public Class DivePage_Stats_ViewModel
 
     Public Overrides ReadOnly Property PageName As String
         Get
-            Return A.D.GetAPP_Settings.Strings.Dive_StatisticalReports_Pagename
+            Return A.AppState.GetAPP_Settings.Strings.Dive_StatisticalReports_Pagename
         End Get
     End Property
 
@@ -20,7 +20,7 @@ Public Class DivePage_Stats_ViewModel
     End Sub
 
     Private Sub Export()
-        Dim prj As AxProject = A.D.GetProject.MyProject
+        Dim prj As AxProject = A.AppState.GetProject.MyProject
         If prj Is Nothing Then Return
         Dim sfd As New Microsoft.Win32.SaveFileDialog With {.DefaultExt = ".xlsx", .AddExtension = True}
         If sfd.ShowDialog() <> True Then Return

@@ -965,7 +965,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
                                                                Planning.DecoTableManager.Family, GVL.DecoSettings.DefaultDepthUnit, Planning.DecoTableManager.SelectedTable)
             Else
                 ExistingDiveVM.Dive.Outline.ApplyNewPlanningTemplate(Planning)
-                A.D.GetAtvDives.LastPlanning = ExistingDiveVM.Dive.Outline.Planning
+                A.AppState.GetAtvDives.LastPlanning = ExistingDiveVM.Dive.Outline.Planning
             End If
             ExistingDiveVM.Dive.LiveMeasurements.UpdateSampleRate()
 

@@ -1,6 +1,6 @@
 Imports System.Windows
 
-' Older names of the objects A.D holds, used by files of other generations of the program.
+' Older names of the objects A.AppState holds, used by files of other generations of the program.
 
 ''' <summary>
 ''' Settings and projects under their older names.
@@ -9,19 +9,19 @@ Partial Public NotInheritable Class Globals
 
     Public Shared ReadOnly Property Settings As Config
         Get
-            Return A.D.GetAPP_Settings
+            Return A.AppState.GetAPP_Settings
         End Get
     End Property
 
     Public Shared ReadOnly Property ProjectManager As ProjectManager
         Get
-            Return A.D.GetProject
+            Return A.AppState.GetProject
         End Get
     End Property
 
     Public Shared ReadOnly Property Main As ProjectManager
         Get
-            Return A.D.GetProject
+            Return A.AppState.GetProject
         End Get
     End Property
 
@@ -38,7 +38,7 @@ Public NotInheritable Class AppGlobals
 
     Public Shared ReadOnly Property Settings As Config
         Get
-            Return A.D.GetAPP_Settings
+            Return A.AppState.GetAPP_Settings
         End Get
     End Property
 
@@ -61,7 +61,7 @@ End Class
 Public NotInheritable Class DDMSystem
 
     Public Shared Function GetInstance() As Config
-        Return A.D.GetAPP_Settings
+        Return A.AppState.GetAPP_Settings
     End Function
 
 End Class
@@ -83,7 +83,7 @@ Public Module AppForwarders
     ''' </summary>
     Public ReadOnly Property gAxApp As Config
         Get
-            Return A.D.GetAPP_Settings
+            Return A.AppState.GetAPP_Settings
         End Get
     End Property
 
@@ -128,7 +128,7 @@ Public Module DecoModule
 
     Public ReadOnly Property Deco As Config
         Get
-            Return A.D.GetAPP_Settings
+            Return A.AppState.GetAPP_Settings
         End Get
     End Property
 
@@ -140,7 +140,7 @@ End Module
 Public NotInheritable Class AppData
 
     Public Shared Function Settings() As Config
-        Return A.D.GetAPP_Settings
+        Return A.AppState.GetAPP_Settings
     End Function
 
 End Class

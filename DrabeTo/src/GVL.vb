@@ -5,7 +5,7 @@
 Friend Module GVL
     Friend ReadOnly Property DecoSettings As Config
         Get
-            Return A.D.GetAPP_Settings
+            Return A.AppState.GetAPP_Settings
         End Get
     End Property
 

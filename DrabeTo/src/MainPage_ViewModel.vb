@@ -8,29 +8,29 @@ Public Class MainPage_ViewModel
 #Region " VIEWMODEL PROPERTIES "
     Public Overrides ReadOnly Property PageName As String
         Get
-            Return A.D.GetAPP_Settings.Strings.Main_Menu_Title
+            Return A.AppState.GetAPP_Settings.Strings.Main_Menu_Title
         End Get
     End Property
 
     ''' <summary>
-    ''' These properties read through A.D on every access and keep no copy. Each value reflects what
-    ''' A.D holds at that moment.
+    ''' These properties read through A.AppState on every access and keep no copy. Each value reflects what
+    ''' A.AppState holds at that moment.
     ''' </summary>
     Public ReadOnly Property Project As AxProject
         Get
-            Return A.D.GetProject.MyProject
+            Return A.AppState.GetProject.MyProject
         End Get
     End Property
 
     Public ReadOnly Property ExternalVideoMenu As Boolean
         Get
-            Return A.D.GetMainWindowVM.ExternalVideoMenu
+            Return A.AppState.GetMainWindowVM.ExternalVideoMenu
         End Get
     End Property
 
     Public ReadOnly Property IsFullScreen As Boolean
         Get
-            Return A.D.GetAPP_Settings.IsFullScreen
+            Return A.AppState.GetAPP_Settings.IsFullScreen
         End Get
     End Property
 #End Region
@@ -44,7 +44,7 @@ Public ReadOnly Property OpenDiveMenuCommand As System.Windows.Input.ICommand = 
 Public ReadOnly Property OpenArchivedDivesMenuCommand As System.Windows.Input.ICommand = New SimpleCommand(AddressOf OpenArchivedDivesMenu_Action)
 ''' <summary>
 ''' This command is enabled only while ExternalVideoMenu is False. Its enabled state is re-read from
-''' A.D each time the command is evaluated.
+''' A.AppState each time the command is evaluated.
 ''' </summary>
 Public ReadOnly Property OpenVideoMenuCommand As System.Windows.Input.ICommand = New ConditionalCommand(AddressOf OpenVideoMenu_Action, Function() Not ExternalVideoMenu, Me, aRes.Word_ExternalVideoPlayerApp)
 Public ReadOnly Property OpenBusinessMenuCommand As System.Windows.Input.ICommand = New SimpleCommand(AddressOf OpenBusinessMenu_Action)
@@ -58,28 +58,28 @@ Public ReadOnly Property CloseAppCommand As System.Windows.Input.ICommand = New 
 
 #Region "COMMANDS ACTIONS"
 Private Sub CloseApp_Action()
-    A.D.CloseApp
+    A.AppState.CloseApp
 End Sub
 Private Sub OpenFoldersMenu_Action()
-    A.D.GetMainWindowVM.OpenFoldersMenu
+    A.AppState.GetMainWindowVM.OpenFoldersMenu
 End Sub
 Private Sub OpenDiveMenu_Action()
-    A.D.GetMainWindowVM.OpenDiveMenu
+    A.AppState.GetMainWindowVM.OpenDiveMenu
 End Sub
 Private Sub OpenArchivedDivesMenu_Action()
-    A.D.GetMainWindowVM.OpenArchivedDivesMenu
+    A.AppState.GetMainWindowVM.OpenArchivedDivesMenu
 End Sub
 Private Sub OpenVideoMenu_Action()
-    A.D.GetMainWindowVM.OpenVideoMenu
+    A.AppState.GetMainWindowVM.OpenVideoMenu
 End Sub
 Private Sub OpenBusinessMenu_Action()
-    A.D.GetMainWindowVM.OpenBusinessMenu
+    A.AppState.GetMainWindowVM.OpenBusinessMenu
 End Sub
 Private Sub OpenSensorsMenu_Action()
-    A.D.GetMainWindowVM.OpenSensorsMenu
+    A.AppState.GetMainWindowVM.OpenSensorsMenu
 End Sub
 Private Sub OpenOptionsMenu_Action()
-    A.D.GetMainWindowVM.OpenOptionsMenu
+    A.AppState.GetMainWindowVM.OpenOptionsMenu
 End Sub
 #End Region
 

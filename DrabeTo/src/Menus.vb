@@ -17,7 +17,7 @@ Public Class ArchivedDivesMenu_ViewModel
 
     Public Overrides ReadOnly Property PageName As String
         Get
-            Return A.D.GetAPP_Settings.Strings.ArchivedDives_Menu_Title
+            Return A.AppState.GetAPP_Settings.Strings.ArchivedDives_Menu_Title
         End Get
     End Property
 
@@ -36,7 +36,7 @@ Public Class BusinessMenu_ViewModel
 
     Public Overrides ReadOnly Property PageName As String
         Get
-            Return A.D.GetAPP_Settings.Strings.Business_Menu_Title
+            Return A.AppState.GetAPP_Settings.Strings.Business_Menu_Title
         End Get
     End Property
 
@@ -58,7 +58,7 @@ Public Class OptionsMenu_ViewModel
 
     Public Overrides ReadOnly Property PageName As String
         Get
-            Return A.D.GetAPP_Settings.Strings.Options_Menu_Title
+            Return A.AppState.GetAPP_Settings.Strings.Options_Menu_Title
         End Get
     End Property
 

@@ -15,7 +15,7 @@ Public Class OptionsPage_License_ViewModel
 
     Public Overrides ReadOnly Property PageName As String
         Get
-            Return A.D.GetAPP_Settings.Strings.Options_License_Pagename
+            Return A.AppState.GetAPP_Settings.Strings.Options_License_Pagename
         End Get
     End Property
 
@@ -79,12 +79,12 @@ Public Class OptionsPage_License_ViewModel
     ''' Stores the key when the licence module accepts it, and saves the settings so that it is kept.
     ''' </summary>
     Private Sub AddLicense_Action()
-        Dim strings = A.D.GetAPP_Settings.Strings
+        Dim strings = A.AppState.GetAPP_Settings.Strings
         Select Case LicenseModule.LM_AddLicense(NewKey)
             Case LicenseResult.AddedSuccessfully
                 _message = strings.Dialog_LicenseModule_AddedSuccessfully
                 SensorsLibrary.SensorModule.SM_Unlocked_Lorrotro = LicenseModule.LM_Unlocked_Lorrotro
-                A.D.GetAPP_Settings.SaveConfiguration(True)
+                A.AppState.GetAPP_Settings.SaveConfiguration(True)
                 UpdatePage()
             Case LicenseResult.KeyExisting
                 _message = strings.Dialog_LicenseModule_KeyExisting

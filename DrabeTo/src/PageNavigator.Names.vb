@@ -19,7 +19,7 @@ End Class
 Public NotInheritable Class VideoControlerSingleton
 
     Public Shared Function GetInstance() As PageNavigator
-        Return A.D.Navigator
+        Return A.AppState.Navigator
     End Function
 
 End Class

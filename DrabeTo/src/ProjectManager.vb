@@ -75,7 +75,7 @@ Public Class ProjectManager
     ''' </summary>
     Public Function ConfirmProjectChange(p As AxProject_ViewModel) As Boolean
         If p Is Nothing Then Return False
-        If A.D.GetAtvDives.ActiveDives.Count = 0 Then Return True
+        If A.AppState.GetAtvDives.ActiveDives.Count = 0 Then Return True
         Dim Wnd As New Wnd_MsgBox(Globals.Settings.Strings.Dialog_ContinueAnyway, MbButtons.YesNo, My.Application.MainWindow)
         Wnd.ShowDialog()
         Return Wnd.Result = MbResult.Yes

@@ -72,7 +72,7 @@ Public Module Tx
 
     Public ReadOnly Property Strings As ILanguageStrings
         Get
-            Return A.D.GetAPP_Settings.Strings
+            Return A.AppState.GetAPP_Settings.Strings
         End Get
     End Property
 
@@ -97,7 +97,7 @@ Public Module LocalStrings
 
     Private ReadOnly Property Settings As Config
         Get
-            Return A.D.GetAPP_Settings
+            Return A.AppState.GetAPP_Settings
         End Get
     End Property
 

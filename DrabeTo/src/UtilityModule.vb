@@ -309,7 +309,7 @@ Public Class FileFolderUtilities
         Dim fix_dlg As New Windows.Forms.OpenFileDialog With {.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Personal), .ValidateNames = True, .CheckFileExists = True, .CheckPathExists = True}
 
         If String.IsNullOrWhiteSpace(filters) Then
-            fix_dlg.Filter = A.D.B().Strings.Dialog_ImageChooseFiles_Desc & aaa.ado.Text5131()
+            fix_dlg.Filter = A.AppState.GetAPP_Settings.Strings.Dialog_ImageChooseFiles_Desc & aaa.ado.Text5131()
         Else
             fix_dlg.Filter = filters
         End If
@@ -432,9 +432,9 @@ Friend Module LocalStreamServer
                 Return
             End If
 
-            If Not String.IsNullOrWhiteSpace(D.B().ServerUsername) Or Not String.IsNullOrWhiteSpace(D.B().ServerPassword) Then
+            If Not String.IsNullOrWhiteSpace(AppState.GetAPP_Settings.ServerUsername) Or Not String.IsNullOrWhiteSpace(AppState.GetAPP_Settings.ServerPassword) Then
                 Dim lpass1 As String =
-                Convert.ToBase64String(Encoding.UTF8.GetBytes(D.B().ServerUsername & aaa.ado.Text6013() & D.B().ServerPassword))
+                Convert.ToBase64String(Encoding.UTF8.GetBytes(AppState.GetAPP_Settings.ServerUsername & aaa.ado.Text6013() & AppState.GetAPP_Settings.ServerPassword))
 
                 If Not sstr1(3).Contains(aaa.ado.Text6014() & lpass1) Then
                     SendResponseHeader(binary_client, aaa.ado.Text6007(), aaa.ado.Text6012(), 0)

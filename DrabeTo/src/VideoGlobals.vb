@@ -63,7 +63,7 @@ Public Module VideoGlobals
     ''' </summary>
     Friend ReadOnly Property aDB As Config
         Get
-            Return A.D.GetAPP_Settings
+            Return A.AppState.GetAPP_Settings
         End Get
     End Property
 

@@ -1,7 +1,7 @@
 Imports System.Windows.Input
 
 ''' <summary>
-''' The main window's page and the menus it opens, through the navigator (A.D.Navigator).
+''' The main window's page and the menus it opens, through the navigator (A.AppState.Navigator).
 ''' </summary>
 Partial Public Class WndMain_ViewModel
 
@@ -10,13 +10,13 @@ Partial Public Class WndMain_ViewModel
     ''' </summary>
     Public ReadOnly Property CurrentPage As IPage
         Get
-            Return A.D.Navigator.CurrentPage
+            Return A.AppState.Navigator.CurrentPage
         End Get
     End Property
 
     Public ReadOnly Property CanNavigateBack As Boolean
         Get
-            Return A.D.Navigator.CanNavigateBack
+            Return A.AppState.Navigator.CanNavigateBack
         End Get
     End Property
 
@@ -25,12 +25,12 @@ Partial Public Class WndMain_ViewModel
     ''' </summary>
     Public ReadOnly Property ExternalVideoMenu As Boolean
         Get
-            Return A.D.Navigator.ExternalVideoMenu
+            Return A.AppState.Navigator.ExternalVideoMenu
         End Get
     End Property
 
-    Public ReadOnly Property BackCommand As ICommand = New SimpleCommand(Sub(p) A.D.Navigator.NavigateBack())
-    Public ReadOnly Property HomeCommand As ICommand = New SimpleCommand(Sub(p) A.D.Navigator.NavigateMainMenu())
+    Public ReadOnly Property BackCommand As ICommand = New SimpleCommand(Sub(p) A.AppState.Navigator.NavigateBack())
+    Public ReadOnly Property HomeCommand As ICommand = New SimpleCommand(Sub(p) A.AppState.Navigator.NavigateMainMenu())
 
     ''' <summary>
     ''' Called by the navigator after it changed the page.
@@ -54,42 +54,42 @@ Partial Public Class WndMain_ViewModel
     End Sub
 
     Friend Sub OpenFoldersMenu()
-        A.D.Navigator.NavigateMain(New FoldersMenu_ViewModel)
+        A.AppState.Navigator.NavigateMain(New FoldersMenu_ViewModel)
     End Sub
 
     Friend Sub OpenDiveMenu()
-        A.D.Navigator.NavigateDive()
+        A.AppState.Navigator.NavigateDive()
     End Sub
 
     Friend Sub OpenArchivedDivesMenu()
-        A.D.Navigator.NavigateMain(New ArchivedDivesMenu_ViewModel)
+        A.AppState.Navigator.NavigateMain(New ArchivedDivesMenu_ViewModel)
     End Sub
 
     Friend Sub OpenVideoMenu()
-        A.D.Navigator.NavigateVideo()
+        A.AppState.Navigator.NavigateVideo()
     End Sub
 
     Friend Sub OpenBusinessMenu()
-        A.D.Navigator.NavigateMain(New BusinessMenu_ViewModel)
+        A.AppState.Navigator.NavigateMain(New BusinessMenu_ViewModel)
     End Sub
 
     Friend Sub OpenSensorsMenu()
-        A.D.Navigator.NavigateMain(New SensorsMenu_ViewModel)
+        A.AppState.Navigator.NavigateMain(New SensorsMenu_ViewModel)
     End Sub
 
     Friend Sub OpenOptionsMenu()
-        A.D.Navigator.NavigateMain(New OptionsMenu_ViewModel)
+        A.AppState.Navigator.NavigateMain(New OptionsMenu_ViewModel)
     End Sub
 
     ''' <summary>
     ''' Moves the video menu into its own window.
     ''' </summary>
     Friend Sub OpenVideoWindow()
-        A.D.Navigator.NavigateVideoExternal()
+        A.AppState.Navigator.NavigateVideoExternal()
     End Sub
 
     Friend Sub GoToDiveMenu()
-        A.D.Navigator.NavigateDive()
+        A.AppState.Navigator.NavigateDive()
     End Sub
 
 End Class

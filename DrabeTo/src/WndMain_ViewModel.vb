@@ -17,7 +17,7 @@ Partial Public Class WndMain_ViewModel
     ''' </summary>
     Public ReadOnly Property Strings As ILanguageStrings
         Get
-            Return A.D.GetAPP_Settings.Strings
+            Return A.AppState.GetAPP_Settings.Strings
         End Get
     End Property
 
@@ -36,7 +36,7 @@ Partial Public Class WndMain_ViewModel
 
     Public ReadOnly Property IsMenuTabs As Boolean
         Get
-            Return A.D.GetAPP_Settings IsNot Nothing AndAlso A.D.GetAPP_Settings.IsMenuTabs
+            Return A.AppState.GetAPP_Settings IsNot Nothing AndAlso A.AppState.GetAPP_Settings.IsMenuTabs
         End Get
     End Property
 
@@ -54,7 +54,7 @@ Partial Public Class WndMain_ViewModel
     End Property
 
     Public Sub New()
-        If A.D.GetAPP_Settings IsNot Nothing Then _isFullScreen = A.D.GetAPP_Settings.IsFullScreen
+        If A.AppState.GetAPP_Settings IsNot Nothing Then _isFullScreen = A.AppState.GetAPP_Settings.IsFullScreen
     End Sub
 
 End Class

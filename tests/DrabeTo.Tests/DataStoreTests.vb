@@ -210,7 +210,7 @@ Public Class EmployeeExportTests
 End Class
 
 ''' <summary>
-''' Tests that open the program's data as the start does (DataInterface, A.D).
+''' Tests that open the program's data as the start does (DataInterface, A.AppState).
 ''' </summary>
 Public Class ProgramData
     ''' <summary>
@@ -218,9 +218,9 @@ Public Class ProgramData
     ''' WPF, so the settings are an uninitialized Config.
     ''' </summary>
     Public Shared Function Open(folder As DataFolder) As DataInterface
-        If A.D.GetAPP_Settings Is Nothing Then A.D.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
-        A.D.Settings.ProjectRootPath = folder.Path
-        A.D.Settings.LogExportPath = folder.Path
+        If A.AppState.GetAPP_Settings Is Nothing Then A.AppState.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
+        A.AppState.Settings.ProjectRootPath = folder.Path
+        A.AppState.Settings.LogExportPath = folder.Path
         Return DataInterface.Initialize(folder.Path)
     End Function
 End Class
@@ -253,13 +253,13 @@ Public Class ProjectStoreTests
             Assert.Equal("Inspection", back.DiveProject.TasksDescription)
 
             vm.SetProjectAsCurrent()
-            Assert.Same(p, A.D.GetProject.MyProject)
+            Assert.Same(p, A.AppState.GetProject.MyProject)
             Assert.True(vm.Current)
             Assert.Equal(p.ID, ProgramData.Open(folder).Projects.MyProject.ID)
 
-            Assert.True(A.D.GetProject.RemoveProject(first))
+            Assert.True(A.AppState.GetProject.RemoveProject(first))
             Assert.Equal({p.ID}, New XmlFile_AxProjects(folder.Path).GetReferences().Select(Function(r) r.ID))
-            Assert.False(A.D.GetProject.RemoveProject(first))
+            Assert.False(A.AppState.GetProject.RemoveProject(first))
         End Using
     End Sub
 

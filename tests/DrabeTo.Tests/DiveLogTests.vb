@@ -7,7 +7,7 @@ Friend Module ReportDives
 
     Friend Function NewDive(firstname As String, depth As Double, bottomtime As Double, folder As String) As AxDive
         ' Config's constructor needs WPF (not on Mono): the settings at their field defaults.
-        If A.D.GetAPP_Settings Is Nothing Then A.D.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
+        If A.AppState.GetAPP_Settings Is Nothing Then A.AppState.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
         Dim diver As New AxEmployee With {.FirstName = firstname, .LastName = "Diver"}
         Dim d As New AxDive(diver, New DiveProject(Guid.NewGuid.ToString), folder)
         d.Outline.ApplyNewPlanningTemplate(New PlanningTemplate(TableFamily.USN, DepthUnit.FSW, depth, bottomtime, 1))

@@ -17,7 +17,7 @@ Public Class DiveTests
         HiddenTable.Fill()
         ' Config's constructor installs WPF resources, which Mono does not have: the readings take
         ' the settings object with its fields at their defaults, as before the start loads them.
-        If A.D.GetAPP_Settings Is Nothing Then A.D.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
+        If A.AppState.GetAPP_Settings Is Nothing Then A.AppState.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
         Directory.CreateDirectory(_folder)
     End Sub
 
@@ -82,7 +82,7 @@ Public Class DiveTests
 
         ' A bailout value is stamped with the bailout pressure unit of the settings.
         page.AddBailoutCommand.Execute(Nothing)
-        Assert.Equal(A.D.GetAPP_Settings.BailoutPressureUnit.ToString, d.BailoutValues.Single.Value2)
+        Assert.Equal(A.AppState.GetAPP_Settings.BailoutPressureUnit.ToString, d.BailoutValues.Single.Value2)
         Assert.Same(d.BailoutValues.Single.Value2, page.BailoutVMs.Single.Value2)
 
         ' A locked page keeps the text as it is.
@@ -115,13 +115,13 @@ Public Class DiveTests
 
     <Fact>
     Public Sub ProjectPage_Closed_PushesTheDescriptionIntoTheProjectAndTheActiveDives()
-        Dim oldProjects = A.D.Projects, oldDives = A.D.AtvDives
+        Dim oldProjects = A.AppState.Projects, oldDives = A.AppState.AtvDives
         Try
             Dim pm As New ProjectManager(New XmlFile_AxProjects(_folder))
-            A.D.Projects = pm
+            A.AppState.Projects = pm
             pm.SetCurrent(pm.AddProject(New AxProject("Pier", _folder, False, False), False))
             Dim dives As New ActiveDivesManager
-            A.D.AtvDives = dives
+            A.AppState.AtvDives = dives
             Dim running = dives.NewDive(NewDive(60, 30))
 
             Dim page As New DivePage_Project_ViewModel(Nothing)
@@ -133,8 +133,8 @@ Public Class DiveTests
             Assert.Equal("Pier repair", running.Dive.Project.ProjectDescription)
             dives.Remove(running)
         Finally
-            A.D.Projects = oldProjects
-            A.D.AtvDives = oldDives
+            A.AppState.Projects = oldProjects
+            A.AppState.AtvDives = oldDives
         End Try
     End Sub
 
@@ -175,7 +175,7 @@ Public Class DiveTests
     ''' the settings object the tests hold).
     ''' </summary>
     Private Shared Sub SetThresholds(started As DiveThresholdActions, bottom As DiveThresholdActions, left As DiveThresholdActions, surface As DiveThresholdActions)
-        Dim cfg = A.D.GetAPP_Settings
+        Dim cfg = A.AppState.GetAPP_Settings
         cfg.DiveStartedThreshold_Bar = 0.15 : cfg.DiveStartedAction = started
         cfg.BottomReachedThreshold_Bar = 0.1 : cfg.BottomReachedAction = bottom
         cfg.BottomLeftThreshold_Bar = 0.2 : cfg.BottomLeftAction = left
@@ -270,9 +270,9 @@ Public Class DiveTests
         presets.Alarms(3).Action = DiveThresholdActions.AutomaticAction
         presets.CloseAlarms()
 
-        Assert.Equal(10 / Core.BarToFSWConverter, A.D.GetAPP_Settings.DiveStartedThreshold_Bar, 6)
-        Assert.Equal(DiveThresholdActions.AutomaticAction, A.D.GetAPP_Settings.SurfaceReachedAction)
-        Assert.Equal(0.1, A.D.GetAPP_Settings.BottomReachedThreshold_Bar)
+        Assert.Equal(10 / Core.BarToFSWConverter, A.AppState.GetAPP_Settings.DiveStartedThreshold_Bar, 6)
+        Assert.Equal(DiveThresholdActions.AutomaticAction, A.AppState.GetAPP_Settings.SurfaceReachedAction)
+        Assert.Equal(0.1, A.AppState.GetAPP_Settings.BottomReachedThreshold_Bar)
     End Sub
 
     <Fact>

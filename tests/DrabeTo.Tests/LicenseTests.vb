@@ -13,8 +13,8 @@ Public Class LicenseTests
     ''' without it and given the English strings the constructor would give them.
     ''' </summary>
     Private Shared Sub UseSettings()
-        If A.D.GetAPP_Settings Is Nothing Then A.D.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
-        If A.D.GetAPP_Settings.Strings Is Nothing Then GetType(Config).GetField("_strings", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(A.D.GetAPP_Settings, New LanguageStrings)
+        If A.AppState.GetAPP_Settings Is Nothing Then A.AppState.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
+        If A.AppState.GetAPP_Settings.Strings Is Nothing Then GetType(Config).GetField("_strings", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(A.AppState.GetAPP_Settings, New LanguageStrings)
     End Sub
 
     <Fact>
@@ -27,7 +27,7 @@ Public Class LicenseTests
         Assert.Empty(page.NewLicense.ActiveOptions)
         page.AddLicenseCommand.Execute(Nothing)
 
-        Assert.Equal(A.D.GetAPP_Settings.Strings.Dialog_LicenseModule_KeyInvalid, page.Message)
+        Assert.Equal(A.AppState.GetAPP_Settings.Strings.Dialog_LicenseModule_KeyInvalid, page.Message)
         Assert.NotEmpty(page.Message)
         Assert.Empty(LicenseModule.LM_StoredLicenses)
         page.UpdatePage()

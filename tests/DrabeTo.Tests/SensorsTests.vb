@@ -14,9 +14,9 @@ Public Class SensorsTests
     ''' </summary>
     Friend Shared Sub DefaultSettings()
         SyncLock GetType(SensorsTests)
-            If A.D.GetAPP_Settings Is Nothing Then A.D.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
-            If A.D.GetAPP_Settings.Strings Is Nothing Then
-                GetType(Config).GetField("_strings", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(A.D.GetAPP_Settings, New LanguageStrings)
+            If A.AppState.GetAPP_Settings Is Nothing Then A.AppState.Settings = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Config)), Config)
+            If A.AppState.GetAPP_Settings.Strings Is Nothing Then
+                GetType(Config).GetField("_strings", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(A.AppState.GetAPP_Settings, New LanguageStrings)
             End If
         End SyncLock
         Start()

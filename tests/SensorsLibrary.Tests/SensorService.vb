@@ -3,7 +3,7 @@ Imports System.Threading
 Imports System.Windows.Threading
 
 ' The test classes of the assemblies that run the sensor service share its module state
-' (SM_* lists, DS.*), the program's data (A.D) and the threads' default culture: they run one
+' (SM_* lists, DS.*), the program's data (A.AppState) and the threads' default culture: they run one
 ' after another.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 

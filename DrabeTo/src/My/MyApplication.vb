@@ -22,13 +22,13 @@ Namespace My
         ''' </summary>
         Public ReadOnly Property Strings As ILanguageStrings
             Get
-                Return A.D.GetAPP_Settings.Strings
+                Return A.AppState.GetAPP_Settings.Strings
             End Get
         End Property
 
         Public ReadOnly Property TimeFormat As String
             Get
-                Return A.D.GetAPP_Settings.TimeFormat
+                Return A.AppState.GetAPP_Settings.TimeFormat
             End Get
         End Property
 

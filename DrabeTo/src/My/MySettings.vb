@@ -139,31 +139,31 @@ Namespace My
 
         Public ReadOnly Property DateFormat As String
             Get
-                Return A.D.GetAPP_Settings.DateFormat
+                Return A.AppState.GetAPP_Settings.DateFormat
             End Get
         End Property
 
         Public ReadOnly Property TimeFormat As String
             Get
-                Return A.D.GetAPP_Settings.TimeFormat
+                Return A.AppState.GetAPP_Settings.TimeFormat
             End Get
         End Property
 
         Public ReadOnly Property DefaultDepthUnit As DepthUnit
             Get
-                Return A.D.GetAPP_Settings.DefaultDepthUnit
+                Return A.AppState.GetAPP_Settings.DefaultDepthUnit
             End Get
         End Property
 
         Public ReadOnly Property TemperatureUnit As TemperatureUnit
             Get
-                Return A.D.GetAPP_Settings.TemperatureUnit
+                Return A.AppState.GetAPP_Settings.TemperatureUnit
             End Get
         End Property
 
         Public ReadOnly Property Strings As ILanguageStrings
             Get
-                Return A.D.GetAPP_Settings.Strings
+                Return A.AppState.GetAPP_Settings.Strings
             End Get
         End Property
 
@@ -181,7 +181,7 @@ Namespace My
         ''' <summary>The settings under their older name.</summary>
         Friend ReadOnly Property DaltanorBase As Config
             Get
-                Return A.D.GetAPP_Settings
+                Return A.AppState.GetAPP_Settings
             End Get
         End Property
 

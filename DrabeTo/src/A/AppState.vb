@@ -4,10 +4,10 @@ Namespace Global.A
 
     ''' <summary>
     ''' The program's state as the start sequence builds it: the settings, the projects, the active
-    ''' dives and (D.Navigation.vb) the navigator with the main window. Older names of the same
+    ''' dives and (AppState.Navigation.vb) the navigator with the main window. Older names of the same
     ''' objects (Globals, AppGlobals, DDMSystem, gAx*, My.DaltanorBase) forward here.
     ''' </summary>
-    Partial Public NotInheritable Class D
+    Partial Public NotInheritable Class AppState
 
         Friend Shared Settings As Config
         Friend Shared Projects As ProjectManager
@@ -15,13 +15,6 @@ Namespace Global.A
         Friend Shared AtvDives As ActiveDivesManager
 
         Public Shared Function GetAPP_Settings() As Config
-            Return Settings
-        End Function
-
-        ''' <summary>
-        ''' The settings under their short name.
-        ''' </summary>
-        Public Shared Function B() As Config
             Return Settings
         End Function
 

@@ -3,7 +3,7 @@ Imports System.Windows
 
 Namespace Global.A
 
-    Partial Public NotInheritable Class D
+    Partial Public NotInheritable Class AppState
 
         ''' <summary>The navigator that owns the main window and the video window.</summary>
         Friend Shared Navigator As PageNavigator
