@@ -134,11 +134,11 @@ namespace RenvoLor
             else
             {
                 m_vDecoder = new LAVVideoDecoder() as IBaseFilter;
-                var csv = m_vDecoder as ILAVVideoSettings;
+                var lavSettings = m_vDecoder as ILAVVideoSettings;
                 // Runtime configuration keeps these settings on this filter instance instead of
                 // reading or writing LAV's stored user settings.
-                csv.SetRuntimeConfig(true);
-                csv.SetTrayIcon(false);
+                lavSettings.SetRuntimeConfig(true);
+                lavSettings.SetTrayIcon(false);
                 var eHA = LAVHWAccel.HWAccel_None;
                 switch (m_accel)
                 {
@@ -157,7 +157,7 @@ namespace RenvoLor
                         eHA = LAVHWAccel.HWAccel_None;
                         break;
                 }
-                csv.SetHWAccel(eHA);
+                lavSettings.SetHWAccel(eHA);
             }
             m_graph.AddFilter(m_vDecoder, "Video Decoder");
         }
@@ -331,7 +331,7 @@ namespace RenvoLor
                     AMMediaType[] type = new AMMediaType[1];
                     // Only the first WAVEFORMATEX media type on the pin decides the decoder; the
                     // loop stops there even if its tag is unknown.
-                    while (pEnum.Next(1, type, IntPtr.Zero) == 0)
+                    while (pEnum.Next(1, type, IntPtr.Zero) == WinSDK.S_OK)
                     {
                         if (type[0].formatType == FormatType.WaveEx)
                         {
@@ -474,7 +474,7 @@ namespace RenvoLor
                 {
                     bool found = false;
                     AMMediaType[] type = new AMMediaType[1];
-                    while (pEnum.Next(1, type, IntPtr.Zero) == 0)
+                    while (pEnum.Next(1, type, IntPtr.Zero) == WinSDK.S_OK)
                     {
                         if (type[0].formatType == FormatType.WaveEx)
                         {
@@ -552,15 +552,15 @@ namespace RenvoLor
                 return false;
 
             IMediaEventEx media = m_graph as IMediaEventEx;
-            int i = 0;
+            int i = WinSDK.S_OK;
             // Drains the event queue with a 20 ms wait per call; GetEvent returns non-zero once
             // the queue is empty, which ends the loop.
-            while (i == 0)
+            while (i == WinSDK.S_OK)
             {
                 EventCode code;
                 IntPtr p1, p2;
                 i = media.GetEvent(out code, out p1, out p2, 20);
-                if (i == 0)
+                if (i == WinSDK.S_OK)
                 {
                     // Event parameters are freed before the code is tested; every other event code
                     // is discarded.
@@ -789,8 +789,8 @@ namespace RenvoLor
                 // Running counts as failure. Other success codes are returned with the running
                 // flag set.
                 hr = m_media.GetState(3000, out state);
-                if (hr == 0 && state != FilterState.Running)
-                    return -1;
+                if (hr == WinSDK.S_OK && state != FilterState.Running)
+                    return (int)ErrorType.Unspecified;
                 m_previewRunning = true;
             }
             return hr;
@@ -815,8 +815,8 @@ namespace RenvoLor
             {
                 FilterState state;
                 hr = m_media.GetState(3000, out state);
-                if (hr == 0 && state != FilterState.Running)
-                    return -1;
+                if (hr == WinSDK.S_OK && state != FilterState.Running)
+                    return (int)ErrorType.Unspecified;
                 m_previewRunning = true;
                 m_recordRunning = true;
             }
@@ -951,8 +951,7 @@ namespace RenvoLor
             {
                 int hr = m_vQualProp.get_AvgFrameRate(out int temp1);
                 // The renderer reports frames per second times 100; e.g. 2997 becomes 29.97.
-                var temp = temp1 / 100F;
-                value = temp;
+                value = temp1 / 100F;
                 return hr;
             }
             return -1;
@@ -993,19 +992,17 @@ namespace RenvoLor
 
         public int SetSource(string src)
         {
-            // -3 is ErrorType.Running.
             if (m_previewRunning)
-                return -3;
+                return (int)ErrorType.Running;
             m_src = src;
             return 0;
         }
 
         public int RegisterAudioCallback(SampleGrabberCB.callback cb)
         {
-            // -2 is ErrorType.NotRunning: the audio grabber exists only after a start on a stream
-            // with an audio pin.
+            // The audio grabber exists only after a start on a stream with an audio pin.
             if (m_aISample == null)
-                return -2;
+                return (int)ErrorType.NotRunning;
             if (cb != null)
             {
                 m_aCallback = new SampleGrabberCB();

@@ -421,12 +421,11 @@ namespace RenvoLor
             if (m_running) return -3;
 
             m_file = file;
-            int hResult = -1;
             if (m_file.EndsWith(".mp4") || m_file.EndsWith(".mov") || m_file.EndsWith(".m4v"))
                 return BuildDecodeGraph(Container.MP4);
             else if (m_file.EndsWith(".ts") || m_file.EndsWith(".mts") || m_file.EndsWith(".m2ts"))
                 return BuildDecodeGraph(Container.MPEGTS);
-            return hResult;
+            return -1;
         }
 
         public int Pause()

@@ -884,12 +884,12 @@ namespace RenvoLor
             m_vFilt = (IMediaFilter)m_vGraph;
 
             short bitDepth = 24;
-            short uycvBitDepth = 16;
+            short uyvyBitDepth = 16;
             // Example: 720 x 480 x 24 / 8 = 1,036,800 bytes. The uncompressed size is used as the
             // sample size even for compressed types.
             int imageSize = m_vWidth * m_vHeight * bitDepth / 8;
             // UYVY packs 2 bytes per pixel. Example: 720 x 480 x 16 / 8 = 691,200 bytes.
-            int uycvRawSize = m_vWidth * m_vHeight * uycvBitDepth / 8;
+            int uyvyRawSize = m_vWidth * m_vHeight * uyvyBitDepth / 8;
 
 
             var mjpgSubtype = MediaSubType.MJPG.ToByteArray();
@@ -928,10 +928,10 @@ namespace RenvoLor
             mjpg.formatPtr = Marshal.AllocCoTaskMem(mjpg.formatSize);
             Marshal.StructureToPtr(mjpgVideo, mjpg.formatPtr, false);
 
-            var uycvSubtype = MediaSubType.UYVY.ToByteArray();
-            int uycvCode = uycvSubtype[0] + (uycvSubtype[1] << 8) + (uycvSubtype[2] << 16) + (uycvSubtype[3] << 24);
+            var uyvySubtype = MediaSubType.UYVY.ToByteArray();
+            int uyvyCode = uyvySubtype[0] + (uyvySubtype[1] << 8) + (uyvySubtype[2] << 16) + (uyvySubtype[3] << 24);
 
-            VideoInfoHeader uycvVideo = new()
+            VideoInfoHeader uyvyVideo = new()
             {
                 AvgTimePerFrame = 10000000 / m_framerate,
                 BmiHeader = new BitmapInfoHeader()
@@ -940,22 +940,22 @@ namespace RenvoLor
                     Width = m_vWidth,
                     Height = m_vHeight,
                     Planes = 1,
-                    BitCount = uycvBitDepth,
-                    Compression = uycvCode,
-                    ImageSize = uycvRawSize
+                    BitCount = uyvyBitDepth,
+                    Compression = uyvyCode,
+                    ImageSize = uyvyRawSize
                 }
             };
-            var uycv = new AMMediaType()
+            var uyvy = new AMMediaType()
             {
                 majorType = MediaType.Video,
                 formatType = FormatType.VideoInfo,
                 subType = MediaSubType.UYVY,
-                formatSize = Marshal.SizeOf<VideoInfoHeader>(uycvVideo),
+                formatSize = Marshal.SizeOf<VideoInfoHeader>(uyvyVideo),
                 fixedSizeSamples = true,
-                sampleSize = uycvRawSize
+                sampleSize = uyvyRawSize
             };
-            uycv.formatPtr = Marshal.AllocCoTaskMem(uycv.formatSize);
-            Marshal.StructureToPtr(uycvVideo, uycv.formatPtr, false);
+            uyvy.formatPtr = Marshal.AllocCoTaskMem(uyvy.formatSize);
+            Marshal.StructureToPtr(uyvyVideo, uyvy.formatPtr, false);
 
             // The S2253 preview uses the "Capture A" device. The S2263 has one video device for
             // both uses.
@@ -1022,7 +1022,7 @@ namespace RenvoLor
             {
                 IPin pCaptureOut = DsFindPin.ByDirection(m_vCapture, PinDirection.Output, 0)!;
                 IPin pDecoderIn = DsFindPin.ByDirection(m_vDecoder, PinDirection.Input, 0)!;
-                m_vGraph.ConnectDirect(pCaptureOut, pDecoderIn, uycv);
+                m_vGraph.ConnectDirect(pCaptureOut, pDecoderIn, uyvy);
                 IPin pDecoderOut = DsFindPin.ByDirection(m_vDecoder, PinDirection.Output, 0)!;
                 IPin pConverterIn = DsFindPin.ByDirection(m_colorconv, PinDirection.Input, 0)!;
                 m_vGraph.Connect(pDecoderOut, pConverterIn);
@@ -1034,7 +1034,7 @@ namespace RenvoLor
             // The media types are freed on the success path only. The early returns above leave
             // their format blocks allocated.
             DsUtils.FreeAMMediaType(mjpg);
-            DsUtils.FreeAMMediaType(uycv);
+            DsUtils.FreeAMMediaType(uyvy);
 
             return (int)ErrorType.Success;
         }
@@ -1481,7 +1481,7 @@ namespace RenvoLor
                     value = m_s2253Cfg!.GetBitrate(out val);
             }
             else
-                return -1;
+                return (int)ErrorType.Unspecified;
             return value;
         }
 
@@ -1495,7 +1495,7 @@ namespace RenvoLor
                     value = m_s2253Cfg!.SetBitrate(val);
             }
             else
-                return -1;
+                return (int)ErrorType.Unspecified;
             return value;
         }
 
@@ -1509,7 +1509,7 @@ namespace RenvoLor
                     value = m_s2253Cfg!.SetClock(ref clock);
             }
             else
-                return -1;
+                return (int)ErrorType.Unspecified;
             return value;
         }
 
@@ -1523,7 +1523,7 @@ namespace RenvoLor
                     value = m_s2253Cfg!.GetOsd(ref osd);
             }
             else
-                return -1;
+                return (int)ErrorType.Unspecified;
             return value;
         }
 
@@ -1538,7 +1538,7 @@ namespace RenvoLor
                     value = m_s2253Cfg!.SetOsd(ref osd);
             }
             else
-                return -1;
+                return (int)ErrorType.Unspecified;
             return value;
         }
 
@@ -1552,7 +1552,7 @@ namespace RenvoLor
                     value = m_s2253Cfg!.SetOverlayImage(ref ovl, data!);
             }
             else
-                return -1;
+                return (int)ErrorType.Unspecified;
             return value;
         }
 
@@ -1568,7 +1568,7 @@ namespace RenvoLor
                     value = m_s2253Cfg!.GetParam((int)param, out val);
             }
             else
-                return -1;
+                return (int)ErrorType.Unspecified;
             return value;
         }
 
@@ -1582,7 +1582,7 @@ namespace RenvoLor
                     value = m_s2253Cfg!.SetParam((int)param, val);
             }
             else
-                return -1;
+                return (int)ErrorType.Unspecified;
             return value;
         }
 
@@ -1597,7 +1597,7 @@ namespace RenvoLor
                     value = m_s2253Cfg!.GetSerialNumber(serial);
             }
             else
-                return -1;
+                return (int)ErrorType.Unspecified;
             return value;
         }
 
@@ -1612,7 +1612,7 @@ namespace RenvoLor
                     value = m_s2253Cfg!.SetTsAudio(idx, aud);
             }
             else
-                return -1;
+                return (int)ErrorType.Unspecified;
             return value;
         }
 
@@ -1983,8 +1983,7 @@ namespace RenvoLor
                                 // equal to the count is still passed to the driver.
                                 if (maxsrc < input)
                                     return (int)ErrorType.Unspecified;
-                                int nodeid = input;
-                                hr = sel.put_SourceNodeId(nodeid);
+                                hr = sel.put_SourceNodeId(input);
                                 if (hr < 0) return hr;
                             }
                             else
@@ -2066,13 +2065,13 @@ namespace RenvoLor
             // Device events are read from the settings graph, so SetRemoveMsg and DeviceRemoval
             // work without a running preview.
             IMediaEventEx ext = (IMediaEventEx)m_sGraph!;
-            int hr = 0;
-            while (hr == 0)
+            int hr = WinSDK.S_OK;
+            while (hr == WinSDK.S_OK)
             {
                 // Wait up to 20 ms for each event, and free each event's parameters before
                 // checking it. The loop ends when no event is queued.
                 hr = ext.GetEvent(out EventCode eventCode, out nint l1, out nint l2, 20);
-                if (hr == 0)
+                if (hr == WinSDK.S_OK)
                 {
                     hr = ext.FreeEventParams(eventCode, l1, l2);
                     // Completion, error abort and device loss all count as removal.
@@ -2488,7 +2487,7 @@ namespace RenvoLor
             if (m_videoRunning)
                 return (int)ErrorType.Running;
             if (m_type == BoardType.S2253)
-                return SetS2253Param(S2253Parameters.S2253_INPUT_VIDEO_STANDARD, value == 16 ? 2 : 1);
+                return SetS2253Param(S2253Parameters.S2253_INPUT_VIDEO_STANDARD, value == (int)VideoStandard.Pal ? 2 : 1);
             return (int)ErrorType.Unspecified;
         }
 
@@ -2514,7 +2513,7 @@ namespace RenvoLor
                 // GetState waits up to 3 s. A return of 0 with a state other than Running fails
                 // the start, and the graph is left built. A positive hr, such as still
                 // transitioning, is returned as it is, and the flags are still set.
-                if ((hr = m_vMedia.GetState(3000, out FilterState state)) == 0 && state != FilterState.Running)
+                if ((hr = m_vMedia.GetState(3000, out FilterState state)) == WinSDK.S_OK && state != FilterState.Running)
                     return (int)ErrorType.Unspecified;
                 m_videoRunning = true;
                 m_decodedRunning = true;
@@ -2539,7 +2538,7 @@ namespace RenvoLor
             hr = m_vMedia!.Run();
             if (hr >= 0)
             {
-                if ((hr = m_vMedia.GetState(3000, out FilterState state)) == 0 && state != FilterState.Running)
+                if ((hr = m_vMedia.GetState(3000, out FilterState state)) == WinSDK.S_OK && state != FilterState.Running)
                     return (int)ErrorType.Unspecified;
                 m_videoRunning = true;
                 m_decodedRunning = true;
@@ -2565,7 +2564,7 @@ namespace RenvoLor
             hr = m_vMedia!.Run();
             if (hr >= 0)
             {
-                if ((hr = m_vMedia.GetState(3000, out FilterState state)) == 0 && state != FilterState.Running)
+                if ((hr = m_vMedia.GetState(3000, out FilterState state)) == WinSDK.S_OK && state != FilterState.Running)
                     return (int)ErrorType.Unspecified;
                 m_videoRunning = true;
                 m_previewRunning = true;
@@ -2592,7 +2591,7 @@ namespace RenvoLor
             hr = m_rMedia!.Run();
             if (hr >= 0)
             {
-                if ((hr = m_rMedia.GetState(3000, out FilterState state)) == 0 && state != FilterState.Running)
+                if ((hr = m_rMedia.GetState(3000, out FilterState state)) == WinSDK.S_OK && state != FilterState.Running)
                     return (int)ErrorType.Unspecified;
                 m_recordRunning = true;
             }
@@ -2903,10 +2902,9 @@ namespace RenvoLor
 
             if (m_type == BoardType.S2263)
             {
-                // The S2263 capture parameter block uses the XU_VIDDEC_INTERLACED id (13, shared
-                // with XU_CAPTURE_PARAMS). The aspect ratio is bits 6-7 of byte 8, so 0x40 is
-                // R4_3.
-                int hr = GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 8, out int val, 0xC0);
+                // In the S2263 capture parameter block the aspect ratio is bits 6-7 of byte 8, so
+                // 0x40 is R4_3.
+                int hr = GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 8, out int val, 0xC0);
                 value = (AspectRatio)val;
                 return hr;
             }
@@ -2916,7 +2914,7 @@ namespace RenvoLor
         public int SetAspectRatio(AspectRatio value)
         {
             if (m_type == BoardType.S2263)
-                return SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 8, (int)value, 0xC0);
+                return SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 8, (int)value, 0xC0);
             return (int)ErrorType.Unspecified;
         }
 
@@ -2926,7 +2924,7 @@ namespace RenvoLor
             {
                 case BoardType.S2253: return GetS2253Bitrate(out value);
                 // The S2263 bitrate is the low 15 bits of bytes 0-1, which gives a most of 32767.
-                case BoardType.S2263: return GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 0, out value, 0x7FFF);
+                case BoardType.S2263: return GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 0, out value, 0x7FFF);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -2938,7 +2936,7 @@ namespace RenvoLor
             {
                 case BoardType.S2253: return SetS2253Bitrate(value);
                 // 100kb-20Mb
-                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 0, value < 100 ? 100 : value > 20000 ? 20000 : value, 0x7FFF);
+                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 0, value < 100 ? 100 : value > 20000 ? 20000 : value, 0x7FFF);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -2956,9 +2954,9 @@ namespace RenvoLor
                     // The fixed QPs share bytes with other fields. The I-frame QP is the low 6
                     // bits of byte 7, and the P-frame QP is the low 6 bits of byte 8. The P-frame
                     // QP shares byte 8 with the aspect ratio in bits 6-7.
-                    hr = GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 7, out iframeQp, 0x3F);
+                    hr = GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 7, out iframeQp, 0x3F);
                     if (hr < 0) return hr;
-                    hr = GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 8, out pframeQp, 0x3F);
+                    hr = GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 8, out pframeQp, 0x3F);
                     return hr;
             }
             return (int)ErrorType.Unspecified;
@@ -2976,9 +2974,9 @@ namespace RenvoLor
                     SetS2253Param(S2253Parameters.S2253_CAPTURE_INTERPFRAMEQP, pframeQp);
                     return (int)ErrorType.Success;
                 case BoardType.S2263:
-                    int hr = SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 7, iframeQp, 0x3F);
+                    int hr = SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 7, iframeQp, 0x3F);
                     if (hr < 0) return hr;
-                    hr = SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 8, pframeQp, 0x3F);
+                    hr = SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 8, pframeQp, 0x3F);
                     return hr;
             }
             return (int)ErrorType.Unspecified;
@@ -2990,7 +2988,7 @@ namespace RenvoLor
             {
                 case BoardType.S2253: return GetS2253Param(S2253Parameters.S2253_CAPTURE_DECIMATION, out value);
                 // Extension variable
-                case BoardType.S2263: return GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 6, out value, 0x1F);
+                case BoardType.S2263: return GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 6, out value, 0x1F);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3002,7 +3000,7 @@ namespace RenvoLor
             {
                 case BoardType.S2253: return SetS2253Param(S2253Parameters.S2253_CAPTURE_DECIMATION, value);
                 // The value is masked to 5 bits, so 33 is stored as 1.
-                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 6, value & 0x1F, 0x1F);
+                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 6, value & 0x1F, 0x1F);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3013,7 +3011,7 @@ namespace RenvoLor
             {
                 case BoardType.S2253: return GetS2253Param(S2253Parameters.S2253_CAPTURE_GOPSIZE, out value);
                 // The GOP size is the single byte at offset 2, from 0 to 255.
-                case BoardType.S2263: return GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 2, out value, 0xFF);
+                case BoardType.S2263: return GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 2, out value, 0xFF);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3024,7 +3022,7 @@ namespace RenvoLor
             switch (m_type)
             {
                 case BoardType.S2253: return SetS2253Param(S2253Parameters.S2253_CAPTURE_GOPSIZE, value);
-                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 2, value & 0xFF, 0xFF);
+                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 2, value & 0xFF, 0xFF);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3040,7 +3038,7 @@ namespace RenvoLor
                 case BoardType.S2263:
                     // The S2263 stores the level as a 4-bit index in byte 4, with 1b between 1.0
                     // and 1.1. Example: index 8 is L3_0. An unknown index leaves value unchanged.
-                    hr = GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 4, out int res, 0xF);
+                    hr = GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 4, out int res, 0xF);
                     switch (res)
                     {
                         case 0: value = H264Level.L1_0; break;
@@ -3093,7 +3091,7 @@ namespace RenvoLor
                         case H264Level.L4_2: res = 13; break;
                         case H264Level.L5_0: res = 14; break;
                     }
-                    return SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 4, res, 0xF);
+                    return SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 4, res, 0xF);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3109,7 +3107,7 @@ namespace RenvoLor
                 case BoardType.S2263:
                     // The profile is bits 4-5 of byte 4: 1 is Main and 3 is High. Anything else
                     // reads as Baseline.
-                    hr = GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 4, out int res, 0x30);
+                    hr = GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 4, out int res, 0x30);
                     switch (res)
                     {
                         case 1: value = H264Profile.Main; break;
@@ -3136,7 +3134,7 @@ namespace RenvoLor
                         // Baseline and any other value are written as 0.
                         case H264Profile.High: res = 3; break;
                     }
-                    return SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 4, res, 0x30);
+                    return SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 4, res, 0x30);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3199,12 +3197,12 @@ namespace RenvoLor
                     int hr = GetS2253Param(S2253Parameters.S2253_INTERPOLATE, out int val);
                     // S2253 interpolate value 1 reads back as Interpolate (0). Every other value
                     // reads as Interlace (1).
-                    value = (InterlaceMode)(val == 1 ? 0 : 1);
+                    value = val == 1 ? InterlaceMode.Interpolate : InterlaceMode.Interlace;
                     return hr;
                 case BoardType.S2263:
                     // The S2263 interlace mode is the high nibble of byte 5, so 0x30 reads as
                     // FieldBottom.
-                    hr = GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 5, out int res, 0xF0);
+                    hr = GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 5, out int res, 0xF0);
                     value = (InterlaceMode)res;
                     return hr;
             }
@@ -3219,7 +3217,7 @@ namespace RenvoLor
             {
                 // This is the reverse mapping. Interpolate writes 1 and every other mode writes 0.
                 case BoardType.S2253: return SetS2253Param(S2253Parameters.S2253_INTERPOLATE, (int)value < 1 ? 1 : 0);
-                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 5, (int)value, 0xF0);
+                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 5, (int)value, 0xF0);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3229,7 +3227,7 @@ namespace RenvoLor
             switch (m_type)
             {
                 case BoardType.S2253: return GetS2253Param(S2253Parameters.S2253_CAPTURE_JPEG_QUALITY, out value);
-                case BoardType.S2263: return GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 9, out value, 0x7F);
+                case BoardType.S2263: return GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 9, out value, 0x7F);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3239,7 +3237,7 @@ namespace RenvoLor
             switch (m_type)
             {
                 case BoardType.S2253: return SetS2253Param(S2253Parameters.S2253_CAPTURE_JPEG_QUALITY, value);
-                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 9, value & 100, 0x7F);
+                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 9, value & 100, 0x7F);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3250,7 +3248,7 @@ namespace RenvoLor
             {
                 // Rate mode is bits 6-7 of byte 4, the same byte as level and profile. Any
                 // non-zero value counts as VBR.
-                int hr = GetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 4, out int val, 0xC0);
+                int hr = GetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 4, out int val, 0xC0);
                 vbr = val > 0;
                 return hr;
             }
@@ -3261,7 +3259,7 @@ namespace RenvoLor
         {
             if (m_videoRunning) return (int)ErrorType.Running;
             if (m_type == BoardType.S2263)
-                return SetExtensionUnitControl(S2263XUControls.XU_VIDDEC_INTERLACED, 4, vbr ? 1 : 0, 0xC0);
+                return SetExtensionUnitControl(S2263XUControls.XU_CAPTURE_PARAMS, 4, vbr ? 1 : 0, 0xC0);
             return (int)ErrorType.Unspecified;
         }
 
@@ -3293,7 +3291,7 @@ namespace RenvoLor
         public int SetCombFilter(ref CombFilter value)
         {
             if (m_type == BoardType.S2253)
-                return SetS2253Param(S2253Parameters.S2253_VIDREG_WRITE, (int)0x1A00 | (int)(value & (CombFilter)3) << 2);
+                return SetS2253Param(S2253Parameters.S2253_VIDREG_WRITE, 0x1A00 | (int)(value & (CombFilter)3) << 2);
             return (int)ErrorType.Unspecified;
         }
 
@@ -3341,7 +3339,7 @@ namespace RenvoLor
             hr = m_aMedia!.Run();
             if (hr >= 0)
             {
-                if ((hr = m_aMedia.GetState(3000, out FilterState state)) == 0 && state != FilterState.Running)
+                if ((hr = m_aMedia.GetState(3000, out FilterState state)) == WinSDK.S_OK && state != FilterState.Running)
                     return (int)ErrorType.Unspecified;
                 m_audioRunning = true;
             }
@@ -3531,9 +3529,9 @@ namespace RenvoLor
         {
             if (m_type == BoardType.S2263)
             {
-                // The S2263 display block shares id 26 with XU_JPEG_QUALITY: byte 0 is output
-                // mode, byte 1 is output standard, and byte 2 is output connector.
-                int hr = GetExtensionUnitControl(S2263XUControls.XU_JPEG_QUALITY, 2, out int val, 0xFF);
+                // In the S2263 display block byte 0 is output mode, byte 1 is output standard, and
+                // byte 2 is output connector.
+                int hr = GetExtensionUnitControl(S2263XUControls.XU_DISPLAY_PARAMS, 2, out int val, 0xFF);
                 value = (Output)val;
                 return hr;
             }
@@ -3543,7 +3541,7 @@ namespace RenvoLor
         public int SetOutput(Output value)
         {
             if (m_type == BoardType.S2263)
-                return SetExtensionUnitControl(S2263XUControls.XU_JPEG_QUALITY, 2, (int)value, 0xFF);
+                return SetExtensionUnitControl(S2263XUControls.XU_DISPLAY_PARAMS, 2, (int)value, 0xFF);
             return (int)ErrorType.Unspecified;
         }
 
@@ -3551,7 +3549,7 @@ namespace RenvoLor
         {
             if (m_type == BoardType.S2263)
             {
-                int hr = GetExtensionUnitControl(S2263XUControls.XU_JPEG_QUALITY, 0, out int val, 0xFF);
+                int hr = GetExtensionUnitControl(S2263XUControls.XU_DISPLAY_PARAMS, 0, out int val, 0xFF);
                 value = (OutputMode)val;
                 return hr;
             }
@@ -3563,7 +3561,7 @@ namespace RenvoLor
             switch (m_type)
             {
                 case BoardType.S2253: return SetS2253Param(S2253Parameters.S2253_OUTPUT_MODE, (int)value);
-                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_JPEG_QUALITY, 0, (int)value, 0xFF);
+                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_DISPLAY_PARAMS, 0, (int)value, 0xFF);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3572,7 +3570,7 @@ namespace RenvoLor
         {
             if (m_type == BoardType.S2263)
             {
-                int hr = GetExtensionUnitControl(S2263XUControls.XU_JPEG_QUALITY, 1, out int val, 0xFF);
+                int hr = GetExtensionUnitControl(S2263XUControls.XU_DISPLAY_PARAMS, 1, out int val, 0xFF);
                 value = (OutputStandard)val;
                 return hr;
             }
@@ -3587,7 +3585,7 @@ namespace RenvoLor
             {
                 // The S2253 has only a VGA switch. Every standard except Vga writes 0.
                 case BoardType.S2253: return SetS2253Param(S2253Parameters.S2253_OUTPUT_VGA, value == OutputStandard.Vga ? 1 : 0);
-                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_JPEG_QUALITY, 1, (int)value, 0xFF);
+                case BoardType.S2263: return SetExtensionUnitControl(S2263XUControls.XU_DISPLAY_PARAMS, 1, (int)value, 0xFF);
             }
             return (int)ErrorType.Unspecified;
         }
@@ -3776,11 +3774,11 @@ namespace RenvoLor
             byte[]? ret = null;
 
             FontStyle fontStyle = FontStyle.Regular;
-            fontStyle |= (style & 1) > 0 ? FontStyle.Bold : 0;
-            fontStyle |= (style & 2) > 0 ? FontStyle.Italic : 0;
-            fontStyle |= (style & 4) > 0 ? FontStyle.Underline : 0;
-            bool outlineBlur = Convert.ToBoolean(style & 8);
-            bool shadowBlur = Convert.ToBoolean(style & 16);
+            fontStyle |= (style & (int)OverlayStyle.Bold) > 0 ? FontStyle.Bold : 0;
+            fontStyle |= (style & (int)OverlayStyle.Italic) > 0 ? FontStyle.Italic : 0;
+            fontStyle |= (style & (int)OverlayStyle.Underline) > 0 ? FontStyle.Underline : 0;
+            bool outlineBlur = Convert.ToBoolean(style & (int)OverlayStyle.Outline);
+            bool shadowBlur = Convert.ToBoolean(style & (int)OverlayStyle.Shadow);
 
 
             GraphicsPath graphicsPath = new GraphicsPath(FillMode.Winding);

@@ -267,8 +267,7 @@ namespace RenvoLor
     {
         internal WinUSBHandle() : base(true)
         {
-            IntPtr tempHandle = handle;
-            SetHandle(tempHandle);
+            SetHandle(handle);
             handle = IntPtr.Zero;
         }
 
