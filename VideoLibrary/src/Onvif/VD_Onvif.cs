@@ -743,7 +743,7 @@ namespace VideoLibrary
             {
                 // check and start if audio available
                 int ats = 0;
-                if (Controller.GetAudioSamplerate(ref ats) == (-2))
+                if (Controller.GetAudioSamplerate(ref ats) == (int)RenvoLor.Onvif.ErrorType.NotRunning)
                 {
                     this.muteaudioonrec = true;
                     return;
@@ -775,9 +775,9 @@ namespace VideoLibrary
         {
             // start preview on onvif devices
             int return_startpreview = Controller.StartPreview();
-            if (return_startpreview != 0)
+            if (return_startpreview != (int)RenvoLor.Onvif.ErrorType.Success)
             {
-                if (return_startpreview != -3) { _CameraStatus = CameraStatus.Lost; CloseDevice(); return; }
+                if (return_startpreview != (int)RenvoLor.Onvif.ErrorType.Running) { _CameraStatus = CameraStatus.Lost; CloseDevice(); return; }
             }
             Controller.SetNotify(this.Wndhandle, WM_DEVICEEVENT);
 
@@ -842,9 +842,9 @@ namespace VideoLibrary
         {
             // start preview on onvif devices
             int return_startpreview = Controller.StartPreview();
-            if (return_startpreview != 0)
+            if (return_startpreview != (int)RenvoLor.Onvif.ErrorType.Success)
             {
-                if (return_startpreview != -3) { _CameraStatus = CameraStatus.Lost; CloseDevice(); return; }
+                if (return_startpreview != (int)RenvoLor.Onvif.ErrorType.Running) { _CameraStatus = CameraStatus.Lost; CloseDevice(); return; }
             }
             Controller.SetNotify(this.Wndhandle, WM_DEVICEEVENT);
 
@@ -945,9 +945,9 @@ namespace VideoLibrary
                 Ffmpeg.ErrorDataReceived += FFMPEGErrorDataReceived;
                 Ffmpeg.Start();
                 Ffmpeg.BeginErrorReadLine();
-                Type TalneVik3Janitor = Assembly.GetEntryAssembly().GetType("DrabeTo.Application").GetField("Janitor").FieldType;
-                object obj = RuntimeHelpers.GetObjectValue(Activator.CreateInstance(TalneVik3Janitor));
-                TalneVik3Janitor.GetMethod("AddProcess", new Type[] { typeof(IntPtr) }).Invoke(RuntimeHelpers.GetObjectValue(obj), new object[] { Ffmpeg.Handle });
+                Type janitorType = Assembly.GetEntryAssembly().GetType("DrabeTo.Application").GetField("Janitor").FieldType;
+                object obj = RuntimeHelpers.GetObjectValue(Activator.CreateInstance(janitorType));
+                janitorType.GetMethod("AddProcess", new Type[] { typeof(IntPtr) }).Invoke(RuntimeHelpers.GetObjectValue(obj), new object[] { Ffmpeg.Handle });
             }
             catch (Exception)
             {
@@ -1111,8 +1111,6 @@ namespace VideoLibrary
 
         private int AudioCallback(byte[] frame, int size)
         {
-            int retval = 0;
-
             if (size > 8191) { return -1; }
             this.audioSize = size;
             Buffer.BlockCopy(frame, 0, this.audioData, 0, size);
@@ -1132,15 +1130,12 @@ namespace VideoLibrary
                 catch (Exception)
                 {
                 }
-                retval = 0;
             }
 
-            return retval;
+            return 0;
         }
         private int VideoCallback(byte[] frame, int size)
         {
-            int retval = 0;
-
             if (this.udpVidSock != null)
             {
                 int count = 0;
@@ -1156,10 +1151,9 @@ namespace VideoLibrary
                 catch (Exception)
                 {
                 }
-                retval = 0;
             }
 
-            return retval;
+            return 0;
         }
 
         internal byte GetAudioGain()
@@ -1262,16 +1256,16 @@ namespace VideoLibrary
         private void SetTime_SMTSECK()
         {
             byte[] bytes = Encoding.ASCII.GetBytes("{\"CurTime\":" + DateTime.Now.Subtract(new DateTime(1970, 1, 1)).TotalSeconds.ToString() + ",\"ntp_enable\":0}");
-            WebRequest array = WebRequest.Create("http://" + this.address + "/action/setTime");
-            array.ConnectionGroupName = "SetTime";
-            array.ContentLength = (long)bytes.Length;
-            array.ContentType = "application/json";
-            array.Method = "POST";
-            array.Timeout = 2000;
-            Stream requestStream = array.GetRequestStream();
+            WebRequest request = WebRequest.Create("http://" + this.address + "/action/setTime");
+            request.ConnectionGroupName = "SetTime";
+            request.ContentLength = (long)bytes.Length;
+            request.ContentType = "application/json";
+            request.Method = "POST";
+            request.Timeout = 2000;
+            Stream requestStream = request.GetRequestStream();
             requestStream.Write(bytes, 0, bytes.Length);
             requestStream.Close();
-            array.GetResponseAsync();
+            request.GetResponseAsync();
         }
 
         [MethodImpl(MethodImplOptions.AggressiveInlining)]
@@ -1330,16 +1324,16 @@ namespace VideoLibrary
 
             // apply
             bytes = Encoding.ASCII.GetBytes("{\"rc_mode\":0,\"channel\":0,\"frame_rate\":" + framerate.ToString() + ",\"gop\":" + checked(framerate * 2).ToString() + ",\"bitrate\":" + bitrate.ToString() + ",\"encode_type\":1,\"encode_profile\":2,\"pic_width\":" + maxwidth.ToString() + ",\"pic_height\":" + maxheight.ToString() + "}");
-            WebRequest array = WebRequest.Create("http://" + this.address + "/action/setVencConf");
-            array.ConnectionGroupName = "SetConfig";
-            array.ContentLength = (long)bytes.Length;
-            array.ContentType = "application/json";
-            array.Method = "POST";
-            array.Timeout = 2000;
-            Stream requestStream2 = array.GetRequestStream();
+            WebRequest request = WebRequest.Create("http://" + this.address + "/action/setVencConf");
+            request.ConnectionGroupName = "SetConfig";
+            request.ContentLength = (long)bytes.Length;
+            request.ContentType = "application/json";
+            request.Method = "POST";
+            request.Timeout = 2000;
+            Stream requestStream2 = request.GetRequestStream();
             requestStream2.Write(bytes, 0, bytes.Length);
             requestStream2.Close();
-            array.GetResponseAsync();
+            request.GetResponseAsync();
         }
 
         [MethodImpl(MethodImplOptions.AggressiveInlining)]
@@ -1401,14 +1395,14 @@ namespace VideoLibrary
                                 if (VideoModule.VM_DateFormat.StartsWith("MM")) { dateformat = checked(dateformat + 1); }
                             }
                             showdate = 1;
-                            basex = Conversions.ToInteger(x.ToString());
-                            basey = Conversions.ToInteger(y.ToString());
+                            basex = x;
+                            basey = y;
                         }
                         else
                         {
                             txt[i] = overlays.AdvancedTxtOSD[i].Text;
-                            xpos[i] = Conversions.ToInteger(x.ToString());
-                            ypos[i] = Conversions.ToInteger(y.ToString());
+                            xpos[i] = x;
+                            ypos[i] = y;
                         }
                     }
                     if (!modified) { return; }
@@ -1534,26 +1528,26 @@ namespace VideoLibrary
         private void SetAudioGain_SMTSECK(byte value)
         {
             byte[] bytes = Encoding.ASCII.GetBytes("{\"volume_in\":" + ((int)Math.Round(Utilities.Map(value, 0, 255, 0, 15))).ToString() + "}");
-            WebRequest array = WebRequest.Create("http://" + this.address + "/action/setAencConf");
-            array.ConnectionGroupName = "SetAudioGain";
-            array.ContentLength = (long)bytes.Length;
-            array.ContentType = "application/json";
-            array.Method = "POST";
-            array.Timeout = 2000;
-            Stream requestStream = array.GetRequestStream();
+            WebRequest request = WebRequest.Create("http://" + this.address + "/action/setAencConf");
+            request.ConnectionGroupName = "SetAudioGain";
+            request.ContentLength = (long)bytes.Length;
+            request.ContentType = "application/json";
+            request.Method = "POST";
+            request.Timeout = 2000;
+            Stream requestStream = request.GetRequestStream();
             requestStream.Write(bytes, 0, bytes.Length);
             requestStream.Close();
-            array.GetResponseAsync();
+            request.GetResponseAsync();
         }
 
         [MethodImpl(MethodImplOptions.AggressiveInlining)]
         private void SetTime_SMTSECS()
         {
-            WebRequest array = WebRequest.Create("http://" + this.address + "/cgi-bin/devInfo.cgi?action=update&group=TIME&TIME.time=" + DateTime.Now.ToString("yyyy-MM-dd/HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture));
-            array.ConnectionGroupName = "SetTime";
-            array.Headers["Authorization"] = "Basic " + this.authB64;
-            array.Timeout = 2000;
-            array.GetResponseAsync();
+            WebRequest request = WebRequest.Create("http://" + this.address + "/cgi-bin/devInfo.cgi?action=update&group=TIME&TIME.time=" + DateTime.Now.ToString("yyyy-MM-dd/HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture));
+            request.ConnectionGroupName = "SetTime";
+            request.Headers["Authorization"] = "Basic " + this.authB64;
+            request.Timeout = 2000;
+            request.GetResponseAsync();
         }
 
         [MethodImpl(MethodImplOptions.AggressiveInlining)]
@@ -1647,7 +1641,7 @@ namespace VideoLibrary
                         int width = checked(overlays.AdvancedTxtOSD[i].Text.Length * 16);
                         int x = checked((int)Math.Round((double)checked(((overlays.AdvancedTxtOSD[i].Position & 1) != 0) ? checked(100 - overlays.AdvancedTxtOSD[i].XOffset) : overlays.AdvancedTxtOSD[i].XOffset) * checked(704 - width) / 100.0));
                         int y = checked((int)Math.Round((double)checked(((overlays.AdvancedTxtOSD[i].Position & 2) != 0) ? checked(100 - overlays.AdvancedTxtOSD[i].YOffset) : overlays.AdvancedTxtOSD[i].YOffset) * 552 / 100.0));
-                        if (overlays.AdvancedTxtOSD[i].Type == 0)
+                        if (overlays.AdvancedTxtOSD[i].Type == VideoOSDType.OSD_Empty)
                         {
                             vcgi = vcgi + "OSD.TEXT" + i.ToString() + ".enable=0&";
                         }
@@ -1866,10 +1860,8 @@ namespace VideoLibrary
                 {
                     OnvifMedia.OSDConfiguration osdconfiguration = osdconfigurations[j];
                     Console.WriteLine(osdconfiguration.token);
-                    OnvifMedia.MediaClient mediaClient = this.media;
-                    string token = osdconfiguration.token;
                     XmlElement[] any = null;
-                    mediaClient.DeleteOSD(token, ref any);
+                    this.media.DeleteOSD(osdconfiguration.token, ref any);
                 }
             }
             catch (Exception)
@@ -1930,7 +1922,7 @@ namespace VideoLibrary
                         if (overlays.AdvancedTxtOSD[k].Modified)
                         {
                             osdconfiguration.token = "Advanced" + checked(k + 1).ToString();
-                            if (overlays.AdvancedTxtOSD[k].Type == 0)
+                            if (overlays.AdvancedTxtOSD[k].Type == VideoOSDType.OSD_Empty)
                             {
                                 try
                                 {
