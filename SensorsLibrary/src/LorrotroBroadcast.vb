@@ -142,7 +142,7 @@ Public Class LorrotroBroadcast
                     Try
                         ' An address learned from an earlier reading from the same IP is reused.
                         ' The TCP serial-number query then runs only while Address is still -1.
-                        If _readings.ContainsKey(ep.Address) Then Int32.TryParse(_readings.Item(ep.Address).Address, gad.Address)
+                        If _readings.ContainsKey(ep.Address) Then gad.Address = _readings.Item(ep.Address).Address
                     Catch ex As Exception
 
                     End Try

@@ -455,7 +455,7 @@ Public Class SensorHub
     ''' </summary>
     Friend Function Modbus_Detect(address As Integer, Optional timeout As Integer = TIMEOUT_READ) As Boolean
         Try
-            Transaction(address, 3, {0, 0, 0, 1}, -1, True, BAUD_RS485, timeout, 0)
+            Transaction(address, CByte(ModbusRegister.HoldingRegister), {0, 0, 0, 1}, -1, True, BAUD_RS485, timeout, 0)
             Return True
         Catch ex As Exception
             Return False
@@ -560,7 +560,7 @@ Public Class SensorHub
     ''' </summary>
     Friend Function SatSystems_Read(address As Integer, Optional timeout As Integer = TIMEOUT_READ) As GasAnalyzer_Data
         Dim code As Integer
-        Dim data = Transaction(address, 4, {0, 0, 0, 15}, -1, True, BAUD_RS485, timeout, code)
+        Dim data = Transaction(address, CByte(ModbusRegister.InputRegister), {0, 0, 0, 15}, -1, True, BAUD_RS485, timeout, code)
         If data Is Nothing OrElse data(0) <> 30 Then Throw New InvalidDataException("SatSystems read failed")
         Dim reg = Function(i As Integer) (CInt(data(1 + 2 * i)) << 8) Or data(2 + 2 * i)
         Dim value = Function(i As Integer) CDbl(BitConverter.ToSingle({data(4 + 4 * i), data(3 + 4 * i), data(2 + 4 * i), data(1 + 4 * i)}, 0))

@@ -205,16 +205,16 @@ Public Module SensorModule
             localKey = localMachine.OpenSubKey(entrykey, False)
             If localKey IsNot Nothing Then
                 Dim i As Integer = 0
-                Dim _localinstance_vals_ As String() = localKey.GetValueNames
+                Dim valueNames As String() = localKey.GetValueNames
                 ' ReDim with the count allocates one extra slot. The ReDim Preserve below trims to
                 ' the i ports kept, or to an empty array when i is 0.
-                ReDim ports(_localinstance_vals_.Length)
-                For idxval As Integer = 0 To _localinstance_vals_.Length - 1
+                ReDim ports(valueNames.Length)
+                For idxval As Integer = 0 To valueNames.Length - 1
                     ' The filter tests the registry value name, not the COM name stored as its
                     ' data.
-                    If Not _localinstance_vals_(idxval).Contains("BthModem") AndAlso
-                            Not _localinstance_vals_(idxval).Contains("com0com") Then
-                        ports(i) = localKey.GetValue(_localinstance_vals_(idxval))
+                    If Not valueNames(idxval).Contains("BthModem") AndAlso
+                            Not valueNames(idxval).Contains("com0com") Then
+                        ports(i) = localKey.GetValue(valueNames(idxval))
                         i += 1
                     End If
                 Next
