@@ -1423,8 +1423,7 @@ Public Class Config
 
             ' Only the first ConfigNode element is read.
             If nList IsNot Nothing AndAlso nList.Count > 0 Then
-                Dim root = nList(0)
-                Dim e = root
+                Dim e = nList(0)
 
                 ProjectRootPath = LoadElement_String(e, RootPathNode, DefaultProjectRootPath)
                 LogExportPath = LoadElement_String(e, LogExportPathNode, DefaultProjectRootPath & LogExportDirectoryName)

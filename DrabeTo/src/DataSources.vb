@@ -241,11 +241,7 @@ Public Class Depthmeter_ViewModel
                     ' which is then scaled by the converter for the selected DepthUnit.
                     Dim ReadingInBar As Double = DepthMeter.Pressure - DepthMeter.SurfaceReference
 
-                    ' This round-trips the unit through its integer value. Enum.Parse accepts
-                    ' a numeric string, so temp holds the same value as _depthUnit.
-                    Dim temp As DepthUnit = CType(System.Enum.Parse(GetType(DepthUnit), CStr(CInt(_depthUnit))), DepthUnit)
-
-                    Return StringUtilities.DoubleTS(ReadingInBar * DecoConversionUtilities.BarToDepthConverter(temp), 4)
+                    Return StringUtilities.DoubleTS(ReadingInBar * DecoConversionUtilities.BarToDepthConverter(_depthUnit), 4)
                 Else
                     Return Nothing
                 End If

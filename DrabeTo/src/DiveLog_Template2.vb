@@ -1224,9 +1224,7 @@ Partial Public Class DiveLog_Template2
             strValue = StringUtilities.TimeDoubleTS(dive.Outline.ScheduleEditor.ModRepetitive.EffectiveBottomTime)
             contents.DrawText(font_bold, 8, 0.25, -(2.5 * i + 2) * 0.1111112, TextJustify.Center, strValue)
             If appendIDecoModelling = True Then
-                ' DirectCast throws InvalidCastException if Planning is not a
-                ' DecoLibrary.Planning.
-                strValue = StringUtilities.TimeDoubleTS(DirectCast(dive.Outline.Planning, DecoLibrary.Planning).ScheduleEditor.ModRepetitive.EffectiveBottomTime)
+                strValue = StringUtilities.TimeDoubleTS(dive.Outline.Planning.ScheduleEditor.ModRepetitive.EffectiveBottomTime)
                 contents.DrawText(font, 7, 0.75, -(2.5 * i + 2) * 0.1111112, TextJustify.Center, strValue)
             End If
             contents.DrawText(font_base, 8, 1.25, -(2.5 * i + 2) * 0.1111112, TextJustify.Center, Template_Str.TimeUnit)
@@ -1465,7 +1463,7 @@ Partial Public Class DiveLog_Template2
                 Dim height As Integer = bmp.Height
 
                 Me.imgCurve = New Bitmap(width, height)
-                With System.Drawing.Graphics.FromImage(CType(Me.imgCurve, Image))
+                With System.Drawing.Graphics.FromImage(Me.imgCurve)
                     .DrawImage(bmp, 0, 0, Me.imgCurve.Width + 1, Me.imgCurve.Height + 1)
                 End With
 
@@ -1632,9 +1630,9 @@ Partial Public Class DiveLog_Template2
             contents.DrawText(font_base, 6, col1_X, -title_Z, TextJustify.Center, gasName)
             strValue = StringUtilities.TimeTS(dive.Outline.DiveStartedTime, True, AppGlobals.Settings.TimeFormat)
             contents.DrawText(font_base, 6, col2_X, -title_Z, TextJustify.Center, strValue)
-            strValue = StringUtilities.DoubleTS(CDbl(DirectCast(dive.Outline.Planning, DecoLibrary.Planning).ScheduleEditor.FirstLevelSchedule.TableDepth), 0)
+            strValue = StringUtilities.DoubleTS(dive.Outline.Planning.ScheduleEditor.FirstLevelSchedule.TableDepth, 0)
             contents.DrawText(font_base, 6, col3_X, -title_Z, TextJustify.Center, strValue)
-            strValue = StringUtilities.TimeDoubleTS(CDbl(DirectCast(dive.Outline.Planning, DecoLibrary.Planning).ScheduleEditor.FirstLevelSchedule.TableBottomTime))
+            strValue = StringUtilities.TimeDoubleTS(dive.Outline.Planning.ScheduleEditor.FirstLevelSchedule.TableBottomTime)
             contents.DrawText(font_base, 6, col4_X, -title_Z, TextJustify.Center, strValue)
             ' Run and elapsed for the first level are both the time from dive start to reaching
             ' the first target.
@@ -1886,7 +1884,7 @@ Partial Public Class DiveLog_Template2
             Dim finalHeight As Integer = CInt(currentImage.Height * finalRatio)
 
             Me.imgCompanyLogo = New Bitmap(finalWidth, finalHeight)
-            With System.Drawing.Graphics.FromImage(CType(Me.imgCompanyLogo, Image))
+            With System.Drawing.Graphics.FromImage(Me.imgCompanyLogo)
                 ' The white fill sits under the drawn image, so transparent areas come out white.
                 If whiteBackground Then .Clear(Color.White)
                 .DrawImage(currentImage, 0, 0, Me.imgCompanyLogo.Width + 1, Me.imgCompanyLogo.Height + 1)

@@ -98,7 +98,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         Plotter.AddSeries(Planning.Series_Max, False, True)
         Plotter.ZoomAuto()
         Dim wfh As WindowsFormsHost = New WindowsFormsHost
-        wfh.Child = CType(Plotter.Chart, System.Windows.Forms.Control)
+        wfh.Child = Plotter.Chart
         _ChartObject = New ContentPresenter
         Me.ChartObject.Content = wfh
 
@@ -130,7 +130,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         If dvm.Dive.Outline.Planning Is Nothing Then
             MyPlanning = New PlanningTemplate(dvm.Dive.Outline)
         Else
-            MyPlanning = New DecoLibrary.PlanningTemplate(CType(dvm.Dive.Outline.Planning, DecoLibrary.Planning), Nothing, Nothing)
+            MyPlanning = New DecoLibrary.PlanningTemplate(dvm.Dive.Outline.Planning, Nothing, Nothing)
         End If
 
         ' Only a dive marked as planned takes its type from the planning; otherwise it opens as
@@ -181,7 +181,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
 
         SelectedFamily = selectedfamily_string
 
-        NitroxO2Val = CType(Planning, DecoLibrary.Planning).OxygenLevel
+        NitroxO2Val = Planning.OxygenLevel
         If NitroxO2Val <> 21 Then Nitrox = True
 
         For Each tc As ThermalComforts In System.Enum.GetValues(GetType(ThermalComforts))
@@ -195,7 +195,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         Plotter.AddSeries(Planning.Series_Max, False, True)
         Plotter.ZoomAuto()
         Dim wfh As WindowsFormsHost = New WindowsFormsHost
-        wfh.Child = CType(Plotter.Chart, System.Windows.Forms.Control)
+        wfh.Child = Plotter.Chart
         _ChartObject = New ContentPresenter
         Me.ChartObject.Content = wfh
 
@@ -261,9 +261,8 @@ Public Class DiveSubPage_DivePlanning_ViewModel
             Return DecoStringUtilities.GetTableFamilyStr(Planning.DecoTableManager.Family)
         End Get
         Set(value As String)
-            ' Despite its name, oldfamily_f holds the family parsed from the new value. The table
-            ' manager is only written when it differs from the current family.
-            Dim oldfamily_f As TableFamily = CType(DecoStringUtilities.GetTableFamily(value), TableFamily)
+            ' The table manager is only written when the new family differs from the current one.
+            Dim newFamily As TableFamily = DecoStringUtilities.GetTableFamily(value)
 
             ' The chamber and saturation flags are recomputed on every set, even when the family
             ' does not change. A Nothing value throws at Equals.
@@ -273,8 +272,8 @@ Public Class DiveSubPage_DivePlanning_ViewModel
             _SaturationDive = (value.Equals(DecoLibrary.Strings.Table_Family_Sat))
             NotifyPropertyChanged(NameOf(IsSaturationDive))
 
-            If Planning.DecoTableManager.Family <> oldfamily_f Then
-                Planning.DecoTableManager.Family = CType(oldfamily_f, DecoLibrary.TableFamily)
+            If Planning.DecoTableManager.Family <> newFamily Then
+                Planning.DecoTableManager.Family = newFamily
 
                 NotifyPropertyChanged(NameOf(SelectedTable))
                 NotifyPropertyChanged(NameOf(DecoTableManager))
@@ -961,7 +960,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
     Friend Sub SaveToDive()
         If Not ExistingDiveVM Is Nothing Then
             If DiveType = DiveTypes.Unplanned Then
-                ExistingDiveVM.Dive.Outline.ApplyUnplannedDive(CType(Planning, DecoLibrary.Planning).OxygenLevel,
+                ExistingDiveVM.Dive.Outline.ApplyUnplannedDive(Planning.OxygenLevel,
                                                                Planning.DecoTableManager.Family, GVL.DecoSettings.DefaultDepthUnit, Planning.DecoTableManager.SelectedTable)
             Else
                 ExistingDiveVM.Dive.Outline.ApplyNewPlanningTemplate(Planning)

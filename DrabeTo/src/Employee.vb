@@ -150,8 +150,7 @@ Public Class Employee
     Public Sub New()
 
         'ID
-        Dim x As System.Guid = System.Guid.NewGuid()
-        _ID = x.ToString()
+        _ID = System.Guid.NewGuid().ToString()
         ' Date only, with the time of day dropped. This matches the fallback LoadFromXmlNode uses
         ' when the birth date is absent.
         _BirthDate = New Date(Now.Year, Now.Month, Now.Day)

@@ -13,7 +13,7 @@ Public Class WndChartSettings2_View
             Me.DataContext = Me
         Else
             Me.DataContext = datacontext
-            ChartHost.Child = CType(datacontext.Chart.Chart, System.Windows.Forms.Control)
+            ChartHost.Child = datacontext.Chart.Chart
         End If
     End Sub
 
