@@ -86,9 +86,7 @@ Public Class ArchivedDive_ViewModel
 		_isLoading = True
 		NotifyPropertyChanged(NameOf(Loading))
 
-		' 2147483647 is Integer.MaxValue, so this bound does not limit how many references
-		' come back.
-		Dim refs = _DBdives.GetReferences(0, 2147483647)
+		Dim refs = _DBdives.GetReferences()
 		For Each r In refs
 			Dim contained = False
 			For Each revision In Revisions
@@ -125,7 +123,7 @@ Public Class ArchivedDive_ViewModel
 		_isLoading = True
 		NotifyPropertyChanged(NameOf(Loading))
 
-		Dim refs = _DBdives.GetReferences(0, 2147483647)
+		Dim refs = _DBdives.GetReferences()
 		For Each r In refs
 			Dim contained = False
 			For Each revision In Revisions

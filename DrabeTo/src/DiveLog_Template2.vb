@@ -73,7 +73,7 @@ Partial Public Class DiveLog_Template2
         ' through its ByRef Z.
         current_col1Z = current_Z
         DefineDoc_Diver(pdfDoc, font_base, font_bold, current_col1Z)
-        DiveLogUtilities.AddSectionTitle(contents, font_bold, current_col1Z, Template_Str.DiveLog_Template2_ProjectSection, 2.325, 14, 0.1944446, TextJustify.Center)
+        DiveLogUtilities.AddSectionTitle(contents, font_bold, current_col1Z, Template_Str.DiveLog_Template2_ProjectSection, 2.325, 14, DiveLogUtilities.DEFAULTTITLELINEHEIGHT, TextJustify.Center)
         ' Captured after the section title, so the frame begins under it.
         Dim col1Top_Z As Double = current_col1Z
         DefineDoc_Comments(pdfDoc, font_base, font_bold, current_col1Z)
@@ -87,7 +87,7 @@ Partial Public Class DiveLog_Template2
         Dim current_col2Z As Double
         current_col2Z = current_Z
         DefineDoc_Standby(pdfDoc, font_base, font_bold, current_col2Z)
-        DiveLogUtilities.AddSectionTitle(contents, font_bold, current_col2Z, Template_Str.DiveLog_Template2_DiveSection, 6.175, 14, 0.1944446, TextJustify.Center)
+        DiveLogUtilities.AddSectionTitle(contents, font_bold, current_col2Z, Template_Str.DiveLog_Template2_DiveSection, 6.175, 14, DiveLogUtilities.DEFAULTTITLELINEHEIGHT, TextJustify.Center)
         Dim col2Top_Z As Double = current_col2Z
         DefineDoc_DiveOutlineValues(pdfDoc, font_base, font_bold, current_col2Z)
         DefineDoc_Graphic(pdfDoc, font_bold, current_col2Z)
@@ -180,10 +180,10 @@ Partial Public Class DiveLog_Template2
         End If
 
         Dim dataFontSize As Double = 7
-        ' 0.0138889 is 1/72, one point in page units. So an 8-point row is 0.1111112, and the
+        ' DEFAULTFONTSIZETOINCH (1/72) is one point in page units. So an 8-point row is 0.1111112, and the
         ' constants 0.1666668, 0.1944446 and 0.277778 used throughout are 12, 14 and 20 points.
         ' The 1.15 factor adds line spacing: a 7-point row is about 0.1118.
-        Dim dataRowHeight As Double = (1.15 * (dataFontSize * 0.0138889))
+        Dim dataRowHeight As Double = (1.15 * (dataFontSize * DiveLogUtilities.DEFAULTFONTSIZETOINCH))
         contents.SaveGraphicsState()
         'Print dates and revision details
         contents.Translate(6.6, projectData_Z)
@@ -282,7 +282,7 @@ Partial Public Class DiveLog_Template2
 
         'LOCATIONS CONTENTS
         'LOCATION sub-title
-        DiveLogUtilities.AddSectionTitle(contents, font_bold, DocSection_Z, Template_Str.Location, 2.325, 14, 0.1944446, TextJustify.Center)
+        DiveLogUtilities.AddSectionTitle(contents, font_bold, DocSection_Z, Template_Str.Location, 2.325, 14, DiveLogUtilities.DEFAULTTITLELINEHEIGHT, TextJustify.Center)
         contents.SaveGraphicsState()
         contents.Translate(col1_X, DocSection_Z)
 
@@ -395,7 +395,7 @@ Partial Public Class DiveLog_Template2
 
         'CLIENT CONTENTS
         'Contact sub-title
-        DiveLogUtilities.AddSectionTitle(contents, font_bold, DocSection_Z, Template_Str.DiveLog_Template2_Client, 6.175, 14, 0.1944446, TextJustify.Center)
+        DiveLogUtilities.AddSectionTitle(contents, font_bold, DocSection_Z, Template_Str.DiveLog_Template2_Client, 6.175, 14, DiveLogUtilities.DEFAULTTITLELINEHEIGHT, TextJustify.Center)
         contents.SaveGraphicsState()
         contents.Translate(colLeft_X, DocSection_Z)
 
@@ -510,7 +510,7 @@ Partial Public Class DiveLog_Template2
         Dim leftColZ As Double = DocSection_Z
         Dim RightColZ As Double = DocSection_Z
 
-        DiveLogUtilities.AddSectionTitle(contents, font_bold, leftColZ, Template_Str.DiveLog_Template2_Activity_Types, col1_X, 10, 0.1944446, TextJustify.Left)
+        DiveLogUtilities.AddSectionTitle(contents, font_bold, leftColZ, Template_Str.DiveLog_Template2_Activity_Types, col1_X, 10, DiveLogUtilities.DEFAULTTITLELINEHEIGHT, TextJustify.Left)
         contents.SaveGraphicsState()
         contents.Translate(col1_X, leftColZ)
 
@@ -532,7 +532,7 @@ Partial Public Class DiveLog_Template2
         leftColZ = leftColZ - 1.5 * (1 + topLine) * 0.1111112
 
 
-        DiveLogUtilities.AddSectionTitle(contents, font_bold, RightColZ, Template_Str.DiveLog_Template2_Diving_Environment_Types, col2_X, 10, 0.1944446, TextJustify.Left)
+        DiveLogUtilities.AddSectionTitle(contents, font_bold, RightColZ, Template_Str.DiveLog_Template2_Diving_Environment_Types, col2_X, 10, DiveLogUtilities.DEFAULTTITLELINEHEIGHT, TextJustify.Left)
         contents.SaveGraphicsState()
         contents.Translate(col2_X, RightColZ)
 
@@ -549,7 +549,7 @@ Partial Public Class DiveLog_Template2
         contents.RestoreGraphicsState()
         RightColZ = RightColZ - 1.5 * (1 + topLine) * 0.1111112
 
-        DiveLogUtilities.AddSectionTitle(contents, font_bold, RightColZ, Template_Str.DiveLog_Template2_Decompression_Types, col2_X, 10, 0.1944446, TextJustify.Left)
+        DiveLogUtilities.AddSectionTitle(contents, font_bold, RightColZ, Template_Str.DiveLog_Template2_Decompression_Types, col2_X, 10, DiveLogUtilities.DEFAULTTITLELINEHEIGHT, TextJustify.Left)
         contents.SaveGraphicsState()
         contents.Translate(col2_X, RightColZ)
 
@@ -583,7 +583,7 @@ Partial Public Class DiveLog_Template2
         ' divers go in the right half. Each list grows with its entries, and DocSection_Z returns
         ' the lower of the two halves.
         Dim contents As PdfContents = New PdfContents(pdfDoc.GetPage(0))
-        DiveLogUtilities.AddSectionTitle(contents, font_bold, DocSection_Z, Template_Str.DiveLog_Template2_TeamSection, 0.4, 10, 0.1944446, TextJustify.Left)
+        DiveLogUtilities.AddSectionTitle(contents, font_bold, DocSection_Z, Template_Str.DiveLog_Template2_TeamSection, 0.4, 10, DiveLogUtilities.DEFAULTTITLELINEHEIGHT, TextJustify.Left)
         'Team table definition
         Dim width As Double = 1.875
         Dim col1_X As Double = 0.4

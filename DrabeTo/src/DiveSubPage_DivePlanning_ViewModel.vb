@@ -36,9 +36,9 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         MyPlanning = Planning
         _Generic = genericdiver
 
-        ' Default and custom planning are only offered for table families numbered below 6. For
+        ' Default and custom planning are only offered for the table families before Saturation. For
         ' the others the type keeps its Unplanned default.
-        If Planning.DecoTableManager.Family < 6 Then
+        If Planning.DecoTableManager.Family < TableFamily.Saturation Then
             If Planning.CustomIsSelected = True Then
                 _DiveType = DiveTypes.Custom
             Else
@@ -136,7 +136,7 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         ' Only a dive marked as planned takes its type from the planning; otherwise it opens as
         ' Unplanned.
         If dvm.PlannedDive = True Then
-            If Planning.DecoTableManager.Family < 6 Then
+            If Planning.DecoTableManager.Family < TableFamily.Saturation Then
                 If Planning.CustomIsSelected = True Then
                     _DiveType = DiveTypes.Custom
                 Else
@@ -331,9 +331,9 @@ Public Class DiveSubPage_DivePlanning_ViewModel
                 Case DiveTypes.DefaultPlanning
                     Planning.CustomIsSelected = False
                 Case DiveTypes.Custom
-                    ' Custom is only accepted for families below 6. Otherwise the type falls back
+                    ' Custom is only accepted for families before Saturation. Otherwise the type falls back
                     ' to Unplanned, and the notifications below report that.
-                    If Planning.DecoTableManager.Family < 6 Then
+                    If Planning.DecoTableManager.Family < TableFamily.Saturation Then
                         Planning.CustomIsSelected = True
                     Else
                         Planning.CustomIsSelected = False
@@ -385,11 +385,11 @@ Public Class DiveSubPage_DivePlanning_ViewModel
             If EditorLocked = True Then
                 Return False
             Else
-                ' Reading this getter for a family of 6 or above also sets DiveType to Unplanned.
+                ' Reading this getter for Saturation or a later family also sets DiveType to Unplanned.
                 ' That clears CustomIsSelected and rebuilds the chart and step list as a side
                 ' effect. A locked editor returns False before that check, so a locked dive keeps
                 ' its type.
-                If Planning.DecoTableManager.Family >= 6 Then
+                If Planning.DecoTableManager.Family >= TableFamily.Saturation Then
                     DiveType = DiveTypes.Unplanned
                     Return False
                 Else
@@ -627,10 +627,10 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         Planning.UpdateOutputSeries_Planning()
         Planning.UpdateOutputSeries_Max()
 
-        ' Families 6 and above always zoom to the planning series. Otherwise the chart zooms to
+        ' Saturation and later families always zoom to the planning series. Otherwise the chart zooms to
         ' the maximum series when it exists and has at least as many points as the planning
         ' series.
-        If Planning.DecoTableManager.Family >= 6 Then
+        If Planning.DecoTableManager.Family >= TableFamily.Saturation Then
             Plotter.ZoomTargetSeries(Planning.Series_Planning)
         Else
             If Not Planning.Series_Max Is Nothing Then
