@@ -84,7 +84,7 @@ Public MustInherit Class AxPageVM
     ''' <summary>
     ''' Empty by default. Subclasses override it to apply their edits when the page closes.
     ''' </summary>
-    Friend Overridable Sub ClosePage(Optional p0 As Boolean = False) Implements IPage.ClosePage
+    Friend Overridable Sub ClosePage(Optional keepalive As Boolean = False) Implements IPage.ClosePage
 
     End Sub
 

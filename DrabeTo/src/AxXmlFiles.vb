@@ -26,8 +26,8 @@ Public Class XmlFile_AxEmployees
     Friend Overloads Function GetSingle(ByVal uniqueid As String) As AxEmployee Implements IData_AxEmployees.GetSingle
         Return MyBase.GetSingleItem(uniqueid)
     End Function
-    Friend Overloads Function Add(ByVal newItem As AxEmployee, ByVal saveAfter As Boolean) As Boolean Implements IData_AxEmployees.Add
-        Return MyBase.AddItem(newItem, saveAfter)
+    Friend Overloads Function Add(ByVal newItem As AxEmployee, ByVal updateifexists As Boolean) As Boolean Implements IData_AxEmployees.Add
+        Return MyBase.AddItem(newItem, updateifexists)
     End Function
     Friend Overloads Function Update(ByVal updatedItem As AxEmployee) As Boolean Implements IData_AxEmployees.Update
         Return MyBase.UpdateItem(updatedItem)
@@ -83,8 +83,8 @@ Public Class XmlFile_AxContacts
     Friend Overloads Function GetSingle(ByVal uniqueid As String) As AxContact Implements IData_AxContacts.GetSingle
         Return MyBase.GetSingleItem(uniqueid)
     End Function
-    Friend Overloads Function Add(ByVal newItem As AxContact, ByVal saveAfter As Boolean) As Boolean Implements IData_AxContacts.Add
-        Return MyBase.AddItem(newItem, saveAfter)
+    Friend Overloads Function Add(ByVal newItem As AxContact, ByVal updateifexists As Boolean) As Boolean Implements IData_AxContacts.Add
+        Return MyBase.AddItem(newItem, updateifexists)
     End Function
     Friend Overloads Function Update(ByVal updatedItem As AxContact) As Boolean Implements IData_AxContacts.Update
         Return MyBase.UpdateItem(updatedItem)
@@ -131,8 +131,8 @@ Public Class XmlFile_AxProjects
         If item Is Nothing Then Return Nothing
         Return DirectCast(item, AxProject)
     End Function
-    Friend Overloads Function Add(ByVal newItem As AxProject, ByVal saveAfter As Boolean) As Boolean Implements IData_AxProjects.Add
-        Return MyBase.AddItem(newItem, saveAfter)
+    Friend Overloads Function Add(ByVal newItem As AxProject, ByVal updateifexists As Boolean) As Boolean Implements IData_AxProjects.Add
+        Return MyBase.AddItem(newItem, updateifexists)
     End Function
     Friend Overloads Function Update(ByVal updatedItem As AxProject) As Boolean Implements IData_AxProjects.Update
         Return MyBase.UpdateItem(updatedItem)

@@ -14,7 +14,7 @@ Public Class LiveMeasurements
     Implements DataStorageLibrary.IXmlObject
 
 #Region "PrivateFields"
-    Private ReadOnly _dives As AxDive
+    Private ReadOnly _dive As AxDive
     Private ReadOnly _list As New List(Of DmReadingData)
 
     Public ReadOnly Property DifferencialPressure As Double
@@ -77,7 +77,7 @@ Public Class LiveMeasurements
 
     Sub New(ByVal d As AxDive)
         MyBase.New()
-        _dives = d
+        _dive = d
     End Sub
 
     ''' <summary>
@@ -85,7 +85,7 @@ Public Class LiveMeasurements
     ''' </summary>
     Sub New(d As AxDive, ByVal node As Xml.XmlNode)
         MyBase.New()
-        _dives = d
+        _dive = d
         Me.LoadFromXmlNode(node)
         LoadMeasurements()
         PlotList()
@@ -136,8 +136,8 @@ Public Class LiveMeasurements
         Try
             ' CreateDirectory does nothing when the folder already exists, and AppendAllText
             ' creates the file on the first reading.
-            My.Computer.FileSystem.CreateDirectory(_dives.DiveDataFolderPath)
-            IO.File.AppendAllText(_dives.DiveDataFullPath, str.ToString & Environment.NewLine, Text.Encoding.UTF8)
+            My.Computer.FileSystem.CreateDirectory(_dive.DiveDataFolderPath)
+            IO.File.AppendAllText(_dive.DiveDataFullPath, str.ToString & Environment.NewLine, Text.Encoding.UTF8)
         Catch ex As Exception
         End Try
 
@@ -150,7 +150,7 @@ Public Class LiveMeasurements
         ActiveSeries.AddPoint(Now.ToOADate, -Depth)
         ' Until the dive starts only the last five minutes are kept, so the pre-dive trace cannot
         ' grow without limit.
-        If Not _dives.Outline.DiveIsStarted Then
+        If Not _dive.Outline.DiveIsStarted Then
             ActiveSeries.Clear_KeepLastMinutes(5)
         End If
     End Sub
@@ -161,14 +161,14 @@ Public Class LiveMeasurements
     ''' </summary>
     Private Overloads Sub ProcessMeasurements(diffP_Bar As Double, temp_celsius As Double, pressureVariation As Double)
         _diffP = diffP_Bar
-        _depth = DecoLibrary.DecoConversionUtilities.BarToDepth(diffP_Bar, _dives.Outline.DecoTableManager.FamilyDetail.DepthUnit)
+        _depth = DecoLibrary.DecoConversionUtilities.BarToDepth(diffP_Bar, _dive.Outline.DecoTableManager.FamilyDetail.DepthUnit)
         ' The pressure variation goes through the same bar-to-depth conversion, so speed is in
         ' depth units.
-        _speed = DecoLibrary.DecoConversionUtilities.BarToDepth(pressureVariation, _dives.Outline.DecoTableManager.FamilyDetail.DepthUnit)
+        _speed = DecoLibrary.DecoConversionUtilities.BarToDepth(pressureVariation, _dive.Outline.DecoTableManager.FamilyDetail.DepthUnit)
         _temp = ConversionUtilities.CelsiusToOther(temp_celsius, My.Settings.TemperatureUnit)
         ' EAD and PPO2 read Me.Depth, so _depth must be assigned before these two lines.
-        _ead = DecoLibrary.DecoConversionUtilities.GetEquivalentAirDepth(Me.Depth, _dives.Outline.OxygenLevel, _dives.Outline.DecoTableManager.FamilyDetail.DepthUnit)
-        _ppo2 = DecoLibrary.DecoConversionUtilities.GetPartialPressureOxygen(Me.Depth, _dives.Outline.OxygenLevel, _dives.Outline.DecoTableManager.FamilyDetail.DepthUnit)
+        _ead = DecoLibrary.DecoConversionUtilities.GetEquivalentAirDepth(Me.Depth, _dive.Outline.OxygenLevel, _dive.Outline.DecoTableManager.FamilyDetail.DepthUnit)
+        _ppo2 = DecoLibrary.DecoConversionUtilities.GetPartialPressureOxygen(Me.Depth, _dive.Outline.OxygenLevel, _dive.Outline.DecoTableManager.FamilyDetail.DepthUnit)
 
         ' Notifications are raised only after every field is set, so listeners never see a mix of
         ' old and new values.
@@ -186,37 +186,37 @@ Public Class LiveMeasurements
     Private Sub LoadMeasurements()
         ' Cleared first so a reload cannot duplicate readings.
         _list.Clear()
-        If IO.File.Exists(_dives.DiveDataFullPath) Then
+        If IO.File.Exists(_dive.DiveDataFullPath) Then
             Try
-                Using sr As New IO.StreamReader(_dives.DiveDataFullPath)
+                Using sr As New IO.StreamReader(_dive.DiveDataFullPath)
                     Do Until sr.EndOfStream
-                        Dim liness() As String = sr.ReadLine.Replace(EchoMessages.CHARDOTDECIMALSEPARATOR, EchoMessages.PRELIVEMEAS).Split(";"c)
+                        Dim fields() As String = sr.ReadLine.Replace(EchoMessages.CHARDOTDECIMALSEPARATOR, EchoMessages.PRELIVEMEAS).Split(";"c)
                         ' A malformed line, such as one with too few fields or a bad number, is
                         ' skipped and reading continues.
                         Try
                             Dim dm As New DmReadingData
-                            dm.Pressure = StringUtilities.DoubleFS(liness(1))
-                            dm.SurfaceReference = StringUtilities.DoubleFS(liness(2))
-                            dm.Temperature = StringUtilities.DoubleFS(liness(3))
+                            dm.Pressure = StringUtilities.DoubleFS(fields(1))
+                            dm.SurfaceReference = StringUtilities.DoubleFS(fields(2))
+                            dm.Temperature = StringUtilities.DoubleFS(fields(3))
                             ' Timestamps written with dots have them turned into dashes in the
                             ' date part and colons in the time part before parsing.
-                            If (liness(0)?.Contains(EchoMessages.CHAR_DOT)).GetValueOrDefault Then
-                                Dim datess = liness(0).Split(" "c)
-                                datess(0) = datess(0).Replace("."c, "-"c)
-                                datess(1) = datess(1).Replace("."c, ":"c)
-                                liness(0) = String.Join(EchoMessages.SPACE, datess)
+                            If (fields(0)?.Contains(EchoMessages.CHAR_DOT)).GetValueOrDefault Then
+                                Dim dateParts = fields(0).Split(" "c)
+                                dateParts(0) = dateParts(0).Replace("."c, "-"c)
+                                dateParts(1) = dateParts(1).Replace("."c, ":"c)
+                                fields(0) = String.Join(EchoMessages.SPACE, dateParts)
                             End If
                             Dim timein As Date = Date.MinValue
                             ' On failure TryParseExact leaves timein at Date.MinValue, which the
                             ' next check relies on.
-                            Date.TryParseExact(liness(0), EchoMessages.TIMEFORMAT_MILLISECONDS, System.Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, timein)
+                            Date.TryParseExact(fields(0), EchoMessages.TIMEFORMAT_MILLISECONDS, System.Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, timein)
                             If timein <> Date.MinValue Then
                                 dm.Time = timein
                                 _list.Add(dm)
                             Else
                                 ' Falls back to a current-culture parse; a line whose time fails
                                 ' both parses is dropped.
-                                If Date.TryParse(liness(0), timein) Then
+                                If Date.TryParse(fields(0), timein) Then
                                     dm.Time = timein
                                     _list.Add(dm)
                                 End If
@@ -240,8 +240,8 @@ Public Class LiveMeasurements
         Dim dateFrom As Date
         ' Points start five minutes before the dive start. When the dive has not started, dateFrom
         ' stays MinValue and no point passes the filter, so the series is emptied.
-        If _dives.Outline.DiveIsStarted AndAlso _dives.Outline.DiveStartedTime <> Date.MinValue Then
-            dateFrom = _dives.Outline.DiveStartedTime.Subtract(New TimeSpan(0, 5, 0))
+        If _dive.Outline.DiveIsStarted AndAlso _dive.Outline.DiveStartedTime <> Date.MinValue Then
+            dateFrom = _dive.Outline.DiveStartedTime.Subtract(New TimeSpan(0, 5, 0))
         Else
             dateFrom = Date.MinValue
         End If
@@ -252,7 +252,7 @@ Public Class LiveMeasurements
                 diffp = dms.Pressure - dms.SurfaceReference
                 ' Pressure is negated before conversion so depth plots below zero, matching the
                 ' live points added in Add.
-                Dim pointDepth As Double = DecoLibrary.DecoConversionUtilities.BarToDepth(-diffp, _dives.Outline.DecoTableManager.FamilyDetail.DepthUnit)
+                Dim pointDepth As Double = DecoLibrary.DecoConversionUtilities.BarToDepth(-diffp, _dive.Outline.DecoTableManager.FamilyDetail.DepthUnit)
                 filteredlist.Add(New PlotLibrary.AxPoint(dms.Time.ToOADate, pointDepth))
             End If
         Next
@@ -304,7 +304,7 @@ Public Class LiveMeasurements
     ''' </summary>
     Friend Sub CheckTimeout()
         Dim flagDeleteMeasures As Boolean = False
-        If _dives.Outline.DiveIsCompleted Then flagDeleteMeasures = True
+        If _dive.Outline.DiveIsCompleted Then flagDeleteMeasures = True
         ' With zero or one reading the age is not checked, so only completion can blank the
         ' readouts.
         If Me._list.Count > 1 Then

@@ -21,8 +21,7 @@ Public Class DecoStep_ViewModel
     ''' ShowSlowAscentPenality are False.
     ''' </summary>
     Public Sub New(name As String, depth As Double, time As Double, reached As DateTime, divetime As Double)
-        ' Visual Basic names are case-insensitive, so _stepName and _stepname are the same field.
-        _stepName = name
+        _stepname = name
         _plannedDepth = depth
         _plannedTime = time
         _reached = reached
@@ -30,7 +29,7 @@ Public Class DecoStep_ViewModel
     End Sub
 
     Public Sub New(dstep As DecoLibrary.DecoStep, divetime As Double)
-        _stepName = dstep.Name
+        _stepname = dstep.Name
         _gas = dstep.Gas
         _plannedDepth = dstep.Depth
         _plannedTime = dstep.Time

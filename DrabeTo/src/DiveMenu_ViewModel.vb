@@ -152,8 +152,8 @@ Public Class DivePage_ArchivedDives_ViewModel
         Next
     End Sub
 
-    Friend Overrides Sub ClosePage(Optional p0 As Boolean = False)
-        If Not p0 Then ArchivedDives.Clear()
+    Friend Overrides Sub ClosePage(Optional keepalive As Boolean = False)
+        If Not keepalive Then ArchivedDives.Clear()
     End Sub
 End Class
 

@@ -737,15 +737,14 @@ Public Class DiveSubPage_DivePlanning_ViewModel
         End If
 
         If Planning.SelectedDecoSchedule.Steps.Count <= 0 Then
-            ' Despite the name, ascspeed is a duration in minutes: depth divided by ascent speed,
-            ' so depth 30 at 10 per minute gives 3. A zero speed gives an infinite or NaN
-            ' duration.
-            Dim ascspeed As Double = PreviousDepth / DefaultEditor.CustomAscentSpeedValue
+            ' The ascent takes depth divided by ascent speed minutes, so depth 30 at 10 per minute
+            ' gives 3. A zero speed gives an infinite or NaN duration.
+            Dim ascentTime As Double = PreviousDepth / DefaultEditor.CustomAscentSpeedValue
 
             TimeAt = StartAt.AddMinutes(Time)
-            Time += ascspeed
+            Time += ascentTime
 
-            Dim ascvm As New DecoStep_ViewModel(GVL.DecoSettings.Strings.Dive_Step_Ascent, 0, ascspeed, TimeAt, Time)
+            Dim ascvm As New DecoStep_ViewModel(GVL.DecoSettings.Strings.Dive_Step_Ascent, 0, ascentTime, TimeAt, Time)
             ascvm.ColorBrush = descentcolor
             DiveSteps.Add(ascvm)
         Else
@@ -794,12 +793,12 @@ Public Class DiveSubPage_DivePlanning_ViewModel
                 If last_ds.Depth <> 0 Then
                     Time += last_ds.Time
 
-                    Dim ascspeed As Double = last_ds.Depth / DefaultEditor.CustomAscentSpeedValue
+                    Dim ascentTime As Double = last_ds.Depth / DefaultEditor.CustomAscentSpeedValue
 
                     TimeAt = StartAt.AddMinutes(Time)
-                    Time += ascspeed
+                    Time += ascentTime
 
-                    Dim ascvm As New DecoStep_ViewModel(DecoLibrary.Strings.Dive_Step_Ascent, 0, ascspeed, TimeAt, Time)
+                    Dim ascvm As New DecoStep_ViewModel(DecoLibrary.Strings.Dive_Step_Ascent, 0, ascentTime, TimeAt, Time)
                     ascvm.ColorBrush = descentcolor
                     ds_vms.Add(ascvm)
                 End If

@@ -242,9 +242,7 @@ Public Class GasAnalyzer_ViewModel
 
         If GasAnalyzer IsNot Nothing Then
             RemoveHandler GasAnalyzer.NewReading, AddressOf Handle_NewReading
-            ' Visual Basic names are case-insensitive, so this refers to Handle_NewStatus and
-            ' removes the handler added in the constructor.
-            RemoveHandler GasAnalyzer.NewStatus, AddressOf handle_newstatus
+            RemoveHandler GasAnalyzer.NewStatus, AddressOf Handle_NewStatus
         End If
 
     End Sub

@@ -9,7 +9,7 @@ Public Interface IData_AxLocations
     ''' <summary>
     ''' Writes report their outcome as a Boolean.
     ''' </summary>
-    Function Add(ct As AxLocation, updateifexists As Boolean) As Boolean
-    Function Update(ct As AxLocation) As Boolean
-    Function Delete(ct As AxLocation) As Boolean
+    Function Add(loc As AxLocation, updateifexists As Boolean) As Boolean
+    Function Update(loc As AxLocation) As Boolean
+    Function Delete(loc As AxLocation) As Boolean
 End Interface

@@ -51,7 +51,7 @@ Public Class OptionsPage_Presets_ViewModel
     ''' DiveAlarms is not null-checked, so UpdatePage must have run before ClosePage. Alarms are
     ''' closed before the presets are saved.
     ''' </summary>
-    Friend Overrides Sub ClosePage(Optional p0 As Boolean = False)
+    Friend Overrides Sub ClosePage(Optional keepalive As Boolean = False)
         Me.DiveAlarms.CloseAlarms()
         DDMSystem.GetInstance.SavePresets()
 

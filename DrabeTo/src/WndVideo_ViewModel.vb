@@ -1,7 +1,7 @@
 Public Class WndVideo_ViewModel
     Inherits ObservableObject
 
-    Private Shadows IsMinimized As Boolean
+    Private _freezeApp As Boolean
 
     Private mTopMenuVM As TopMenu_ViewModel
 
@@ -40,14 +40,14 @@ Public Class WndVideo_ViewModel
         End Get
     End Property
     ''' <summary>
-    ''' Backed by the private IsMinimized field, so FreezeApp and that field are the same flag.
+    ''' Backed by the private _freezeApp field.
     ''' </summary>
     Public Property FreezeApp As Boolean
         Get
-            Return Me.IsMinimized
+            Return _freezeApp
         End Get
         Set(value As Boolean)
-            IsMinimized = value
+            _freezeApp = value
             NotifyPropertyChanged(NameOf(FreezeApp))
         End Set
     End Property

@@ -240,15 +240,13 @@ Public Class Wnd_NewIP
             End If
             If e.Key = Key.Enter Then
                 If sender Is Tb1 Or sender Is Tb2 Or sender Is Tb3 Or sender Is Tb4 And ShowPort Then
-                    Dim keyboardFocusChangedEventArgs As TraversalRequest = New TraversalRequest(FocusNavigationDirection.Next)
-                    sender.MoveFocus(keyboardFocusChangedEventArgs)
+                    sender.MoveFocus(New TraversalRequest(FocusNavigationDirection.Next))
                 End If
             ElseIf e.Key = Key.Back Then
                 ' Backspace in an already empty box moves focus to the previous box and is marked
                 ' handled, so it does not also delete a character there.
                 If sender Is Tb2 AndAlso Tb2.Text.Length = 0 OrElse sender Is Tb3 AndAlso Tb3.Text.Length = 0 OrElse sender Is Tb4 AndAlso Tb4.Text.Length = 0 OrElse sender Is Tb5 AndAlso Tb5.Text.Length = 0 Then
-                    Dim keyboardFocusChangedEventArgs As TraversalRequest = New TraversalRequest(FocusNavigationDirection.Previous)
-                    sender.MoveFocus(keyboardFocusChangedEventArgs)
+                    sender.MoveFocus(New TraversalRequest(FocusNavigationDirection.Previous))
                     e.Handled = True
                 End If
             End If

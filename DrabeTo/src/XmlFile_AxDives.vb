@@ -50,11 +50,11 @@ Public Class XmlFile_AxDives
         Return Me.GetSingle(uid)
     End Function
 
-    Friend Overloads Function Add(ByVal item As AxDive, save_file As Boolean) As Boolean
-        Return MyBase.AddItem(item, save_file)
+    Friend Overloads Function Add(ByVal item As AxDive, updateifexists As Boolean) As Boolean
+        Return MyBase.AddItem(item, updateifexists)
     End Function
-    Private Function Add_Data(item As AxDive, save_file As Boolean) As Boolean Implements IData_AxDives.Add
-        Return Me.Add(item, save_file)
+    Private Function Add_Data(item As AxDive, updateifexists As Boolean) As Boolean Implements IData_AxDives.Add
+        Return Me.Add(item, updateifexists)
     End Function
 
     Friend Overloads Function Update(ByVal item As AxDive) As Boolean

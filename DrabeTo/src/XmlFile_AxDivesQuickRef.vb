@@ -38,8 +38,8 @@ Public Class XmlFile_AxDivesQuickRef
     Return DirectCast(MyBase.GetSingleItem(id), AxDiveQuickRef)
   End Function
 
-  Friend Function Add(qr As AxDiveQuickRef, addqt As Boolean) As Boolean Implements IData_AxDivesQuickRef.Add
-    Return MyBase.AddItem(qr, addqt)
+  Friend Function Add(qr As AxDiveQuickRef, updateifexists As Boolean) As Boolean Implements IData_AxDivesQuickRef.Add
+    Return MyBase.AddItem(qr, updateifexists)
   End Function
 
   Friend Function Update(item As AxDiveQuickRef) As Boolean Implements IData_AxDivesQuickRef.Update

@@ -37,11 +37,11 @@ Public Class XmlFile_AxLocations
         Return Me.GetSingle(uid)
     End Function
 
-    Friend Overloads Function Add(ByVal item As AxLocation, save_file As Boolean) As Boolean
-        Return MyBase.AddItem(item, save_file)
+    Friend Overloads Function Add(ByVal item As AxLocation, updateifexists As Boolean) As Boolean
+        Return MyBase.AddItem(item, updateifexists)
     End Function
-    Private Function Add_Data(item As AxLocation, save_file As Boolean) As Boolean Implements IData_AxLocations.Add
-        Return Me.Add(item, save_file)
+    Private Function Add_Data(item As AxLocation, updateifexists As Boolean) As Boolean Implements IData_AxLocations.Add
+        Return Me.Add(item, updateifexists)
     End Function
 
     Friend Overloads Function Update(ByVal item As AxLocation) As Boolean

@@ -54,10 +54,10 @@ Public Class XmlFile_DataPlots
       Return Nothing
     End If
 
-    Dim vessel As DataPlot = New DataPlot(node)
+    Dim plot As DataPlot = New DataPlot(node)
 
-    If Not vessel.XmlLoadingFailed Then
-      Return vessel
+    If Not plot.XmlLoadingFailed Then
+      Return plot
     End If
 
     Return Nothing

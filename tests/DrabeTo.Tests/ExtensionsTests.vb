@@ -21,7 +21,7 @@ Public Class ExtensionsTests
             Assert.True(File.Exists(Path.Combine(target, "b.txt")))
             Assert.Equal({1, 2, 3}, reports.Select(Function(r) r.Index).ToArray())
             Assert.All(reports, Sub(r) Assert.Equal(3, r.Count))
-            Assert.Equal(1.0, reports.Last.PercendDone)
+            Assert.Equal(1.0, reports.Last.FractionDone)
         Finally
             Directory.Delete(root, True)
         End Try

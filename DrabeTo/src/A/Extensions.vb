@@ -12,7 +12,7 @@ Module Extensions
 
         'Call th private copy method
         Dim I As Integer = 0
-        CopyDirectory(sourceDir, sourceDir, dest, I, CountDirectoryAndFiles(sourceDir), Nothing)
+        CopyDirectory(sourceDir, sourceDir, dest, I, CountFiles(sourceDir), Nothing)
     End Sub
 
     Sub CopyDirectory(ByVal sourceDir As DirectoryInfo, ByVal targetDir As String, ByVal act As CopyProgressEventHandler)
@@ -20,7 +20,7 @@ Module Extensions
 
         'Call th private copy method
         Dim I As Integer = 0
-        CopyDirectory(sourceDir, sourceDir, dest, I, CountDirectoryAndFiles(sourceDir), act)
+        CopyDirectory(sourceDir, sourceDir, dest, I, CountFiles(sourceDir), act)
     End Sub
 
     ''' <summary>
@@ -56,10 +56,10 @@ Module Extensions
     ''' <summary>
     ''' Only files are counted; folders add nothing, and an empty tree gives 0.
     ''' </summary>
-    Private Function CountDirectoryAndFiles(ByVal dir As DirectoryInfo) As Integer
+    Private Function CountFiles(ByVal dir As DirectoryInfo) As Integer
         Dim count As Integer
         For Each item As DirectoryInfo In dir.GetDirectories
-            count += CountDirectoryAndFiles(item)
+            count += CountFiles(item)
         Next
         count += dir.GetFiles.Count
         Return count
@@ -70,9 +70,9 @@ Module Extensions
         Public Property File As FileInfo
         Public Property Index As Integer
         Public Property Count As Integer
-        Public ReadOnly Property PercendDone As Double
+        Public ReadOnly Property FractionDone As Double
             Get
-                ' This is a fraction from 0 to 1, not a percent: Index 3 with Count 12 gives 0.25.
+                ' Index 3 with Count 12 gives 0.25.
                 Return Me.Index / Me.Count
             End Get
         End Property
