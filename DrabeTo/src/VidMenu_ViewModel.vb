@@ -12,14 +12,14 @@ Public Class VidMenu_ViewModel
         End Get
     End Property
 
-    Friend Pages1 As VidPage_SingleDisplay_ViewModel
+    Friend VSingle As VidPage_SingleDisplay_ViewModel
 
     ''' <summary>
     ''' The single view page, which the pages refresh after a change of the camera slots.
     ''' </summary>
     Friend ReadOnly Property VideoPage As VidPage_SingleDisplay_ViewModel
         Get
-            Return Pages1
+            Return VSingle
         End Get
     End Property
 
@@ -72,17 +72,17 @@ Public Class VidMenu_ViewModel
         OpenNewWin = New ConditionalCommand(AddressOf CallOpenVideoWindow, Function() Not ExternalVideoMenu)
         GoDiveMenu = New SimpleCommand(AddressOf CallGoToDiveMenu)
 
-        Pages1 = New VidPage_SingleDisplay_ViewModel(Me)
+        VSingle = New VidPage_SingleDisplay_ViewModel(Me)
         VMulti = New VidPage_MultiDisplay_ViewModel(Me)
         VOpts = New VidPage_Options_ViewModel(Me)
 
         ' Tab order follows the order of these Add calls.
-        Pages.Add(Pages1)
+        Pages.Add(VSingle)
         Pages.Add(VMulti)
         Pages.Add(VOpts)
 
         ' The menu opens on the single view page.
-        _currentpage = Pages1
+        _currentpage = VSingle
 
     End Sub
     Private Sub CallOpenVideoWindow()
