@@ -109,15 +109,15 @@ namespace VideoLibrary
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = new EventHandler(this.FFMPEGExited);
+                EventHandler exitedHandler = new EventHandler(this.FFMPEGExited);
                 if (this._Ffmpeg != null)
                 {
-                    this._Ffmpeg.Exited -= value2;
+                    this._Ffmpeg.Exited -= exitedHandler;
                 }
                 this._Ffmpeg = value;
                 if (this._Ffmpeg != null)
                 {
-                    this._Ffmpeg.Exited += value2;
+                    this._Ffmpeg.Exited += exitedHandler;
                 }
             }
         }
@@ -1122,9 +1122,9 @@ namespace VideoLibrary
                 {
                     while (count < size)
                     {
-                        int num2 = Math.Min(checked(size - count), 1316);
-                        this.udpAudSock.SendTo(this.audioData, count, num2, SocketFlags.None, this.udpAudEndp);
-                        count = checked(count + num2);
+                        int chunk = Math.Min(checked(size - count), 1316);
+                        this.udpAudSock.SendTo(this.audioData, count, chunk, SocketFlags.None, this.udpAudEndp);
+                        count = checked(count + chunk);
                     }
                 }
                 catch (Exception)
@@ -1143,9 +1143,9 @@ namespace VideoLibrary
                 {
                     while (count < size)
                     {
-                        int num2 = Math.Min(checked(size - count), 1316);
-                        this.udpVidSock.SendTo(frame, count, num2, SocketFlags.None, this.udpVidEndp);
-                        count = checked(count + num2);
+                        int chunk = Math.Min(checked(size - count), 1316);
+                        this.udpVidSock.SendTo(frame, count, chunk, SocketFlags.None, this.udpVidEndp);
+                        count = checked(count + chunk);
                     }
                 }
                 catch (Exception)
@@ -1330,9 +1330,9 @@ namespace VideoLibrary
             request.ContentType = "application/json";
             request.Method = "POST";
             request.Timeout = 2000;
-            Stream requestStream2 = request.GetRequestStream();
-            requestStream2.Write(bytes, 0, bytes.Length);
-            requestStream2.Close();
+            requestStream = request.GetRequestStream();
+            requestStream.Write(bytes, 0, bytes.Length);
+            requestStream.Close();
             request.GetResponseAsync();
         }
 
