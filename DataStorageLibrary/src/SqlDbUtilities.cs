@@ -60,13 +60,14 @@ namespace DataStorageLibrary
             }
         }
 
-        public static DataTable GetDataTable(string ConnectionString, string CommandText)
+        public static DataTable GetDataTable(string ConnectionString, string CommandText, List<SqlParameter> Parameters = null)
         {
             using (SqlConnection connect = new SqlConnection(ConnectionString))
             {
                 connect.Open();
                 using (SqlCommand cmd = new SqlCommand(CommandText, connect))
                 {
+                    if (Parameters != null) cmd.Parameters.AddRange(Parameters.ToArray());
                     using (SqlDataAdapter adap = new SqlDataAdapter(cmd))
                     {
                         DataTable dt = new DataTable();

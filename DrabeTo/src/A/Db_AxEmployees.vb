@@ -50,10 +50,12 @@ Namespace Global.A
     End Function
 
     Public Function GetSingle(id As String) As AxEmployee Implements IData_AxEmployees.GetSingle
-      Dim sqlGetString As String = SqlStrings.Q3 + id
+      Dim sqlGetString As String = SqlStrings.Q3 + "@id"
+      Dim sqlParams As New List(Of SqlParameter)()
+      sqlParams.Add(New SqlParameter("@id", id))
       Dim dt As DataTable
       Try
-        dt = DataStorageLibrary.SqlDbUtilities.GetDataTable(sqlCon, sqlGetString)
+        dt = DataStorageLibrary.SqlDbUtilities.GetDataTable(sqlCon, sqlGetString, sqlParams)
       Catch ex As Exception
         dt = Nothing
       End Try
@@ -118,10 +120,12 @@ Namespace Global.A
     Public Function Delete(emp As AxEmployee) As Boolean Implements IData_AxEmployees.Delete
 
       If emp IsNot Nothing Then
-        Dim sqlDeleteString As String = SqlStrings.D1 + emp.ID
+        Dim sqlDeleteString As String = SqlStrings.D1 + "@id"
+        Dim sqlParams As New List(Of SqlParameter)()
+        sqlParams.Add(New SqlParameter("@id", emp.ID))
 
         Try
-          DataStorageLibrary.SqlDbUtilities.ExecuteNonQuery(sqlCon, sqlDeleteString)
+          DataStorageLibrary.SqlDbUtilities.ExecuteNonQuery(sqlCon, sqlDeleteString, sqlParams)
           Return True
         Catch ex As Exception
           Return False
