@@ -278,9 +278,11 @@ Public Class ArchivedDive_ViewModel
 			d.Clear()
 		Next
 		_Revisions.Clear()
+		_revisionsCountStr = ShA.NA
 
 		NotifyPropertyChanged("RevisionsCount")
 		NotifyPropertyChanged(NameOf(LatestRevision))
+		NotifyPropertyChanged(NameOf(RevisionsCountStr))
 	End Sub
 
 	' The names the employee export and import call.

@@ -168,6 +168,10 @@ Public Class DiveTests
 
         Assert.True(dives.Delete(rev0))
         Assert.Equal({rev1.ID}, dives.GetReferences().Select(Function(r) r.ID).ToArray())
+
+        ' Clearing the loaded revisions clears their count too.
+        archived.DeleteAll()
+        Assert.Equal(ShA.NA, archived.RevisionsCountStr)
     End Sub
 
     ''' <summary>
