@@ -1372,15 +1372,15 @@ Public Class Config
             Application.Current.Resources(Unit_Depth_ResourceKey) = DecoStringUtilities.GetDepthUnitStr(_depthUnit)
             Application.Current.Resources(Unit_Speed_ResourceKey) = DecoStringUtilities.GetSpeedUnitStr(_depthUnit)
             Application.Current.Resources(Unit_Temperature_ResourceKey) = StringUtilities.TemperatureUnitToString(_temperatureUnit)
-        End If
 
-        'Update the media color theme of DecoLib
-        Core.ComplementaryMediaColor = ComplementaryColor
-        Core.MclrA1 = SecondaryLightColor
-        Core.MclrA2 = SecondaryDarkColor
-        Core.MclrB1 = TertiaryBrightColor
-        Core.MclrB2 = TertiaryDarkColor
-        Core.MclrC1 = QuaternaryColor
+            'Update the media color theme of DecoLib
+            Core.ComplementaryMediaColor = ComplementaryColor
+            Core.MclrA1 = SecondaryLightColor
+            Core.MclrA2 = SecondaryDarkColor
+            Core.MclrB1 = TertiaryBrightColor
+            Core.MclrB2 = TertiaryDarkColor
+            Core.MclrC1 = QuaternaryColor
+        End If
 
     End Sub
 
@@ -1403,10 +1403,10 @@ Public Class Config
 
             Try
                 SyncLock _configLockObj
-                    ' This FileStream constructor opens with read/write access, so a read-only or
-                    ' locked file fails here. The catch below then leaves every setting at its
-                    ' initial value.
-                    Using f As New IO.FileStream(confPath, IO.FileMode.Open)
+                    ' The file is opened for reading only and shared with other readers and
+                    ' writers. If it still cannot be read, the catch below leaves every setting at
+                    ' its initial value.
+                    Using f As New IO.FileStream(confPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                         doc.Load(f)
                         f.Close()
                     End Using
