@@ -407,6 +407,10 @@ Public Class Depthmeter_ViewModel
         NotifyPropertyChanged(NameOf(Status))
         ' ReferenceWarning depends on IsActive, so a status change must re-raise it.
         NotifyPropertyChanged(NameOf(ReferenceWarning))
+        NotifyPropertyChanged(NameOf(Reading1))
+        NotifyPropertyChanged(NameOf(Reading2))
+        NotifyPropertyChanged(NameOf(DifferentialReading))
+        NotifyPropertyChanged(NameOf(ResultingData))
     End Sub
 
 
@@ -784,6 +788,13 @@ Public Class DiveStep_ViewModel
         NotifyPropertyChanged(NameOf(Left))
         NotifyPropertyChanged(NameOf(ReachedStr))
         NotifyPropertyChanged(NameOf(LeftStr))
+        NotifyPropertyChanged(NameOf(ElapsedTime))
+        NotifyPropertyChanged(NameOf(RemainingTime))
+        NotifyPropertyChanged(NameOf(RemainingTimeWarning))
+        NotifyPropertyChanged(NameOf(Status_Upcoming))
+        NotifyPropertyChanged(NameOf(Status_Active))
+        NotifyPropertyChanged(NameOf(Status_Completed))
+        NotifyPropertyChanged(NameOf(ShowTimeInBankAndAdjustedTime))
     End Sub
 
 

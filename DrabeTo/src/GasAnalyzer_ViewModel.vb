@@ -229,9 +229,9 @@ Public Class GasAnalyzer_ViewModel
     ''' <remarks></remarks>
     Private Sub Handle_NewStatus(sender As Object, e As EventArgs)
         NotifyPropertyChanged(NameOf(Me.Status))
-        ' Readings are not raised here, so their LL_NA text follows a status change only at the
-        ' next NewReading.
         NotifyPropertyChanged(NameOf(Me.IsActive))
+        ' The readings show LL_NA while inactive.
+        Handle_NewReading(sender, e)
     End Sub
 
     ''' <summary>
