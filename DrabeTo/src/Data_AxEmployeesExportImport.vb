@@ -158,7 +158,12 @@ Public Class Data_AxEmployeesExportImport
     Dim dirpath As String = System.IO.Path.GetDirectoryName(filepath) + SqlStrings.FileSystemSeparator + guid.ToString()
     My.Computer.FileSystem.CreateDirectory(dirpath)
 
-    ZipFile.ExtractToDirectory(filepath, dirpath)
+    Try
+      ZipFile.ExtractToDirectory(filepath, dirpath)
+    Catch ex As Exception
+      Directory.Delete(dirpath, True)
+      Return Nothing
+    End Try
 
     Dim empImpXml As AxEmployee = ImportEmployeeXml(dirpath)
 

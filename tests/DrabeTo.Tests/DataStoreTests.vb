@@ -205,6 +205,13 @@ Public Class EmployeeExportTests
 
             Dim import = Methods.Single(Function(m) m.Name = "Import" AndAlso m.GetParameters().Length = 1)
             Assert.Null(import.Invoke(Nothing, {zip}))
+
+            ' A file that is no archive imports nothing and leaves no working folder behind.
+            Dim notzip As String = Path.Combine(Path.GetDirectoryName(zip), "notes.zip")
+            File.WriteAllText(notzip, "not an archive")
+            Dim folders = Directory.GetDirectories(folder.Path)
+            Assert.Null(import.Invoke(Nothing, {notzip}))
+            Assert.Equal(folders, Directory.GetDirectories(folder.Path))
         End Using
     End Sub
 End Class
