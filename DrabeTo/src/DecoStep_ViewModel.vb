@@ -25,7 +25,7 @@ Public Class DecoStep_ViewModel
         _plannedDepth = depth
         _plannedTime = time
         _reached = reached
-        DiveTime = divetime
+        Me.DiveTime = divetime
     End Sub
 
     Public Sub New(dstep As DecoLibrary.DecoStep, divetime As Double)
