@@ -44,7 +44,7 @@ Public Class DiveSubPage_Comments_ViewModel
         Next
         Me.BailoutVMs = New ObjectModel.ObservableCollection(Of TimeStampedString_ViewModel)
         For Each b As TimeStampedString In Me.Dive.BailoutValues
-            Me.BailoutVMs.Add(New TimeStampedString_ViewModel(b, Me, True, False))
+            Me.BailoutVMs.Add(New TimeStampedString_ViewModel(b, Me, False, True))
         Next
     End Sub
     Public ReadOnly Property AddDiveCommentCommand As Windows.Input.ICommand = New SimpleCommand(AddressOf AddDiveCommentExec)

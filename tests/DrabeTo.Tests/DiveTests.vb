@@ -85,6 +85,11 @@ Public Class DiveTests
         Assert.Equal(A.AppState.GetAPP_Settings.BailoutPressureUnit.ToString, d.BailoutValues.Single.Value2)
         Assert.Same(d.BailoutValues.Single.Value2, page.BailoutVMs.Single.Value2)
 
+        ' Reopened, the page shows the dive's bailout value as a bailout, with its pressure.
+        Dim reopened As New DiveSubPage_Comments_ViewModel(d, False)
+        Assert.True(reopened.BailoutVMs.Single.ShowPressure)
+        Assert.False(reopened.BailoutVMs.Single.ShowText)
+
         ' A locked page keeps the text as it is.
         page.DescriptionLocked = True
         page.DiveCommentVMs.Single.Value = "changed"
