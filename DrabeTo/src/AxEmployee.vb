@@ -219,6 +219,7 @@ Public Class AxEmployee
             _BirthDate = e.BirthDate
             _OtherRole = e.OtherRole
 
+            _Standby = e.Standby
             _Sedentary = e.Sedentary
 
             _CertificateNbr = e.CertificateNbr

@@ -207,6 +207,7 @@ Public Class Diver
             _LastName = .LastName
             _BirthDate = .BirthDate
             _OtherRole = .OtherRole
+            _Standby = .Standby
             _Sedentary = .Sedentary
             _CertificateNbr = .CertificateNbr
             _CertificateExpiry = .CertificateExpiry
