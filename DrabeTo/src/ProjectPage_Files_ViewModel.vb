@@ -124,7 +124,7 @@ Public Class ProjectPage_Files_ViewModel
                 End If
             End If
         Catch ex As Exception
-
+            System.Windows.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -198,6 +198,7 @@ Public Class ProjectPage_Files_ViewModel
                 End If
             End Using
         Catch ex As Exception
+            System.Windows.MessageBox.Show(ex.Message)
         End Try
     End Sub
 
