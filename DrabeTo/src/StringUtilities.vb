@@ -150,9 +150,10 @@ Public Class StringUtilities
                 value = Math.Abs(minutes)
                 s &= ""
             End If
-            hours = Math.Floor(value / 60)
-            mins = Math.Floor(value - hours * 60)
-            secs = Math.Round((value - mins - hours * 60) * 60)
+            Dim totalsecs As Double = Math.Round(value * 60)
+            hours = Math.Floor(totalsecs / 3600)
+            mins = Math.Floor((totalsecs - hours * 3600) / 60)
+            secs = totalsecs - hours * 3600 - mins * 60
             s = s & hours.ToString("") & "" & mins.ToString("") & "" & secs.ToString("")
             result = s
         End If

@@ -63,6 +63,9 @@ Public Class DiveLogTests
         Assert.Contains("Annika", pages(0))
         Dim stopStep = d.Outline.SelectedDecoSchedule.Steps(1)
         Assert.Contains(stopStep.Name & " " & stopStep.Gas & " " & stopStep.Depth, pages(0))
+
+        ' A time a moment short of a whole minute is written as that minute, not with 60 seconds.
+        Assert.Equal(StringUtilities.TimeDoubleTS(3), StringUtilities.TimeDoubleTS(2.9999))
     End Sub
 
     <Fact>
