@@ -6,7 +6,7 @@ Imports System.Windows.Data
 '--------------------------------------------------------------------------------------------------------------------------------------------------
 Public Class UC_TextProgressBar_ConvIsProgressed : Implements IMultiValueConverter
     Public Function Convert(values As Object(), targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IMultiValueConverter.Convert
-        If TypeOf (values(0)) Is ContentPresenter AndAlso TypeOf (values(1)) IsNot Integer Then Return Visibility.Collapsed
+        If TypeOf (values(0)) IsNot ContentPresenter OrElse TypeOf (values(1)) IsNot Integer Then Return Visibility.Collapsed
 
         ' The converter parameter must be the text "True" or "False".
         Dim bShowText As Boolean = System.Convert.ToBoolean(parameter.ToString)
