@@ -137,7 +137,7 @@ Public Class Wnd_NewIP
         Get
             Dim ip As String
             If String.IsNullOrWhiteSpace(IP1) Then
-                ip = CONSTANT.EMPTY_STRING
+                ip = CONSTANT.NUMBER_ZERO
             Else
                 ip = IP1
             End If
