@@ -100,6 +100,16 @@ Public Class LorrotroBroadcast
         End Select
         Return result
     End Function
+    Private Shared Function ConnectClient(ByVal address As IPAddress, ByVal port As Integer) As TcpClient
+        Dim client As New TcpClient
+        Try
+            If client.ConnectAsync(address, port).Wait(1000) Then Return client
+        Catch ex As Exception
+
+        End Try
+        client.Close()
+        Return Nothing
+    End Function
     Friend Sub LorrotroBroadcastReceive(ByVal result As IAsyncResult)
         ' Callbacks still run after the sockets close. Checking _active here stops them from
         ' parsing data or re-arming.
@@ -151,12 +161,12 @@ Public Class LorrotroBroadcast
                 If gad.Address = -1 Then
                     Dim message As New LorrotroBroadcastMessage.SDADatagram
                     mySerializer = New XmlSerializer(GetType(LorrotroBroadcastMessage.SDADatagram))
-                    Using tcpClient As New TcpClient
+                    Using tcpClient As TcpClient = If(ConnectClient(ep.Address, 5021), ConnectClient(ep.Address, 900))
 
-                        ' OrElse tries port 900 only if port 5021 fails or takes more than 1 s.
+                        ' Port 900 is tried only if port 5021 fails or takes more than 1 s.
                         ' That can block this callback for about 2 s, and this socket is not
                         ' re-armed until it returns.
-                        If tcpClient.ConnectAsync(ep.Address, 5021).Wait(1000) OrElse tcpClient.ConnectAsync(ep.Address, 900).Wait(1000) Then
+                        If tcpClient IsNot Nothing Then
                             If tcpClient.Connected Then
                                 ' The reply to "DataReq" is expected to be a whole SDADatagram XML
                                 ' document, read until no more bytes are pending.
