@@ -499,9 +499,7 @@ Public Class Modbus_ViewModel
     Private Sub ImportProfile()
         Dim dlg As New Microsoft.Win32.OpenFileDialog With {.Title = Tx.Strings.Dialog_SensorProfileChooseFile_Title, .Filter = Tx.Strings.Dialog_SensorProfileChooseFile_Desc & "|*.xml"}
         If dlg.ShowDialog() = True AndAlso TypeOf Modbus Is SensorsLibrary.Modbus Then
-            SyncLock CType(Modbus, SensorsLibrary.Modbus).ParametersLock
-                If CType(Modbus, SensorsLibrary.Modbus).LoadParametersFromXmlFile(dlg.FileName, True) Then IsModified = True
-            End SyncLock
+            If CType(Modbus, SensorsLibrary.Modbus).LoadParametersFromXmlFile(dlg.FileName, True) Then IsModified = True
             NotifyPropertyChanged(NameOf(ReadingsText))
         End If
     End Sub

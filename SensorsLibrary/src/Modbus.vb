@@ -317,31 +317,33 @@ Public Class Modbus
         If ParamNodes Is Nothing Then Return False
 
         ' Both lists are cleared together so their indices stay aligned.
-        If replace Then
-            Parameters.Clear()
-            Readings.Clear()
-        End If
+        SyncLock ParametersLock
+            If replace Then
+                Parameters.Clear()
+                Readings.Clear()
+            End If
 
-        For i = 0 To ParamNodes.Count - 1
-            Dim addr As String = LoadElement_String(ParamNodes(i), "Address", "0")
+            For i = 0 To ParamNodes.Count - 1
+                Dim addr As String = LoadElement_String(ParamNodes(i), "Address", "0")
 
-            Parameters.Add(New Parameter With {.Name = LoadElement_String(ParamNodes(i), "Name", String.Empty),
-                                                   .Type = LoadElement_String(ParamNodes(i), "Type", String.Empty),
-                                                   .Address = LoadElement_String(ParamNodes(i), "Address", "0"),
-                                                   .Count = LoadElement_Byte(ParamNodes(i), "Count", 1),
-                                                   .Endian = LoadElement_Enum(Of Endianness)(ParamNodes(i), "Endian"),
-                                                   .Repres = LoadElement_Enum(Of Representation)(ParamNodes(i), "Repres"),
-                                                   .Attrib = LoadElement_Enum(Of Attribute)(ParamNodes(i), "Attrib"),
-                                                   .InitVal = LoadElement_ULong(ParamNodes(i), "InitVal", 0),
-                                                   .MeanFilter = LoadElement_Boolean(ParamNodes(i), "MeanFilter", False),
-                                                   .UnitPrepend = LoadElement_String(ParamNodes(i), "UnitPrepend", String.Empty),
-                                                   .UnitAppend = LoadElement_String(ParamNodes(i), "UnitAppend", String.Empty),
-                                                   .Scale = LoadElement_Double(ParamNodes(i), "Scale", 1),
-                                                   .Offset = LoadElement_Double(ParamNodes(i), "Offset", 0),
-                                                   .Precis = LoadElement_Integer(ParamNodes(i), "Precis", 4)})
-            ' Keeps Readings index-aligned with Parameters.
-            Readings.Add(New Reading With {._address = addr})
-        Next
+                Parameters.Add(New Parameter With {.Name = LoadElement_String(ParamNodes(i), "Name", String.Empty),
+                                                       .Type = LoadElement_String(ParamNodes(i), "Type", String.Empty),
+                                                       .Address = LoadElement_String(ParamNodes(i), "Address", "0"),
+                                                       .Count = LoadElement_Byte(ParamNodes(i), "Count", 1),
+                                                       .Endian = LoadElement_Enum(Of Endianness)(ParamNodes(i), "Endian"),
+                                                       .Repres = LoadElement_Enum(Of Representation)(ParamNodes(i), "Repres"),
+                                                       .Attrib = LoadElement_Enum(Of Attribute)(ParamNodes(i), "Attrib"),
+                                                       .InitVal = LoadElement_ULong(ParamNodes(i), "InitVal", 0),
+                                                       .MeanFilter = LoadElement_Boolean(ParamNodes(i), "MeanFilter", False),
+                                                       .UnitPrepend = LoadElement_String(ParamNodes(i), "UnitPrepend", String.Empty),
+                                                       .UnitAppend = LoadElement_String(ParamNodes(i), "UnitAppend", String.Empty),
+                                                       .Scale = LoadElement_Double(ParamNodes(i), "Scale", 1),
+                                                       .Offset = LoadElement_Double(ParamNodes(i), "Offset", 0),
+                                                       .Precis = LoadElement_Integer(ParamNodes(i), "Precis", 4)})
+                ' Keeps Readings index-aligned with Parameters.
+                Readings.Add(New Reading With {._address = addr})
+            Next
+        End SyncLock
 
         Return True
 
