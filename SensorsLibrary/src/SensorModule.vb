@@ -74,9 +74,9 @@ Public Module SensorModule
     Private hubdetector_countdown As UShort = 5
 
     ''' <summary>
-    ''' Set while the timer reads sensors; SM_ScanForSensors_Async waits for it to clear.
+    ''' Ticks still reading sensors; SM_ScanForSensors_Async waits until there are none.
     ''' </summary>
-    Private readingsensors As Boolean = False
+    Private readingsensors As Integer = 0
 
 
     Private _thicknessgaugeslock As New Object
@@ -646,7 +646,7 @@ Public Module SensorModule
         ' Waits while the timer is reading or another scan runs. The await hands the thread back
         ' to the message loop so the UI stays responsive, which also lets other UI handlers run,
         ' and re-enter this module, during the wait.
-        While readingsensors Or SM_ScanningData.Scanning
+        While readingsensors > 0 Or SM_ScanningData.Scanning
             Await Task.Delay(50)
         End While
 
@@ -756,6 +756,8 @@ Public Module SensorModule
                         If Not targethub.PortName.Contains(":") Then
                             sensorhubs.Remove(targethub)
                         End If
+                    ElseIf Not sensorhubs.Contains(targethub) Then
+                        targethub.Close()
                     End If
                 End SyncLock
             End If
@@ -774,7 +776,7 @@ Public Module SensorModule
     Private Async Sub SensorsTimer_1000msTick()
         ' No reads or hub sweeps happen while a scan is running.
         If SM_ScanningData.Scanning Then Exit Sub
-        readingsensors = True
+        Threading.Interlocked.Increment(readingsensors)
 
         ' ToList snapshots the list, so sensors added or removed during the awaits do not break
         ' the loop.
@@ -783,29 +785,29 @@ Public Module SensorModule
 
             ' ConfigureAwait(False) lets everything after the first awaited read continue on a
             ' thread-pool thread rather than the dispatcher thread that raised the tick. That
-            ' includes the hub sweep and clearing readingsensors.
+            ' includes the hub sweep and counting this tick out of readingsensors.
             Await dm.ReadDataAsync().ConfigureAwait(False)
         Next
 
-        For Each ga As IGasAnalyzer In gasanalyzers.ToList
+        For Each ga As IGasAnalyzer In SM_GasAnalyzers
             If ga.IsReading OrElse ga.Master?.IsCapturing Then Continue For
 
             Await ga.ReadDataAsync().ConfigureAwait(False)
         Next
 
-        For Each mb As IModbus In modbusdevices.ToList
+        For Each mb As IModbus In SM_Modbus
             If mb.IsReading OrElse mb.Master?.IsCapturing Then Continue For
 
             Await mb.ReadDataAsync().ConfigureAwait(False)
         Next
 
-        For Each pd As IPositioningDevice In positioningdevices.ToList
+        For Each pd As IPositioningDevice In SM_PositioningDevices
             If pd.IsReading OrElse pd.Master?.IsCapturing Then Continue For
 
             Await pd.ReadDataAsync().ConfigureAwait(False)
         Next
 
-        For Each tg As IThicknessGauge In thicknessgauges.ToList
+        For Each tg As IThicknessGauge In SM_ThicknessGauges
             If tg.IsReading OrElse tg.Master?.IsCapturing Then Continue For
 
             Await tg.ReadDataAsync().ConfigureAwait(False)
@@ -813,19 +815,19 @@ Public Module SensorModule
 
         Dim disconsensors As New List(Of ISensorBase)
         ' A sensor counts as disconnected when Inactive or Lost.
-        For Each dm As IDepthmeter In depthmeters.ToList
+        For Each dm As IDepthmeter In SM_Depthmeters
             If dm.Status = DeviceStatus.Inactive Or dm.Status = DeviceStatus.Lost Then disconsensors.Add(dm)
         Next
-        For Each ga As IGasAnalyzer In gasanalyzers.ToList
+        For Each ga As IGasAnalyzer In SM_GasAnalyzers
             If ga.Status = DeviceStatus.Inactive Or ga.Status = DeviceStatus.Lost Then disconsensors.Add(ga)
         Next
-        For Each mb As IModbus In modbusdevices.ToList
+        For Each mb As IModbus In SM_Modbus
             If mb.Status = DeviceStatus.Inactive Or mb.Status = DeviceStatus.Lost Then disconsensors.Add(mb)
         Next
-        For Each pd As IPositioningDevice In positioningdevices.ToList
+        For Each pd As IPositioningDevice In SM_PositioningDevices
             If pd.Status = DeviceStatus.Inactive Or pd.Status = DeviceStatus.Lost Then disconsensors.Add(pd)
         Next
-        For Each tg As IThicknessGauge In thicknessgauges.ToList
+        For Each tg As IThicknessGauge In SM_ThicknessGauges
             If tg.Status = DeviceStatus.Inactive Or tg.Status = DeviceStatus.Lost Then disconsensors.Add(tg)
         Next
         If disconsensors?.Count > 0 Then
@@ -840,11 +842,11 @@ Public Module SensorModule
 
                 Dim portnames() As String = GetPortNames()
                 Dim scannumports As String() = portnames.Where(Function(x) x.StartsWith("COM")).ToArray
-                Dim scanhubs() As String = sensorhubs.Where(Function(x) x.PortName.Contains(":")).Select(Function(x) x.PortName).ToArray
+                Dim scanhubs() As String = SM_SensorHubs.Where(Function(x) x.PortName.Contains(":")).Select(Function(x) x.PortName).ToArray
 
                 For Each scanport As String In scannumports.Concat(scanhubs)
                     Dim targethub As SensorHub = Nothing
-                    For Each sh As SensorHub In sensorhubs
+                    For Each sh As SensorHub In SM_SensorHubs
                         If sh.PortName = scanport Then
                             targethub = sh
                         End If
@@ -903,6 +905,8 @@ Public Module SensorModule
                                     If Not targethub.PortName.Contains(":") Then
                                         sensorhubs.Remove(targethub)
                                     End If
+                                ElseIf Not sensorhubs.Contains(targethub) Then
+                                    targethub.Close()
                                 End If
                             End SyncLock
                         End If
@@ -913,7 +917,7 @@ Public Module SensorModule
             End If
         End If
 
-        readingsensors = False
+        Threading.Interlocked.Decrement(readingsensors)
     End Sub
 
 
