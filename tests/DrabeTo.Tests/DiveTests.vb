@@ -85,6 +85,11 @@ Public Class DiveTests
         Assert.Equal(A.AppState.GetAPP_Settings.BailoutPressureUnit.ToString, d.BailoutValues.Single.Value2)
         Assert.Same(d.BailoutValues.Single.Value2, page.BailoutVMs.Single.Value2)
 
+        ' Reopened, the page shows the dive's bailout value as a bailout, with its pressure.
+        Dim reopened As New DiveSubPage_Comments_ViewModel(d, False)
+        Assert.True(reopened.BailoutVMs.Single.ShowPressure)
+        Assert.False(reopened.BailoutVMs.Single.ShowText)
+
         ' A locked page keeps the text as it is.
         page.DescriptionLocked = True
         page.DiveCommentVMs.Single.Value = "changed"
@@ -168,6 +173,10 @@ Public Class DiveTests
 
         Assert.True(dives.Delete(rev0))
         Assert.Equal({rev1.ID}, dives.GetReferences().Select(Function(r) r.ID).ToArray())
+
+        ' Clearing the loaded revisions clears their count too.
+        archived.DeleteAll()
+        Assert.Equal(ShA.NA, archived.RevisionsCountStr)
     End Sub
 
     ''' <summary>
