@@ -335,7 +335,7 @@ namespace VideoLibrary
                 OnvifMedia.Profile[] profiles = tProfiles.Result.Profiles;
                 int maxwidth = 0;
                 int maxi = 0;
-                for (int i = 0; i <= profiles.Count() - 1; i = checked(i + 1))
+                for (int i = 0; i <= profiles.Count() - 1; i++)
                 {
                     if (profiles[i].VideoEncoderConfiguration.Resolution.Width > maxwidth)
                     {
@@ -946,8 +946,8 @@ namespace VideoLibrary
                 Ffmpeg.Start();
                 Ffmpeg.BeginErrorReadLine();
                 Type janitorType = Assembly.GetEntryAssembly().GetType("DrabeTo.Application").GetField("Janitor").FieldType;
-                object obj = RuntimeHelpers.GetObjectValue(Activator.CreateInstance(janitorType));
-                janitorType.GetMethod("AddProcess", new Type[] { typeof(IntPtr) }).Invoke(RuntimeHelpers.GetObjectValue(obj), new object[] { Ffmpeg.Handle });
+                object janitor = Activator.CreateInstance(janitorType);
+                janitorType.GetMethod("AddProcess", new Type[] { typeof(IntPtr) }).Invoke(janitor, new object[] { Ffmpeg.Handle });
             }
             catch (Exception)
             {
@@ -1380,7 +1380,7 @@ namespace VideoLibrary
                 {
                     previoustxtosd = new Overlays.BasicTxt();
                     bool modified = false;
-                    for (int i = 0; i <= checked(overlays.AdvancedTxtOSD.Count - 1); i = checked(i + 1))
+                    for (int i = 0; i <= overlays.AdvancedTxtOSD.Count - 1; i++)
                     {
                         if (overlays.AdvancedTxtOSD[i].Modified) { modified = true; }
                         overlays.AdvancedTxtOSD[i].ChangeStatus(false);
@@ -1391,8 +1391,8 @@ namespace VideoLibrary
                         {
                             if (showdate == 0)
                             {
-                                if (VideoModule.VM_DateFormat.StartsWith("dd")) { dateformat = checked(dateformat + 2); }
-                                if (VideoModule.VM_DateFormat.StartsWith("MM")) { dateformat = checked(dateformat + 1); }
+                                if (VideoModule.VM_DateFormat.StartsWith("dd")) { dateformat += 2; }
+                                if (VideoModule.VM_DateFormat.StartsWith("MM")) { dateformat++; }
                             }
                             showdate = 1;
                             basex = x;
@@ -1415,28 +1415,28 @@ namespace VideoLibrary
                     int j = 0;
                     if (overlays.TxtOSD.DateTextEnabled)
                     {
-                        if (VideoModule.VM_DateFormat.StartsWith("dd")) { dateformat = checked(dateformat + 2); }
-                        if (VideoModule.VM_DateFormat.StartsWith("MM")) { dateformat = checked(dateformat + 1); }
+                        if (VideoModule.VM_DateFormat.StartsWith("dd")) { dateformat += 2; }
+                        if (VideoModule.VM_DateFormat.StartsWith("MM")) { dateformat++; }
                         showdate = 1;
                         basex = 16;
                         basey = 20;
-                        i = checked(i + 1);
+                        i++;
                     }
                     if (overlays.TxtOSD.CompanyTextEnabled)
                     {
                         txt[j] = overlays.TxtOSD.CompanyText;
                         xpos[j] = 16;
                         ypos[j] = checked(checked(i * 20) + 20);
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (overlays.TxtOSD.DiverTextEnabled)
                     {
                         txt[j] = overlays.TxtOSD.DiverText;
                         xpos[j] = 16;
                         ypos[j] = checked(checked(i * 20) + 20);
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (overlays.TxtOSD.Sensor1ValEnabled | overlays.TxtOSD.Sensor2ValEnabled)
                     {
@@ -1446,45 +1446,45 @@ namespace VideoLibrary
                         txt[j] = String.Join(", ", values);
                         xpos[j] = 16;
                         ypos[j] = checked(checked(i * 20) + 20);
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (overlays.TxtOSD.GasValEnabled)
                     {
                         txt[j] = overlays.TxtOSD.GasVal;
                         xpos[j] = 16;
                         ypos[j] = checked(checked(i * 20) + 20);
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (overlays.TxtOSD.PositionTextEnabled)
                     {
                         txt[j] = overlays.TxtOSD.PositionText;
                         xpos[j] = 16;
                         ypos[j] = checked(checked(i * 20) + 20);
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (overlays.TxtOSD.ThicknessValEnabled)
                     {
                         txt[j] = overlays.TxtOSD.ThicknessVal;
                         xpos[j] = 16;
                         ypos[j] = checked(checked(i * 20) + 20);
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (!string.IsNullOrEmpty(overlays.TxtOSD.CustomText))
                     {
                         txt[j] = overlays.TxtOSD.CustomText;
                         xpos[j] = 16;
                         ypos[j] = checked(checked(i * 20) + 20);
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     this.previoustxtosd = overlays.TxtOSD.Clone();
                 }
                 string otxt = "";
-                for (int k = 0; k <= 4; k = checked(k + 1))
+                for (int k = 0; k <= 4; k++)
                 {
                     otxt = otxt + "{\"show_title\":" + (string.IsNullOrWhiteSpace(txt[k]) ? "0" : "1") + ",\"title\":\"" + txt[k] + "\",\"title_pos_x\":" + xpos[k].ToString() + ",\"title_pos_y\":" + ypos[k].ToString() + "}";
                     if (k != 4)
@@ -1569,18 +1569,18 @@ namespace VideoLibrary
             }
 
             int maxres = 0;
-            string[] array = text.Split('\r');
-            for (int i = 0; i < array.Length; i = checked(i + 1))
+            string[] lines = text.Split('\r');
+            for (int i = 0; i < lines.Length; i++)
             {
-                string value = array[i];
-                if (value.Contains("suppResolution"))
+                string line = lines[i];
+                if (line.Contains("suppResolution"))
                 {
-                    int startIndex = checked(value.IndexOf("=") + 1);
-                    int count = checked(((value.IndexOf(",") >= 0) ? value.IndexOf(",") : value.Length) - startIndex);
-                    int.TryParse(value.Substring(startIndex, count), out maxres);
+                    int startIndex = checked(line.IndexOf("=") + 1);
+                    int count = checked(((line.IndexOf(",") >= 0) ? line.IndexOf(",") : line.Length) - startIndex);
+                    int.TryParse(line.Substring(startIndex, count), out maxres);
 
                     byte[] resborders = { 18, 22, 14, 12 };
-                    for (int i2 = 0; i2 < resborders.Length; i2 = checked(i2 + 1))
+                    for (int i2 = 0; i2 < resborders.Length; i2++)
                     {
                         byte shift = resborders[i2];
                         if (((maxres >> shift) & 1) != 0)
@@ -1634,7 +1634,7 @@ namespace VideoLibrary
                     previoustxtosd = new Overlays.BasicTxt();
                     bool modified = false;
                     bool datepresent = false;
-                    for (int i = 0; i <= checked(overlays.AdvancedTxtOSD.Count - 1); i = checked(i + 1))
+                    for (int i = 0; i <= overlays.AdvancedTxtOSD.Count - 1; i++)
                     {
                         if (overlays.AdvancedTxtOSD[i].Modified) { modified = true; }
                         overlays.AdvancedTxtOSD[i].ChangeStatus(false);
@@ -1650,8 +1650,8 @@ namespace VideoLibrary
                             if (!datepresent)
                             {
                                 int dateformat = 0;
-                                if (VideoModule.VM_DateFormat.StartsWith("dd")) { dateformat = checked(dateformat + 2); }
-                                if (VideoModule.VM_DateFormat.StartsWith("MM")) { dateformat = checked(dateformat + 1); }
+                                if (VideoModule.VM_DateFormat.StartsWith("dd")) { dateformat += 2; }
+                                if (VideoModule.VM_DateFormat.StartsWith("MM")) { dateformat++; }
                                 scgi += "OSD.enTime=1&";
                                 vcgi = "OSD.timePos=" + x.ToString() + "," + y.ToString() + "&" + vcgi + "OSD.dateFormat=" + dateformat.ToString() + "&OSD.hourType=" + (VideoModule.VM_TimeFormat.Contains("tt") ? "1" : "0") + "&OSD.enWeek=" + (VideoModule.VM_DateFormat.StartsWith("ddd") ? "1" : "0") + "&OSD.TEXT" + i.ToString() + ".enable=0&";
                             }
@@ -1681,11 +1681,11 @@ namespace VideoLibrary
                     if (overlays.TxtOSD.DateTextEnabled)
                     {
                         int dateformat = 0;
-                        if (VideoModule.VM_DateFormat.StartsWith("dd")) { dateformat = checked(dateformat + 2); }
-                        if (VideoModule.VM_DateFormat.StartsWith("MM")) { dateformat = checked(dateformat + 1); }
+                        if (VideoModule.VM_DateFormat.StartsWith("dd")) { dateformat += 2; }
+                        if (VideoModule.VM_DateFormat.StartsWith("MM")) { dateformat++; }
                         scgi += "OSD.enTime=1&";
                         vcgi = "OSD.timePos=16,20&" + vcgi + "OSD.dateFormat=" + dateformat.ToString() + "&OSD.hourType=" + (VideoModule.VM_TimeFormat.Contains("tt") ? "1" : "0") + "&OSD.enWeek=" + (VideoModule.VM_DateFormat.StartsWith("ddd") ? "1" : "0") + "&";
-                        i = checked(i + 1);
+                        i++;
                     }
                     else
                     {
@@ -1694,14 +1694,14 @@ namespace VideoLibrary
                     if (overlays.TxtOSD.CompanyTextEnabled)
                     {
                         vcgi = vcgi + "OSD.TEXT" + j.ToString() + ".enable=1&OSD.TEXT" + j.ToString() + ".Cont=" + overlays.TxtOSD.CompanyText + "&OSD.TEXT" + j.ToString() + ".Pos=16," + checked(checked(i * 20) + 20).ToString() + "&";
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (overlays.TxtOSD.DiverTextEnabled)
                     {
                         vcgi = vcgi + "OSD.TEXT" + j.ToString() + ".enable=1&OSD.TEXT" + j.ToString() + ".Cont=" + overlays.TxtOSD.DiverText + "&OSD.TEXT" + j.ToString() + ".Pos=16," + checked(checked(i * 20) + 20).ToString() + "&";
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (overlays.TxtOSD.Sensor1ValEnabled | overlays.TxtOSD.Sensor2ValEnabled)
                     {
@@ -1709,35 +1709,35 @@ namespace VideoLibrary
                         if (overlays.TxtOSD.Sensor1ValEnabled) { values.Add(overlays.TxtOSD.Sensor1Val); }
                         if (overlays.TxtOSD.Sensor2ValEnabled) { values.Add(overlays.TxtOSD.Sensor2Val); }
                         vcgi = vcgi + "OSD.TEXT" + j.ToString() + ".enable=1&OSD.TEXT" + j.ToString() + ".Cont=" + String.Join(", ", values) + "&OSD.TEXT" + j.ToString() + ".Pos=16," + checked(checked(i * 20) + 20).ToString() + "&";
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (overlays.TxtOSD.GasValEnabled)
                     {
                         vcgi = vcgi + "OSD.TEXT" + j.ToString() + ".enable=1&OSD.TEXT" + j.ToString() + ".Cont=" + overlays.TxtOSD.GasVal + "&OSD.TEXT" + j.ToString() + ".Pos=16," + checked(checked(i * 20) + 20).ToString() + "&";
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (overlays.TxtOSD.PositionTextEnabled)
                     {
                         vcgi = vcgi + "OSD.TEXT" + j.ToString() + ".enable=1&OSD.TEXT" + j.ToString() + ".Cont=" + overlays.TxtOSD.PositionText + "&OSD.TEXT" + j.ToString() + ".Pos=16," + checked(checked(i * 20) + 20).ToString() + "&";
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (overlays.TxtOSD.ThicknessValEnabled)
                     {
                         vcgi = vcgi + "OSD.TEXT" + j.ToString() + ".enable=1&OSD.TEXT" + j.ToString() + ".Cont=" + overlays.TxtOSD.ThicknessVal + "&OSD.TEXT" + j.ToString() + ".Pos=16," + checked(checked(i * 20) + 20).ToString() + "&";
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     if (!string.IsNullOrEmpty(overlays.TxtOSD.CustomText))
                     {
                         vcgi = vcgi + "OSD.TEXT" + j.ToString() + ".enable=1&OSD.TEXT" + j.ToString() + ".Cont=" + overlays.TxtOSD.CustomText + "&OSD.TEXT" + j.ToString() + ".Pos=16," + checked(checked(i * 20) + 20).ToString() + "&";
-                        i = checked(i + 1);
-                        j = checked(j + 1);
+                        i++;
+                        j++;
                     }
                     this.previoustxtosd = overlays.TxtOSD.Clone();
-                    for (; j < 4; j = checked(j + 1))
+                    for (; j < 4; j++)
                     {
                         vcgi = vcgi + "OSD.TEXT" + j.ToString() + ".enable=0&";
                     }
@@ -1767,13 +1767,13 @@ namespace VideoLibrary
                     text = streamReader.ReadToEnd();
                 }
             }
-            string[] array = text.Split('\r');
-            for (int i = 0; i < array.Length; i = checked(i + 1))
+            string[] lines = text.Split('\r');
+            for (int i = 0; i < lines.Length; i++)
             {
-                string value = array[i];
-                if (value.Contains("audioInputGain"))
+                string line = lines[i];
+                if (line.Contains("audioInputGain"))
                 {
-                    byte.TryParse(value.Substring(checked(value.IndexOf("=") + 1)), out range);
+                    byte.TryParse(line.Substring(checked(line.IndexOf("=") + 1)), out range);
                 }
             }
             return checked((byte)Math.Round(Utilities.Map(range, 0, 10, 0, 255)));
@@ -1829,7 +1829,7 @@ namespace VideoLibrary
                 OnvifMedia.Profile[] profiles = this.media.GetProfiles();
                 int maxwidth = 0;
                 int maxi = 0;
-                for (int i = 0; i <= checked(profiles.Count() - 1); i = checked(i + 1))
+                for (int i = 0; i <= profiles.Count() - 1; i++)
                 {
                     if (profiles[i].VideoEncoderConfiguration.Resolution.Width > maxwidth)
                     {
@@ -1856,7 +1856,7 @@ namespace VideoLibrary
             try
             {
                 OnvifMedia.OSDConfiguration[] osdconfigurations = this.media.GetOSDs(this.media.GetVideoSourceConfigurations()[0].token);
-                for (int j = 0; j < osdconfigurations.Length; j = checked(j + 1))
+                for (int j = 0; j < osdconfigurations.Length; j++)
                 {
                     OnvifMedia.OSDConfiguration osdconfiguration = osdconfigurations[j];
                     Console.WriteLine(osdconfiguration.token);
@@ -1917,7 +1917,7 @@ namespace VideoLibrary
             {
                 if (overlays.AdvancedTxtOSDEnabled)
                 {
-                    for (int k = 0; k <= checked(overlays.AdvancedTxtOSD.Count - 1); k = checked(k + 1))
+                    for (int k = 0; k <= overlays.AdvancedTxtOSD.Count - 1; k++)
                     {
                         if (overlays.AdvancedTxtOSD[k].Modified)
                         {
@@ -1993,7 +1993,7 @@ namespace VideoLibrary
                             osdconfiguration.TextString.DateFormat = "MM-dd-yyyy";
                             osdconfiguration.TextString.TimeFormat = "HH:mm:ss";
                             createosd.Add(osdconfiguration);
-                            padding = checked(padding + 1);
+                            padding++;
                         }
                         if((overlays.TxtOSD.CompanyTextEnabled & (Operators.CompareString(overlays.TxtOSD.CompanyText, this.previoustxtosd.CompanyText, false) != 0)))
                         {
@@ -2002,7 +2002,7 @@ namespace VideoLibrary
                             osdconfiguration.Position.Pos.y = (float)checked(4 * padding);
                             osdconfiguration.TextString.PlainText = overlays.TxtOSD.CompanyText;
                             createosd.Add(osdconfiguration);
-                            padding = checked(padding + 1);
+                            padding++;
                         }
                         if ((overlays.TxtOSD.DiverTextEnabled & (Operators.CompareString(overlays.TxtOSD.DiverText, this.previoustxtosd.DiverText, false) != 0)))
                         {
@@ -2011,7 +2011,7 @@ namespace VideoLibrary
                             osdconfiguration.Position.Pos.y = (float)checked(4 * padding);
                             osdconfiguration.TextString.PlainText = overlays.TxtOSD.DiverText;
                             createosd.Add(osdconfiguration);
-                            padding = checked(padding + 1);
+                            padding++;
                         }
                         if ((overlays.TxtOSD.Sensor1ValEnabled | overlays.TxtOSD.Sensor2ValEnabled) & (Operators.CompareString(overlays.TxtOSD.Sensor1Val, this.previoustxtosd.Sensor1Val, false) != 0 | Operators.CompareString(overlays.TxtOSD.Sensor2Val, this.previoustxtosd.Sensor2Val, false) != 0))
                         {
@@ -2023,7 +2023,7 @@ namespace VideoLibrary
                             if (overlays.TxtOSD.Sensor2ValEnabled) { values.Add(overlays.TxtOSD.Sensor2Val); }
                             osdconfiguration.TextString.PlainText = String.Join(", ", values);
                             createosd.Add(osdconfiguration);
-                            padding = checked(padding + 1);
+                            padding++;
                         }
                         if((overlays.TxtOSD.GasValEnabled & (Operators.CompareString(overlays.TxtOSD.GasVal, this.previoustxtosd.GasVal, false) != 0)))
                         {
@@ -2032,7 +2032,7 @@ namespace VideoLibrary
                             osdconfiguration.Position.Pos.y = (float)checked(4 * padding);
                             osdconfiguration.TextString.PlainText = overlays.TxtOSD.GasVal;
                             createosd.Add(osdconfiguration);
-                            padding = checked(padding + 1);
+                            padding++;
                         }
                         if((overlays.TxtOSD.PositionTextEnabled & (Operators.CompareString(overlays.TxtOSD.PositionText, this.previoustxtosd.PositionText, false) != 0)))
                         {
@@ -2041,7 +2041,7 @@ namespace VideoLibrary
                             osdconfiguration.Position.Pos.y = (float)checked(4 * padding);
                             osdconfiguration.TextString.PlainText = overlays.TxtOSD.PositionText;
                             createosd.Add(osdconfiguration);
-                            padding = checked(padding + 1);
+                            padding++;
                         }
                         if((overlays.TxtOSD.ThicknessValEnabled & (Operators.CompareString(overlays.TxtOSD.ThicknessVal, this.previoustxtosd.ThicknessVal, false) != 0)))
                         {
@@ -2050,7 +2050,7 @@ namespace VideoLibrary
                             osdconfiguration.Position.Pos.y = (float)checked(4 * padding);
                             osdconfiguration.TextString.PlainText = overlays.TxtOSD.ThicknessVal;
                             createosd.Add(osdconfiguration);
-                            padding = checked(padding + 1);
+                            padding++;
                         }
                         if((!string.IsNullOrEmpty(overlays.TxtOSD.CustomText) & (Operators.CompareString(overlays.TxtOSD.CustomText, this.previoustxtosd.CustomText, false) != 0)))
                         {
@@ -2059,7 +2059,7 @@ namespace VideoLibrary
                             osdconfiguration.Position.Pos.y = (float)checked(4 * padding);
                             osdconfiguration.TextString.PlainText = overlays.TxtOSD.CustomText;
                             createosd.Add(osdconfiguration);
-                            padding = checked(padding + 1);
+                            padding++;
                         }
                         this.previoustxtosd = overlays.TxtOSD.Clone();
                         foreach (string deletetoken in deleteosd)
