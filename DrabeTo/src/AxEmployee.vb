@@ -289,23 +289,23 @@ Public Class AxEmployee
     End Function
 
     Friend Function GetDiverRiskFactorData() As DiverRiskFactorData
-        Dim TR As New DiverRiskFactorData
-        Dim TS = Now.Subtract(BirthDate)
+        Dim riskFactors As New DiverRiskFactorData
+        Dim age = Now.Subtract(BirthDate)
         'More than 50
-        If TS.Days > 18250 Then
-            TR.AgeOver50 = True
+        If age.Days > 18250 Then
+            riskFactors.AgeOver50 = True
         Else
-            TR.AgeOver50 = False
+            riskFactors.AgeOver50 = False
         End If
 
         If Me.BMI > 30 Then
-            TR.BmiOver30 = True
+            riskFactors.BmiOver30 = True
         Else
-            TR.BmiOver30 = False
+            riskFactors.BmiOver30 = False
         End If
 
-        TR.Sedentary = Me.Sedentary
-        Return TR
+        riskFactors.Sedentary = Me.Sedentary
+        Return riskFactors
 
     End Function
 #End Region

@@ -61,9 +61,9 @@ Namespace Global.A
       End Try
 
       If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
-        Dim Q As New AxEmployee(dt.Rows(0))
-        If Not Q.SoftDeleted Then
-          Return Q
+        Dim emp As New AxEmployee(dt.Rows(0))
+        If Not emp.SoftDeleted Then
+          Return emp
         End If
       End If
 

@@ -11,34 +11,34 @@ Module Extensions
         Dim dest As New DirectoryInfo(targetDir)
 
         'Call th private copy method
-        Dim I As Integer = 0
-        CopyDirectory(sourceDir, sourceDir, dest, I, CountFiles(sourceDir), Nothing)
+        Dim index As Integer = 0
+        CopyDirectory(sourceDir, sourceDir, dest, index, CountFiles(sourceDir), Nothing)
     End Sub
 
     Sub CopyDirectory(ByVal sourceDir As DirectoryInfo, ByVal targetDir As String, ByVal act As CopyProgressEventHandler)
         Dim dest As New DirectoryInfo(targetDir)
 
         'Call th private copy method
-        Dim I As Integer = 0
-        CopyDirectory(sourceDir, sourceDir, dest, I, CountFiles(sourceDir), act)
+        Dim index As Integer = 0
+        CopyDirectory(sourceDir, sourceDir, dest, index, CountFiles(sourceDir), act)
     End Sub
 
     ''' <summary>
     ''' source stays the root for every callback, while local and target walk the tree together.
     ''' </summary>
     Private Sub CopyDirectory(ByVal source As DirectoryInfo, ByVal local As DirectoryInfo,
-                              ByVal target As DirectoryInfo, ByRef I As Integer,
+                              ByVal target As DirectoryInfo, ByRef index As Integer,
                               ByVal count As Integer, ByVal act As CopyProgressEventHandler)
 
         ' Parent folders are created as needed, and an existing folder is left as it is.
         target.Create()
 
         'Copy all the sub dirs
-        Dim dic As DirectoryInfo
-        For Each dic In local.GetDirectories()
+        Dim subdir As DirectoryInfo
+        For Each subdir In local.GetDirectories()
 
             'Create subdir and copy
-            CopyDirectory(source, dic, New DirectoryInfo(IO.Path.Combine(target.FullName, dic.Name)), I, count, act)
+            CopyDirectory(source, subdir, New DirectoryInfo(IO.Path.Combine(target.FullName, subdir.Name)), index, count, act)
         Next
 
         'Copy all the files from this dir
@@ -47,9 +47,9 @@ Module Extensions
             fil.CopyTo(IO.Path.Combine(target.FullName, fil.Name), True)
 
             ' The counter rises after the copy, so reports run from 1 to count.
-            I += 1
+            index += 1
             If act IsNot Nothing Then _
-                act(source, New CopyProgressEventArgs With {.Index = I, .Count = count, .File = fil})
+                act(source, New CopyProgressEventArgs With {.Index = index, .Count = count, .File = fil})
         Next
     End Sub
 
