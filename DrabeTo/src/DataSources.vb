@@ -407,10 +407,8 @@ Public Class Depthmeter_ViewModel
         NotifyPropertyChanged(NameOf(Status))
         ' ReferenceWarning depends on IsActive, so a status change must re-raise it.
         NotifyPropertyChanged(NameOf(ReferenceWarning))
-        NotifyPropertyChanged(NameOf(Reading1))
-        NotifyPropertyChanged(NameOf(Reading2))
-        NotifyPropertyChanged(NameOf(DifferentialReading))
-        NotifyPropertyChanged(NameOf(ResultingData))
+        ' The readings show the placeholder while inactive.
+        NewReading_EventHandler(sender, e)
     End Sub
 
 
