@@ -154,8 +154,10 @@ Public Class NmeaParser
         For i As Integer = 1 To Data.Length - 4
             checksum = checksum Xor Asc(Data.Chars(i))
         Next
-        ' Throws FormatException if the last two characters are not hex digits.
-        Return Convert.ToInt32(Data.Substring(Data.Length - 2, 2), 16) = checksum
+        ' A line whose last two characters are not hex digits, such as one sent without the
+        ' optional checksum, fails the check.
+        Dim sent As Integer
+        Return Integer.TryParse(Data.Substring(Data.Length - 2, 2), NumberStyles.HexNumber, CultureInfo.InvariantCulture, sent) AndAlso sent = checksum
     End Function
 
 
@@ -218,7 +220,8 @@ Public Class NmeaParser
             '           |--------offset pos--------|
             '                     ddmm.mmmmm         ddmm.mmmmm 
             'Parse Time
-            result.UtcTime = New DateTime(1970, 1, 1, Integer.Parse(sentence(1).Substring(0, 2)), Integer.Parse(sentence(1).Substring(2, 2)), Integer.Parse(sentence(1).Substring(4, 2))).ToLongTimeString
+            ' A receiver without a fix may send the time field empty; the time is then left unset.
+            If sentence(1) <> "" Then result.UtcTime = New DateTime(1970, 1, 1, Integer.Parse(sentence(1).Substring(0, 2)), Integer.Parse(sentence(1).Substring(2, 2)), Integer.Parse(sentence(1).Substring(4, 2))).ToLongTimeString
             'Parse Latitude
             Dim decimalPointIndex As Integer = sentence(2).IndexOf(".")
             If decimalPointIndex <> -1 Then
@@ -278,7 +281,7 @@ Public Class NmeaParser
                 result.Longitude = If(sentence(4) = "W", l1 - l2, l1 + l2)
             End If
             'Parse Time
-            result.UtcTime = New DateTime(1970, 1, 1, Integer.Parse(sentence(5).Substring(0, 2)), Integer.Parse(sentence(5).Substring(2, 2)), Integer.Parse(sentence(5).Substring(4, 2))).ToLongTimeString
+            If sentence(5) <> "" Then result.UtcTime = New DateTime(1970, 1, 1, Integer.Parse(sentence(5).Substring(0, 2)), Integer.Parse(sentence(5).Substring(2, 2)), Integer.Parse(sentence(5).Substring(4, 2))).ToLongTimeString
             ' "A" means active or valid. The split keeps a trailing "*hh" from breaking the
             ' comparison.
             result.IsValid = Split(sentence(6), "*")?(0) = "A"
@@ -369,7 +372,8 @@ Public Class NmeaParser
             'Eg-> $GPRMC,203851,A,3739.6399,N,12208.8007,W,0.053,,280717,,,D*64
 
             'Parse time
-            result.UtcTime = New DateTime(1970, 1, 1, Integer.Parse(sentence(1).Substring(0, 2)), Integer.Parse(sentence(1).Substring(2, 2)), Integer.Parse(sentence(1).Substring(4, 2))).ToLongTimeString
+            ' A receiver without a fix may send the time field empty; the time is then left unset.
+            If sentence(1) <> "" Then result.UtcTime = New DateTime(1970, 1, 1, Integer.Parse(sentence(1).Substring(0, 2)), Integer.Parse(sentence(1).Substring(2, 2)), Integer.Parse(sentence(1).Substring(4, 2))).ToLongTimeString
             ' "A" means the fix is valid. Other values, such as "V", give False.
             result.IsValid = Split(sentence(2), "*")?(0) = "A"
             'Parse Latitude
@@ -391,7 +395,7 @@ Public Class NmeaParser
             Single.TryParse(sentence(8), NumberStyles.Float, CultureInfo.InvariantCulture, result.Heading)
             ' The date field is ddmmyy with the century fixed at 20. 280717 gives 28 July 2017,
             ' combined with the parsed time of day.
-            result.Date = New DateTime("20" & sentence(9).Substring(4, 2), sentence(9).Substring(2, 2), sentence(9).Substring(0, 2), result.UtcTime.Hour, result.UtcTime.Minute, result.UtcTime.Second)
+            If sentence(9) <> "" Then result.Date = New DateTime("20" & sentence(9).Substring(4, 2), sentence(9).Substring(2, 2), sentence(9).Substring(0, 2), result.UtcTime.Hour, result.UtcTime.Minute, result.UtcTime.Second)
             Single.TryParse(sentence(10), NumberStyles.Float, CultureInfo.InvariantCulture, result.Declination)
             Return result
         Else

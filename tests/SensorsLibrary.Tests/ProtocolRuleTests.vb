@@ -65,6 +65,20 @@ Public Class ProtocolRuleTests
     End Sub
 
     <Fact>
+    Public Sub NmeaSentencesWithoutAFixOrAChecksumAreReadWithoutThrowing()
+        ' The checksum is optional in NMEA; a line without it fails the check.
+        Assert.False(NmeaParser.ChecksumNmea("$GPGGA,203852,3739.639899,N,12208.800667,W,1,5"))
+        ' A receiver without a fix sends its time and date fields empty.
+        Dim gga = NmeaParser.ParseNmeaFixedData(NmeaPeer.Sentence("GPGGA,,,,,,0,00,99.99,,,,,,").Trim)
+        Assert.Equal(NmeaParser.PositionFix.NotAvailable, gga.PositionFix)
+        Assert.Equal(99.99F, gga.Hdop)
+        Assert.False(NmeaParser.ParseNmeaPosition(NmeaPeer.Sentence("GPGLL,,,,,,V,N").Trim).IsValid)
+        Dim rmc = NmeaParser.ParseNmeaSpecificData(NmeaPeer.Sentence("GPRMC,,V,,,,,,,,,,N").Trim)
+        Assert.False(rmc.IsValid)
+        Assert.Equal(Date.MinValue, rmc.Date)
+    End Sub
+
+    <Fact>
     Public Sub CygnusPacketsGiveThicknessInTheChosenUnitsAndVelocity()
         Dim strength As Integer
         Assert.Equal(12.5, ThicknessGauge.Decode({1, &H8, 32, 49, 50, 53, &H17}, 6400, False, strength), 6)
