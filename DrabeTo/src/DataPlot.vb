@@ -130,7 +130,13 @@ Public Class DataPlot
 
                 Dim newPoints As New List(Of AxPoint)
 
-                For Each point As DataPoint In Data
+                ' Readings are added on the sensor's thread, so the loop runs over a copy taken under
+                ' the same lock.
+                Dim points As DataPoint()
+                SyncLock Data
+                    points = Data.ToArray
+                End SyncLock
+                For Each point As DataPoint In points
                     Dim plotValue As Double
                     If Sensor.Type = SensorTypes.Keller Then
                         Select Case Channel
@@ -164,9 +170,9 @@ Public Class DataPlot
                         ElseIf unit = LanguagePack.PressureUnitBar Then
                             plotValue = point.Value * DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
                         ElseIf unit = LanguagePack.PressureUnitKiloPascal Then
-                            plotValue = (point.Value / 10.0) * DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
+                            plotValue = (point.Value / 100.0) * DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
                         ElseIf unit = LanguagePack.PressureUnitMilliBar Then
-                            plotValue = (point.Value / 10.0) * DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
+                            plotValue = (point.Value / 1000.0) * DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
                         Else
                             plotValue = point.Value
                         End If
@@ -222,7 +228,9 @@ Public Class DataPlot
                     End Select
                     ' This is local time, so the stored history follows the machine clock.
                     point.Time = Now
-                    Data.Add(point)
+                    SyncLock Data
+                        Data.Add(point)
+                    End SyncLock
                     Dim plotValueTime As Double = point.Time.ToOADate
                     Dim axPoint As New AxPoint(plotValueTime, plotValue, Nothing)
                     If Display Then
@@ -262,15 +270,17 @@ Public Class DataPlot
                     ElseIf unit = LanguagePack.PressureUnitBar Then
                         plotValue = point.Value * DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
                     ElseIf unit = LanguagePack.PressureUnitKiloPascal Then
-                        plotValue = (point.Value / 10.0) * DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
+                        plotValue = (point.Value / 100.0) * DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
                     ElseIf unit = LanguagePack.PressureUnitMilliBar Then
-                        plotValue = (point.Value / 10.0) * DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
+                        plotValue = (point.Value / 1000.0) * DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
                     Else
                         plotValue = point.Value
                     End If
                     point.Ref = 0
                     point.Time = Now
-                    Data.Add(point)
+                    SyncLock Data
+                        Data.Add(point)
+                    End SyncLock
                     Dim plotValueTime As Double = point.Time.ToOADate
                     Dim axPoint As New AxPoint(plotValueTime, plotValue, Nothing)
                     If Display Then
@@ -299,7 +309,9 @@ Public Class DataPlot
                     plotValue = point.Value
                     point.Ref = 0
                     point.Time = Now
-                    Data.Add(point)
+                    SyncLock Data
+                        Data.Add(point)
+                    End SyncLock
                     Dim plotValueTime As Double = point.Time.ToOADate
                     Dim axPoint As New AxPoint(plotValueTime, plotValue, Nothing)
                     If Display Then
@@ -335,7 +347,9 @@ Public Class DataPlot
                     Next
                     point.Ref = 0
                     point.Time = Now
-                    Data.Add(point)
+                    SyncLock Data
+                        Data.Add(point)
+                    End SyncLock
                     Dim plotValueTime As Double = point.Time.ToOADate
                     Dim axPoint As New AxPoint(plotValueTime, plotValue, Nothing)
                     If Display Then

@@ -34,4 +34,18 @@ Public Class DataPlotTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub GasAnalyzerPressureInKilopascalOrMillibar_IsPlottedAsItsValueInBar()
+        SensorsTests.DefaultSettings()
+        Dim ga As New GasAnalyzer(9)
+        ga.Apply(New GasAnalyzer_Data With {.Unit1 = LanguagePack.PressureUnitKiloPascal, .Unit2 = LanguagePack.PressureUnitMilliBar})
+        Dim oneBar = DecoLibrary.DecoConversionUtilities.BarToDepthConverter(DecoModule.Deco.DefaultDepthUnit)
+        For Each reading In {(Channel:=1, Value:=100.0), (Channel:=2, Value:=1000.0)}
+            Dim ch As New DataPlot.DataObject(ga, CByte(reading.Channel))
+            ch.Data.Add(New DataPlot.DataPoint With {.Value = reading.Value, .Time = Now})
+            ch.ReDrawSeries()
+            Assert.Equal(oneBar, ch.Series.Points.Single().Y, 9)
+        Next
+    End Sub
+
 End Class
