@@ -356,7 +356,7 @@ namespace VideoLibrary
                 string url = mediauri.Uri.ToString();
                 if (string.IsNullOrWhiteSpace(url)) { return; }
 
-                if (( (!url.Contains(":")) & (!url.Contains("@")) ))
+                if (!url.Contains("@"))
                 {
                     url = url.Replace("rtsp://", "rtsp://" + username + ":" + password + "@");
                 }
@@ -959,6 +959,8 @@ namespace VideoLibrary
             {
                 if (this.Ffmpeg == null) { return; }
 
+                // An exit asked for here is not an unplanned one: FFMPEGExited must not restart the streams.
+                Ffmpeg.Exited -= this.FFMPEGExited;
                 StreamWriter sw = Ffmpeg.StandardInput;
                 sw.WriteLine("q");
                 sw.Flush();
