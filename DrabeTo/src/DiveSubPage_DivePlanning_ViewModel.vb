@@ -791,8 +791,6 @@ Public Class DiveSubPage_DivePlanning_ViewModel
             If Not last_ds Is Nothing Then
                 ' When the last step is not at depth 0, a closing ascent from that depth is added.
                 If last_ds.Depth <> 0 Then
-                    Time += last_ds.Time
-
                     Dim ascentTime As Double = last_ds.Depth / DefaultEditor.CustomAscentSpeedValue
 
                     TimeAt = StartAt.AddMinutes(Time)
@@ -919,7 +917,6 @@ Public Class DiveSubPage_DivePlanning_ViewModel
                     'Ascent
                     If Not prev_step Is Nothing Then
                         If prev_step.Depth <> 0 Then
-                            Time += prev_step.Time
                             Dim AscentSpeed As Double = prev_step.Depth / DecoTableManager.FamilyDetail.WaterAscentSpeed
 
                             TimeAt = StartAt.AddMinutes(Time)
