@@ -190,7 +190,7 @@ Public Class LiveMeasurements
             Try
                 Using sr As New IO.StreamReader(_dive.DiveDataFullPath)
                     Do Until sr.EndOfStream
-                        Dim fields() As String = sr.ReadLine.Replace(EchoMessages.CHARDOTDECIMALSEPARATOR, EchoMessages.PRELIVEMEAS).Split(";"c)
+                        Dim fields() As String = sr.ReadLine.Replace(EchoMessages.CHARDOTDECIMALSEPARATOR, EchoMessages.CHAR_DOT).Split(";"c)
                         ' A malformed line, such as one with too few fields or a bad number, is
                         ' skipped and reading continues.
                         Try
