@@ -275,7 +275,7 @@ Public Class ProjectPage_Selection_ViewModel : Inherits AxPageVM
     End Sub
     ''' <summary>
     ''' This copies the folder of ProjectManager.MyProject, not SelectedProject. The copy goes into
-    ''' a subfolder named after that project inside the chosen folder, and errors are swallowed.
+    ''' a subfolder named after that project inside the chosen folder. A failed copy shows its error.
     ''' </summary>
     Private Sub CopyProject()
         Dim FBD As New Windows.Forms.FolderBrowserDialog With {
@@ -289,7 +289,7 @@ Public Class ProjectPage_Selection_ViewModel : Inherits AxPageVM
             Try
                 A.Extensions.CopyDirectory(New DirectoryInfo(Globals.ProjectManager.MyProject.Path + Globals.PathSeparator + Globals.ProjectManager.MyProject.Name), FBD.SelectedPath + Globals.PathSeparator + Globals.ProjectManager.MyProject.Name)
             Catch ex As Exception
-
+                Windows.MessageBox.Show(ex.Message)
             End Try
         End If
     End Sub
@@ -413,8 +413,9 @@ Public Class ProjectPage_Selection_ViewModel : Inherits AxPageVM
         }
         Dim Result As Windows.Forms.DialogResult = FBD.ShowDialog()
         If Result = Windows.Forms.DialogResult.OK Then
-            Dim DI As New DriveInfo(IO.Directory.GetDirectoryRoot(FBD.SelectedPath))
-            If Not DI.DriveType = DriveType.Fixed Then
+            ' A network share has no drive letter and counts as not fixed.
+            Dim DI As DriveInfo = If(New Uri(FBD.SelectedPath).IsUnc, Nothing, New DriveInfo(IO.Directory.GetDirectoryRoot(FBD.SelectedPath)))
+            If DI Is Nothing OrElse Not DI.DriveType = DriveType.Fixed Then
                 Dim msg As String = Globals.Settings.Strings.Dialog_FixedDriveAlert
                 msg += Globals.MessageSeparator + Globals.Settings.Strings.Dialog_WishToContinueAnyway
                 Dim Wnd As New Wnd_MsgBox(msg, MbButtons.YesNo, My.Application.MainWindow)
@@ -434,8 +435,9 @@ Public Class ProjectPage_Selection_ViewModel : Inherits AxPageVM
         }
         Dim Result As Windows.Forms.DialogResult = FBD.ShowDialog()
         If Result = Windows.Forms.DialogResult.OK Then
-            Dim DI As New DriveInfo(IO.Directory.GetDirectoryRoot(FBD.SelectedPath))
-            If Not DI.DriveType = DriveType.Fixed Then
+            ' A network share has no drive letter and counts as not fixed.
+            Dim DI As DriveInfo = If(New Uri(FBD.SelectedPath).IsUnc, Nothing, New DriveInfo(IO.Directory.GetDirectoryRoot(FBD.SelectedPath)))
+            If DI Is Nothing OrElse Not DI.DriveType = DriveType.Fixed Then
                 Dim msg As String = Globals.Settings.Strings.Dialog_FixedDriveAlert
                 msg += Globals.MessageSeparator + Globals.Settings.Strings.Dialog_WishToContinueAnyway
                 Dim Wnd As New Wnd_MsgBox(msg, MbButtons.YesNo, My.Application.MainWindow)
@@ -717,7 +719,7 @@ Public Class ProjectPage_Selection_ViewModel : Inherits AxPageVM
     End Property
     Public ReadOnly Property SelectEnabled As Boolean
         Get
-            If SelectedProject Is Nothing OrElse SelectedProject.Current Or Not SelectedProject.ValidPath Then
+            If SelectedProject Is Nothing OrElse SelectedProject.Current OrElse Not SelectedProject.ValidPath Then
                 Return False
             End If
             Return True
