@@ -169,25 +169,26 @@ Public Class PositioningDevice_ViewModel
     Public ReadOnly Property Precision As String
         Get
             Dim strHDOP As String
-            ' Cases are tested in order and the first match wins. The band is chosen from
-            ' Precision.Hdop while the text shows FixedData.Hdop. Example: 3.5 skips the first
-            ' band and lands in the <= 4 band; NaN matches no comparison and falls to Case Else.
+            ' A lower dilution of precision is a better fix. Cases are tested in order and the
+            ' first match wins. The band is chosen from Precision.Hdop while the text shows
+            ' FixedData.Hdop. Example: 3.5 skips the first band and lands in the <= 4 band; NaN
+            ' matches no comparison and falls to Case Else.
             Select Case PositioningDevice.Precision.Hdop
 
                 Case <= 2
-                    strHDOP = My.Resources.LL_No & PositioningDevice.FixedData.Hdop.ToString & My.Resources.LL_meters
+                    strHDOP = My.Resources.LL_Excellent & PositioningDevice.FixedData.Hdop.ToString & My.Resources.LL_meters
 
                 Case <= 4
-                    strHDOP = My.Resources.LL_Fair & PositioningDevice.FixedData.Hdop.ToString & My.Resources.LL_meters
+                    strHDOP = My.Resources.LL_HighPrecision & PositioningDevice.FixedData.Hdop.ToString & My.Resources.LL_meters
 
                 Case <= 6
                     strHDOP = My.Resources.LL_Moderate & PositioningDevice.FixedData.Hdop.ToString & My.Resources.LL_meters
 
                 Case <= 8
-                    strHDOP = My.Resources.LL_HighPrecision & PositioningDevice.FixedData.Hdop.ToString & My.Resources.LL_meters
+                    strHDOP = My.Resources.LL_Fair & PositioningDevice.FixedData.Hdop.ToString & My.Resources.LL_meters
 
                 Case Else
-                    strHDOP = My.Resources.LL_Excellent & PositioningDevice.FixedData.Hdop.ToString & My.Resources.LL_meters
+                    strHDOP = My.Resources.LL_No & PositioningDevice.FixedData.Hdop.ToString & My.Resources.LL_meters
 
             End Select
 

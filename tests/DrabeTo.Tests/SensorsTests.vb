@@ -153,6 +153,8 @@ Public Class PositioningDeviceCultureTests
                 Assert.Equal(43.29, vm.Latitude, 5)
                 Assert.Equal(5.37, vm.Longitude, 5)
                 Assert.Equal(1.25F, vm.PositioningDevice.FixedData.Hdop)
+                ' The receiver's GSA dilution of precision is 1.0: a fix at its best.
+                Assert.EndsWith(" " & DrabeTo.My.Resources.LL_Excellent & 1.25F.ToString & DrabeTo.My.Resources.LL_meters, vm.Precision)
                 Assert.Equal(0.053F, vm.PositioningDevice.SpecificData.KnotsSpeed)
             Finally
                 CultureInfo.DefaultThreadCurrentCulture = culture
