@@ -752,7 +752,7 @@ namespace RenvoLor
         }
 
         /// <summary>
-        ///  Get the audio mute status
+        ///  Get whether the audio plays: volume 0 is no attenuation, as SetAudioVolume(0) sets it
         /// </summary>
         /// <param name="value">Set to true when the volume is 0.</param>
         public int GetAudioStatus(ref bool value)
